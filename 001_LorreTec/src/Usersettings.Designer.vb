@@ -1,0 +1,2 @@
+Option Strict Off
+Option Explicit On

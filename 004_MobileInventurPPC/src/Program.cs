@@ -1,0 +1,12 @@
+using System;
+using System.Windows.Forms;
+
+namespace MobileInventurPPC{
+    static class Program{
+        [MTAThread]
+        static void Main(){
+            // The app ends when this main form closes.
+            Application.Run(new Master());
+        }
+    }
+}

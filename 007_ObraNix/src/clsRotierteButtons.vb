@@ -1,0 +1,3 @@
+Public Class clsRotierteButtons
+    Public Shared Rotierte_Buttons As ArrayList
+End Class
