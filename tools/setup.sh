@@ -1,0 +1,20 @@
+#!/usr/bin/env bash
+# Installs what a clean machine lacks (Debian packages; NuGet comes on restore) and builds the solution.
+# Sourced by test.sh and start.sh; sets the environment every run here needs.
+CALLER_PWD=$PWD
+cd "$(dirname "${BASH_SOURCE[0]}")/.."
+ROOT=$PWD
+PACKAGES="mono-complete xvfb xauth libgdiplus postgresql"
+missing=""
+for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
+if [ -n "$missing" ]; then
+  SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
+  $SUDO apt-get update -q >/dev/null && DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y -q $missing >/dev/null || { echo "could not install:$missing"; exit 1; }
+fi
+if [ -z "$KASSE_NOBUILD" ]; then
+  dotnet build "$ROOT/Kasse.slnx" -nologo -v q -clp:ErrorsOnly || { echo "build failed"; exit 1; }
+fi
+export LANG=de_DE.UTF-8 MONO_IOMAP=all
+export PGHOST=127.0.0.1 PGPORT=${PGPORT:-5433} PGUSER=postgres
+NUGET=${NUGET_PACKAGES:-$HOME/.nuget/packages}
+XUNIT="$NUGET/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
