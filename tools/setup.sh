@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="mono-complete xvfb xauth libgdiplus postgresql"
+PACKAGES="mono-complete xvfb xauth libgdiplus postgresql msitools wixl"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then

@@ -126,8 +126,8 @@ namespace SetupBootstrapCLI {
 		static void ExecuteInstaller(string path) {
 
 		
-			// Starting an .msi path relies on the shell association to launch Windows Installer.
-			var process = System.Diagnostics.Process.Start(path);
+			// The package runs through Windows Installer's msiexec.
+			var process = System.Diagnostics.Process.Start("msiexec.exe", "/i \"" + path + "\"");
 			process.WaitForExit();
 		}
 

@@ -75,10 +75,10 @@ namespace SetupInterop
 
             if (!extractMode)
             {
-                // Each package runs through its shell association and is waited on, so the second
+                // Each package runs through msiexec and is waited on, so the second
                 // never starts until the first has exited.
-                ExecuteInstaller(redistPath);
-                ExecuteInstaller(commservicePath);
+                Install(redistPath);
+                Install(commservicePath);
             }
             else
             {
