@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # servers.sh start|stop: the throw-away PostgreSQL server on 127.0.0.1:$PGPORT (data in a temporary
-# folder) with every part's schema (NNN_Part/sql/<database>.sql, loaded into <database>).
+# folder) with every part's schema (NNN_Part/sql/<database>.sql, loaded into <database>), and the
+# SQL Server stand-in (stubs/SqlServer, built) on 127.0.0.1:$TDSPORT (default 1433) in front of it.
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 PGBIN=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -1)
 STATE=/tmp/kasse-servers-$PGPORT
@@ -17,10 +18,16 @@ start)
     psql -qAt -d postgres -c "SELECT 1 FROM pg_database WHERE datname='$db'" | grep -q 1 || createdb "$db"
     psql -q -v ON_ERROR_STOP=1 -d "$db" -f "$f" >/dev/null || { echo "schema $f failed"; exit 1; }
   done
+  PGHOST=${PGHOST:-127.0.0.1} PGUSER=${PGUSER:-postgres} \
+    mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe "${TDSPORT:-1433}" >"$DATA/sqlserver.log" 2>&1 &
+  echo $! > "$STATE/sqlserver.pid"
+  for i in $(seq 100); do grep -qs listening "$DATA/sqlserver.log" || ! kill -0 $! 2>/dev/null && break; sleep 0.1; done
+  grep -qs listening "$DATA/sqlserver.log" || { echo "SQL Server stand-in did not start:"; cat "$DATA/sqlserver.log"; }
   ;;
 stop)
   [ -f "$STATE/data" ] || exit 0
   DATA=$(cat "$STATE/data")
+  [ -f "$STATE/sqlserver.pid" ] && kill "$(cat "$STATE/sqlserver.pid")" 2>/dev/null
   as_pg "$PGBIN/pg_ctl" -D "$DATA" -m fast stop >/dev/null 2>&1
   rm -rf "$DATA" "$STATE"
   ;;

@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="mono-complete xvfb xauth libgdiplus postgresql msitools wixl"
+PACKAGES="mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -16,5 +16,6 @@ if [ -z "$KASSE_NOBUILD" ]; then
 fi
 export LANG=de_DE.UTF-8 MONO_IOMAP=all
 export PGHOST=127.0.0.1 PGPORT=${PGPORT:-5433} PGUSER=postgres
+export NTLM_USER_FILE=${NTLM_USER_FILE:-$ROOT/stubs/SqlServer/ntlm_user}
 NUGET=${NUGET_PACKAGES:-$HOME/.nuget/packages}
 XUNIT="$NUGET/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
