@@ -4,6 +4,7 @@
 # SQL Server stand-in (stubs/SqlServer, built) on 127.0.0.1:$TDSPORT (default 1433) in front of it.
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 export LC_ALL=C.UTF-8   # psql and the server in the C locale (the runs themselves keep LANG)
+export PGHOST=${PGHOST:-127.0.0.1} PGPORT=${PGPORT:-5433} PGUSER=${PGUSER:-postgres}
 PGBIN=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -1)
 STATE=/tmp/kasse-servers-$PGPORT
 as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
