@@ -187,7 +187,7 @@ namespace MobileInventurPPC{
             this.Menu = this.mainMenu1;
             this.Name = "FormMenuPasswort";
             this.Text = "Passwort ändern";
-            this.Load += new System.EventHandler(this.FormMenuPasswort_Load_1);
+            this.Load += new System.EventHandler(this.FormMenuPasswort_Load);
             this.ResumeLayout(false);
         }
 

@@ -26,9 +26,10 @@ namespace MobileInventurPPC {
 
 		
 		/// <summary>
-		/// All data files are resolved against this fixed device folder.
+		/// All data files are resolved against this folder: the setting INVENTUR_PFAD (ending in a
+		/// separator), else the fixed device folder.
 		/// </summary>
-		private static string pfad = @"\Application\MobileInventur\";
+		private static string pfad = Environment.GetEnvironmentVariable("INVENTUR_PFAD") ?? @"\Application\MobileInventur\";
 
 		public static string fileArtikel = pfad + "invPocketPCArtikel.txt";
 		public static string fileLager   = pfad + "invPocketPCLager.txt";

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace MobileInventurPPC{
     static class Program{
-        [MTAThread]
+        [STAThread]
         static void Main(){
             // The app ends when this main form closes.
             Application.Run(new Master());
