@@ -32,8 +32,8 @@ Public Class frmGastinfo
 
         ' The designer layout must be captured before Maximieren, because scaling multiplies the
         ' stored values, not the current ones.
-        Resize_urspruenglich(Me, xx, yy)
-        Maximieren()
+        Resize_urspruenglich(c, Me, xx, yy)
+        Maximieren(Me, c)
 
     End Sub
 
@@ -48,8 +48,8 @@ Public Class frmGastinfo
         xx = Me.ClientSize.Width
         yy = Me.ClientSize.Height
 
-        Resize_urspruenglich(Me, xx, yy)
-        Maximieren()
+        Resize_urspruenglich(c, Me, xx, yy)
+        Maximieren(Me, c)
         '----
         lblGastinfo.Text = gastText
         ' The Double is turned into text in the current culture, e.g. 12 shows as "Zimmer: 12".
@@ -61,7 +61,7 @@ Public Class frmGastinfo
 #Region "Sub/Function ----"
 #Region "Sub/Function Resize"
 
-    Private Sub Resize_urspruenglich(ByVal ct As Control, ByVal w As Long, ByVal h As Long)
+    Friend Shared Sub Resize_urspruenglich(ByRef c(,) As String, ByVal ct As Control, ByVal w As Long, ByVal h As Long)
 
         Dim c1 As Control
         Dim anzahl_controls As Integer
@@ -88,13 +88,13 @@ Public Class frmGastinfo
             If anzahl_controls > 0 Then
                 ' Nested controls are recorded depth-first, the same order in which
                 ' Resize_Controls searches.
-                Resize_urspruenglich(c1, c1.Width, c1.Height)
+                Resize_urspruenglich(c, c1, c1.Width, c1.Height)
             End If
         Next
 
     End Sub
 
-    Private Sub Resize_Controls(ByVal cm As Control, ByVal s As String, ByVal n As Integer, _
+    Private Shared Sub Resize_Controls(ByVal c(,) As String, ByVal cm As Control, ByVal s As String, ByVal n As Integer, _
                                 ByVal x As Double, ByVal y As Double)
 
         Dim c1 As Control
@@ -146,12 +146,12 @@ Public Class frmGastinfo
 
             End If
 
-            Resize_Controls(c1, s, n, x, y)
+            Resize_Controls(c, c1, s, n, x, y)
 
         Next c1
     End Sub
 
-    Private Sub Maximieren()
+    Friend Shared Sub Maximieren(ByVal frm As Form, ByVal c(,) As String)
 
         Dim fx As Double
         Dim fy As Double
@@ -161,13 +161,13 @@ Public Class frmGastinfo
         fy = clsFaktor.FaktorY
 
         'Schriftgrößen und Ränder auf Formular
-        Me.Width = CInt(Me.Width * fx)
-        Me.Height = CInt(Me.Height * fy)
+        frm.Width = CInt(frm.Width * fx)
+        frm.Height = CInt(frm.Height * fy)
 
 
         ' Starts at 1 to skip the empty column 0.
         For i As Integer = 1 To c.GetUpperBound(1)
-            Resize_Controls(Me, c(0, i), i, fx, fy)
+            Resize_Controls(c, frm, c(0, i), i, fx, fy)
         Next
 
     End Sub

@@ -4,6 +4,17 @@ Public Class frmMessagebox
     Dim frmBezeichnung As String
     Dim sysIcon As Integer
     Dim anzahlButtons As Integer
+
+    ''' <summary>Icon codes of the four-argument constructor (any code outside 1 to 5 draws Warning).</summary>
+    Public Enum MessageType
+        Information = 4
+        Warning = 6
+    End Enum
+
+    ''' <summary>Button counts of the four-argument constructor.</summary>
+    Public Enum MessageButtons
+        OK = 1
+    End Enum
 #End Region
 
 #Region "Sub New"

@@ -4,9 +4,6 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports System.Data.OleDb
 Imports System.Drawing.Drawing2D
-Imports LorreTec.clsTransTischplan
-Imports LorreTec.clsNult
-Imports LorreTec.clsFehlerMonitor
 
 
 Partial Public Class frmTischplan
@@ -700,11 +697,7 @@ Partial Public Class frmTischplan
 
         'mit dem Aktuellen Zimmer starten, im Prinzip wurden beim Start die Räume benannt:
         For Each cRow In dtRaumAuslesen.Rows
-            ' The current room is left out, since its panel is built by CreatePanel and
-            ' CreateRaumSpezial.
-            If AktuelleRaumnummer <> CInt(Trim(cRow.Item("RaumNummer"))) Then
                 AktuelleRaumliste.Add(CInt(Trim(cRow.Item("RaumNummer"))))
-            End If
         Next
 
         ' For operator "10", every room, including the current one, gets buttons, labels and a
@@ -731,9 +724,9 @@ Partial Public Class frmTischplan
         clsFaktor.FaktorY = YAufloesung
         'positionierung der Form in die große Auflösung
 
-        Resize_urspruenglich(Me, Me.xx, Me.yy)
+        frmGastinfo.Resize_urspruenglich(c, Me, Me.xx, Me.yy)
 
-        Maximieren()
+        frmGastinfo.Maximieren(Me, c)
         'erst positionieren, dann die X und Y Höhen anpassen
         maxXPosition = CInt(maxXPosition * FaktorAufloesungX)
         ' Example: with maxXPosition 800 and FaktorAufloesungX 1.25, the result is 1000.

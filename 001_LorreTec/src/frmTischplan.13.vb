@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices
-Imports TouchscreenKeyboard
 
 
 Partial Public Class frmTischplan

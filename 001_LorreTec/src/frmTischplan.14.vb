@@ -1,5 +1,3 @@
-Imports TouchscreenKeyboard
-Imports MaskeTransTischplan
 Imports System.Threading
 
 Partial Public Class frmTischplan

@@ -1,5 +1,3 @@
-Imports MaskeTransTischplan
-Imports TouchscreenKeyboard
 
 
 Partial Public Class frmTischplan

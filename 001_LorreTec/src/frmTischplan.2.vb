@@ -166,7 +166,6 @@ Partial Public Class frmTischplan
     Private ButtonWidth As Integer = 75
     Private ButtonHeight As Integer = 25
 
-    Public Property Aktueller_Raum As Integer
 
     Public Sub New()
         InitializeComponent()

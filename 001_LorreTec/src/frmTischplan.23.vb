@@ -1,11 +1,6 @@
-Imports TouchscreenKeyboard.clsTooltouch
-Imports TouchscreenKeyboard.frmTastatur
 Imports System.Runtime.InteropServices
-Imports TouchscreenKeyboard.clsEvent
 Imports Microsoft.Win32
 Imports System.threading
-Imports MaskeTransTischplan.clsTransTischplan
-Imports MaskeTransTischplan.clsSQLTransTischplan
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form
 
@@ -420,12 +415,12 @@ Partial Public Class frmTischplan
                 Dim sngSize As Single = CSng(bname.Font.Size / FaktorAufloesungX)
                 Dim strText As String = bname.Text
                 Dim intMaxAnzahl As Integer = Raumhoechstanzahl_ausgeben()
-                If Not POSmax Then
-                    frm.Left = Me.Left + CInt(414 * FaktorX)
-                    frm.Top = Me.Top + CInt(153 * FaktorY)
+                If Not clsMaximieren.POSmax Then
+                    frm.Left = Me.Left + CInt(414 * clsFaktor.FaktorX)
+                    frm.Top = Me.Top + CInt(153 * clsFaktor.FaktorY)
                 Else
-                    frm.Left = Me.Left + CInt(411 * FaktorX)
-                    frm.Top = Me.Top + CInt(134 * FaktorY)
+                    frm.Left = Me.Left + CInt(411 * clsFaktor.FaktorX)
+                    frm.Top = Me.Top + CInt(134 * clsFaktor.FaktorY)
                 End If
                 frm.Show_Raum(intTag, strText, intBackcolor, intForecolor, strFont, sngSize, intIndex, intMaxAnzahl)
             Else

@@ -6,7 +6,6 @@ Imports System.Security.AccessControl
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form
 
-    Private Const SWP_HIDEWINDOW As Integer = 128
 
 
 #Region "Deklaration von Variablen"

@@ -552,7 +552,7 @@ Partial Public Class frmTischplan
                                     ' colours applied below.
                                     Reservat_is_violett = Tischrot_violett(bTisch, teilweise_in_resi)
                                 Else
-                                    Reservat_is_violett = Tischrot_violett(bTisch)
+                                    Reservat_is_violett = Tischrot_violett(CDbl(bTisch))
                                 End If
 
                                 teilweise_in_resi = False
@@ -684,7 +684,7 @@ Partial Public Class frmTischplan
                                 If vollstaendig_in_resi = True Then
                                     Reservat_is_violett = Tischrot_violett(bTisch, vollstaendig_in_resi)
                                 Else
-                                    Reservat_is_violett = Tischrot_violett(bTisch)
+                                    Reservat_is_violett = Tischrot_violett(CDbl(bTisch))
                                 End If
                                 vollstaendig_in_resi = False
                                 Exit For

@@ -1,7 +1,5 @@
-Imports TouchscreenKeyboard
 Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
-Imports MaskeTransTischplan
 
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form

@@ -509,34 +509,11 @@ Partial Public Class frmTischplan
     'neu ab 07.05.2009
     'Zimmerzuordnung_bleibt soll die aktuellen Einstellungen beibehalten
     'Tischzuordnung_bleibt soll die aktuellen Einstellungen beibehalten
-    Dim obRet As Rectangle = New Rectangle
-    'neue Variable zur KassenPfadFindung ||| 05.04.2011
-    'neue Variable zum Dateibearbeiten von clsDatei | 06.04.2011
-    Dim AktuelleFarbe As System.Drawing.Color = System.Drawing.Color.Black
-    Dim AktuelleFarbe2 As System.Drawing.Color = System.Drawing.Color.Black
-    Dim pnl1 As New System.Windows.Forms.Panel
-    Dim pnl2 As New System.Windows.Forms.Panel
-    Dim pnl3 As New System.Windows.Forms.Panel
-    Dim pnl4 As New System.Windows.Forms.Panel
-    Dim pnl5 As New System.Windows.Forms.Panel
-    Dim pnl6 As New System.Windows.Forms.Panel
-    Dim pnl7 As New System.Windows.Forms.Panel
-    Dim pnl8 As New System.Windows.Forms.Panel
-    Dim pnl9 As New System.Windows.Forms.Panel
-    Dim pnl10 As New System.Windows.Forms.Panel
-    Dim pnl11 As New System.Windows.Forms.Panel
-    Dim pnl12 As New System.Windows.Forms.Panel
     ' bei Teilung eines Tisches die alte Nummer abfangen
     'boolean wird benötigt zur Anlegung derselben Tischdatei, falls vorhanden
-    Dim Farbe_fremdbelegt As System.Drawing.Color = System.Drawing.Color.FromArgb(255, 128, 128)
 
 
-    ''' <summary>
-    ''' Array of 7 by 1 entries, indexes 0 to 6 and 0.
-    ''' </summary>
-    Dim c(,) As String = New String(6, 0) {}
     ' in der Version 1.09 ist dies noch nicht realisiert
-    Dim ButtonGroesseAendern As Integer = 150
 #End Region
 
 End Class

@@ -1,7 +1,6 @@
 Imports Microsoft.VisualBasic
 Imports System.Math
 Imports System.Collections.Generic
-Imports TouchscreenKeyboard.TouchscreenKeyboard
 Partial Public Class frmTischplan
     Inherits Form
 
@@ -119,7 +118,7 @@ Partial Public Class frmTischplan
                                 blink = Tischrot_violett(belegteTische, Rotierte_Sitzgruppe)
                             Else
                                 'Tisch soll blinken, wenn die Farbe lila ist
-                                blink = Tischrot_violett(belegteTische)
+                                blink = Tischrot_violett(CDbl(belegteTische))
                             End If
 
                             Rotierte_Sitzgruppe = False

@@ -1,7 +1,6 @@
 Imports System.Data.OleDb
 Imports System.Drawing.Drawing2D
 Imports System.Math
-Imports TouchscreenKeyboard
 
 Partial Public Class frmTischplan
     Inherits Form
@@ -139,7 +138,7 @@ Partial Public Class frmTischplan
                                 If booZimmerBelegt = True Then
                                     boTischRot_Violett = Tischrot_violett(kachel, booZimmerBelegt)
                                 Else
-                                    boTischRot_Violett = Tischrot_violett(kachel)
+                                    boTischRot_Violett = Tischrot_violett(CDbl(kachel))
                                 End If
                                 booZimmerBelegt = False
                                 ' Removing the matched entry changes alBelegte_Tische while For

@@ -1,13 +1,5 @@
 Imports System.Data.SqlClient
-Imports MaskeTransTischplan.modApp
-Imports LorreTec.clsDatenbankZugriff
-Imports LorreTec.clsRegistry
 Imports System.Globalization.CultureInfo
-Imports MaskeTransTischplan.MultiTischplan
-Imports MaskeTransTischplan.clsInitialize
-Imports MaskeTransTischplan.clsFunctionfrmTischplan
-Imports TouchscreenKeyboard.RichTextBoxEx
-Imports MaskeTransTischplan.clsMinPackStation
 
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form

@@ -6,16 +6,6 @@ Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form
 
 #Region "Variablen"
-    Private Declare Function BitBlt Lib "gdi32.dll" ( _
-    ByVal hdcDest As IntPtr, _
-    ByVal x As Integer, _
-    ByVal y As Integer, _
-    ByVal Width As Integer, _
-    ByVal Height As Integer, _
-    ByVal hdcSrc As IntPtr, _
-    ByVal xSrc As Integer, _
-    ByVal ySrc As Integer, _
-    ByVal dwRop As Integer) As Boolean
 
 #End Region
 
@@ -677,7 +667,7 @@ Partial Public Class frmTischplan
 
     End Sub
 
-    Private Sub frmTischplan_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
+    Private Sub frmTischplan_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         ' The timer stops before Dispose so no tick runs against a disposed form.
         timerBelegteTische.Enabled = False 'Bei beenden, kein timer mehr zum einlesen
         Me.Dispose()

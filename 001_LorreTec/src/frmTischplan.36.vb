@@ -195,7 +195,7 @@ Partial Public Class frmTischplan
 #End Region
 
 #Region "Tischvorgabe"
-    Private Sub frmTischplan_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmTischplan_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         If isTischvorgabe = True Then
             txtTischeingabe.Text = strTischvorgabe
             txtTischeingabe.Focus()

@@ -5,7 +5,6 @@ Imports System.Data.SqlClient
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form
 
-    Dim obRet As New System.Drawing.Rectangle 'für Verschieben des Tischplanfensters
 
     '
     ' für IO Access
@@ -21,50 +20,19 @@ Partial Public Class frmTischplan
 
     ' Für 2 - Farb - Zuordnung in Sub Belegung_zuordnen
 
-    Private pnl1 As Panel = New Panel()
-    Private pnl2 As Panel = New Panel()
-    Private pnl3 As Panel = New Panel()
-    Private pnl4 As Panel = New Panel()
-    Private pnl5 As Panel = New Panel()
-    Private pnl6 As Panel = New Panel()
-    Private pnl7 As Panel = New Panel()
-    Private pnl8 As Panel = New Panel()
-    Private pnl9 As Panel = New Panel()
-    Private pnl10 As Panel = New Panel()
-    Private pnl11 As Panel = New Panel()
-    Private pnl12 As Panel = New Panel()
 
-    Dim alBelegte_Tische As ArrayList = New ArrayList() 'für Eingabe von allen angezeigten, belegten Tischen in ArrayList
-    Dim alAusgewaehlteTische As ArrayList = New ArrayList() ' für Eingabe von allen im Panel 1 angezeigten, belegten Tischen in ArrayList
-    Dim alZimmer_Tisch As ArrayList = New ArrayList() 'für Eingabe zuzuordnender Zimmer in ArrayList
-    Dim alZimmer_oTisch As ArrayList = New ArrayList()
-    Dim alZimmer_Tischnr As ArrayList = New ArrayList()
-    Dim alTische_vernachlaessigt As ArrayList = New ArrayList() 'für Tische, die nicht aufgenommen werden kann
-    Dim alTische_vernachlaessigt_bt As ArrayList = New ArrayList() 'für Tische, die nicht aufgenommen werden kann
-    Dim albereitszugeordnete_Tische As ArrayList = New ArrayList() ' für Tische, die schon zugeordnet wurden
 
     ' für alle belegten Tische:
-    Dim alAllebelegtenTische As ArrayList = New ArrayList()
-    Dim alUebungskellner As ArrayList = New ArrayList() 'Kellner zum Üben für Punkt 1 Auswertung für Prüfung
-    Dim alPfadauslesen As ArrayList = New ArrayList() 'Änderung für alternativen Pfad
     '
     '
 
     '
 
-    Dim Farbe_fremdbelegt As Color = Color.FromArgb(255, SWP_HIDEWINDOW, SWP_HIDEWINDOW)
 
     'für Aufruf MaskeV64
 
-    Dim c(,) As String = New String(6, 0) {}
 
-    ''' <summary>
-    ''' This is overwritten in New with paramXPos and paramYPos.
-    ''' </summary>
-    Dim Xpos As Integer = Location.X 'linke obere Ecke: Abstand von Bildschirmgrenze
-    Dim Ypos As Integer = Location.Y
 
-    Dim ButtonGroesseAendern As Integer = 150
 
     ''' <summary>
     ''' Setup runs in a fixed order: captions, path, connection, culture, flags, allowed rooms,

@@ -14,9 +14,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing.Text
 Imports System.Windows.Forms.MouseEventArgs
 Imports System.Windows.Forms.Control
-Imports TouchscreenKeyboard
 Imports System.Security.AccessControl
-Imports MaskeTransTischplan
 
 Partial Public Class frmTischplan
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,5 @@
 Option Explicit On 
 
-Imports TouchscreenKeyboard
 Imports System
 Imports System.Drawing
 Imports System.ComponentModel
@@ -9,10 +8,7 @@ Imports System.Data.OleDb
 Imports System.Math
 Imports System.Drawing.Drawing2D
 Imports Microsoft.VisualBasic
-Imports Microsoft.VisualBasic.Compatibility
 Imports System.Data.Common
-Imports TischplanClasses
-Imports CommonClasses
 Imports System.Text.Encoding
 
 Partial Public Class frmTischplan

@@ -1,6 +1,5 @@
 Imports System.Drawing.Drawing2D
 Imports System.Data.SqlClient
-Imports LorreTec.clsTransTischplan
 Imports System.Security.Cryptography
 
 

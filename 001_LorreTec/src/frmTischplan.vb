@@ -22,7 +22,6 @@ Partial Public Class frmTischplan
     ''' position or size.
     ''' </summary>
     Private Const SWP_SHOWWINDOW As Int32 = &H40
-    Private Const SWP_HIDEWINDOW As Int32 = &H80
     ''' <summary>
     ''' With SWP_NOMOVE the x and y arguments are ignored, and with SWP_NOSIZE cx and cy are
     ''' ignored, so zeros may be passed for them.
