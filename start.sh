@@ -3,7 +3,8 @@
 # in the caller's folder or $KASSE_WORKDIR (in Xvfb when no display is set) and stops the servers after.
 source "$(dirname "$0")/tools/setup.sh" || exit 1
 "$ROOT/tools/servers.sh" start || exit 1
-trap '"$ROOT/tools/servers.sh" stop' EXIT
+[ -z "$DISPLAY" ] && start_x
+trap '"$ROOT/tools/servers.sh" stop; [ -n "$XVFB_PID" ] && kill $XVFB_PID' EXIT
 prog=$(readlink -f "$ROOT/$1"); shift
 cd "${KASSE_WORKDIR:-$CALLER_PWD}"
-if [ -n "$DISPLAY" ]; then mono "$prog" "$@"; else xvfb-run -a mono "$prog" "$@"; fi
+mono "$prog" "$@"

@@ -18,6 +18,7 @@ public class InventurTests
     static readonly BlockingCollection<string> Scans = new BlockingCollection<string>();
     static readonly BlockingCollection<Action> Ui = new BlockingCollection<Action>();
     static Exception failure;
+    static readonly System.Collections.Generic.List<Form> Dialogs = new System.Collections.Generic.List<Form>();
 
     // The scanner stand-in reads its barcodes from standard input.
     class ScanInput : TextReader
@@ -53,6 +54,9 @@ public class InventurTests
             var m = new Master();
             m.Shown += delegate { Try(() => script(m)); m.Close(); };
             Application.Run(m);
+            // Closed dialogs are disposed here, not left to finalizers at the end of the run.
+            foreach (Form f in Dialogs) f.Dispose();
+            Dialogs.Clear();
             done.Set();
         });
         Assert.True(done.Wait(60000), "the program hangs");
@@ -73,6 +77,7 @@ public class InventurTests
             T f = Application.OpenForms.OfType<T>().LastOrDefault(x => x.Visible && (which == null || which(x)));
             if (f == null) return;
             timer.Dispose();
+            Dialogs.Add(f);
             Try(() => act(f));
             if (!f.IsDisposed && f.Visible) f.Close();
         };
