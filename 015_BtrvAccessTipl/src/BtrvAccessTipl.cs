@@ -368,19 +368,21 @@ namespace BtrvAccessTipl
         /// Ermittelt Tischplandaten, Labels und Bitmaps pro Raum
         /// </summary>
         /// <param name="Raumnummer">Nummer des Raums</param>
-        public void GetTiplanData(int Raumnummer)
+        public DataTable[] GetTiplanData(int Raumnummer)
         {
             try
             {
                 DataTable dtTipl    = this.GetTischplanDaten(Raumnummer);
                 DataTable dtTilabel = this.GetTischplanLabel(Raumnummer);
                 DataTable dtTibitmap = this.GetTischplanBitmap(Raumnummer);
+                return new DataTable[] { dtTipl, dtTilabel, dtTibitmap };
             }
             catch (BtLib.Exception ex)
             {
                 string sError = ex.Message;
                 Int32 iError = ex.BtrieveStatus;
             }
+            return null;
         }
 
 		/// <summary>
