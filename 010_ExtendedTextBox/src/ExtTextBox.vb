@@ -87,6 +87,7 @@ Public Property OnFocusSelText As Boolean
         [Decimal]
         AlphaNumeric
         No_Validation
+        Numeric10Space1
     End Enum
 
     <Description("Selection of Choosing Input Possibilities")> _
@@ -267,6 +268,15 @@ Public Property DecimalKommaDigits As Integer
 
             Case enmInputType.No_Validation
                 Return True
+
+            Case enmInputType.Numeric10Space1
+                ' Digits 0 to 9 and one separator: the till's quantity entry ("0,000"), which is read
+                ' with Decimal.Parse.
+                If (keyC >= "0"c And keyC <= "9"c) Or (keyC = tmpChar And Split(Text, tmpChar).Length <= 1) Then
+                    Return True
+                Else
+                    Return False
+                End If
 
         End Select
 

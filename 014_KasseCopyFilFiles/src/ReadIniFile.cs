@@ -37,8 +37,14 @@ namespace KasseCopyFilFiles {
             try {
                 if (Process.GetProcessesByName(Process.GetCurrentProcess().ProcessName).Length > 1)
                     return true;
-                else
-                    return false;
+                // Mono lists the other copies under its runtime's name, with the program among
+                // their modules.
+                Process me = Process.GetCurrentProcess();
+                foreach (Process p in Process.GetProcessesByName(Path.GetFileNameWithoutExtension(me.MainModule.FileName)))
+                    foreach (ProcessModule m in p.Modules)
+                        if (p.Id != me.Id && m.ModuleName == me.MainModule.ModuleName)
+                            return true;
+                return false;
             }
             catch (Exception e)	{
                 return false;

@@ -1220,6 +1220,10 @@ namespace KasseCopyFilFiles
 
             try
             {
+                // A drive setting that names a folder (a mount point, as on Linux) is ready when the
+                // folder is there.
+                if (System.IO.Directory.Exists(drivetomap))
+                    return true;
                 System.IO.DriveInfo[] drives = System.IO.DriveInfo.GetDrives();
 
                 foreach (System.IO.DriveInfo drive in drives)

@@ -193,8 +193,8 @@ namespace WeldeRix
         {
             int i = 0;
 
-            if (ds.Tables.Contains("ALKF"))
-                ds.Tables.Remove("ALKF");
+            if (ds.Tables.Contains(aktsparte))
+                ds.Tables.Remove(aktsparte);
 
             // Cleared first so the file reflects the panel as it is now, not appended to the old
             // rows.
@@ -207,7 +207,7 @@ namespace WeldeRix
                     DataRow row = dt.NewRow();
                     // index records the button's position in the panel's control order.
                     row["index"] = i;
-                    row["sparte"] = "ALKF";
+                    row["sparte"] = aktsparte;
                     row["locX"] = c.Location.X;
                     row["locY"] = c.Location.Y;
                     row["height"] = c.Height;
