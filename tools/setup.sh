@@ -4,13 +4,15 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp"
+PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
   SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
   $SUDO apt-get update -q >/dev/null && DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y -q $missing >/dev/null || { echo "could not install:$missing"; exit 1; }
 fi
+# The German UTF-8 locale that the runs use (Mono's console and GTK read it from the C library).
+locale -a 2>/dev/null | grep -qi '^de_DE.utf8$' || { SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo; $SUDO localedef -i de_DE -f UTF-8 de_DE.UTF-8; }
 if [ -z "$KASSE_NOBUILD" ]; then
   dotnet build "$ROOT/Kasse.slnx" -nologo -v q -clp:ErrorsOnly || { echo "build failed"; exit 1; }
 fi
