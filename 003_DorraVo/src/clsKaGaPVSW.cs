@@ -731,7 +731,7 @@ namespace DorraVo
                 sbKontakt.Append(r[17].ToString() + sep);
                 sbKontakt.Append(r[18].ToString() + sep);
                 sbKontakt.Append(r[19].ToString() + sep);
-                sbKontakt.Append(string.Format("{0:D10}", long.Parse(r[22].ToString())) + sep);
+                sbKontakt.Append(string.Format("{0:D8}", long.Parse(r[22].ToString())) + sep);
                 sbKontakt.Append(r[20].ToString() + sep);
                 sbKontakt.Append(string.Format("{0:D16}", long.Parse(r[21].ToString())) + sep);
 

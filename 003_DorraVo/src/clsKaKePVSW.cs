@@ -661,10 +661,10 @@ namespace DorraVo
                     (m_kakesql)["kesqlzinr"] = kezinr;
                     (m_kakesql)["kesqlarnr"] = kearnr;
                     (m_kakesql)["kesqlmwebene"] = kemwebene;
-                    // {0:F} writes two decimals in the current culture, and the comma is swapped
-                    // for a dot. For example, 12.5 on a comma culture becomes "12,50" and is
-                    // stored as "12.50".
-                    string tempMenge = string.Format("{0:F}", kemenge).Replace(',', '.');
+                    // {0:F3} and {0:F} write three and two decimals in the current culture, and the
+                    // comma is swapped for a dot. For example, 12.5 on a comma culture becomes
+                    // "12,50" and is stored as "12.50".
+                    string tempMenge = string.Format("{0:F3}", kemenge).Replace(',', '.');
                     (m_kakesql)["kesqlmenge"] = tempMenge;
                     string tempUmsatz = string.Format("{0:F}", keumsatz).Replace(',', '.');
                     (m_kakesql)["kesqlumsatz"] = tempUmsatz;
@@ -791,7 +791,7 @@ namespace DorraVo
                     _errorCode = m_kakesql.Read(BtLib.Operation.GetEqual);
                     if (_errorCode > 0)
                         return;
-                    string tempMenge = string.Format("{0:F}", kemenge).Replace(',', '.');
+                    string tempMenge = string.Format("{0:F3}", kemenge).Replace(',', '.');
                     (m_kakesql)["kesqlmenge"] = tempMenge;
 
                     string tempUmsatz = string.Format("{0:F}", keumsatz).Replace(',', '.');
@@ -859,7 +859,7 @@ namespace DorraVo
                 PsqlCommand cmd = new PsqlCommand();
                 // The rows go into dtKake for paging. GetNext and GetPrev then walk this cached
                 // table and do not query again.
-                string order = " ORDER BY ketisqlke, ketisqltinr";
+                string order = " ORDER BY kesqldat, kesqlbetrieb, kesqlkurz, kesqllvart, kesqlzinr, kesqlarnr, kesqlmwebene";
                 string cmdtxt = "SELECT * FROM kakesql" + _wherebedingung + order;
                 SetCommandParametersBedinung(cmd);
                 cmd.CommandText = cmdtxt;

@@ -728,6 +728,11 @@ namespace DorraVo
             return _errorCode;
         }
 
+        public string ExecuteSqlKe(System.Data.SqlClient.SqlConnection con, int operand, int key, string daten, string bedingung)
+        {
+            throw new NotSupportedException();
+        }
+
         public string GetSqlStatus()
         {
             return _errorStatusMeldung;

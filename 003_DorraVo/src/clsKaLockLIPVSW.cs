@@ -451,7 +451,7 @@ namespace DorraVo
                 //wir arbeiten mit Btrieve und Sql
                 if (_isBtrieve)
                 {
-                    m_kalocksql.Index = "PK_locksqlnr";
+                    m_kalocksql.Index = "PK_locksqlkey";
                     m_kalocksql.IndexNumber = 0;
                     m_kalocksql["locksqlkey"] = lockkey;
                     _errorCode = m_kalocksql.Read(Operation.Equal);

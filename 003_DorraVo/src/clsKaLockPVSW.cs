@@ -408,7 +408,7 @@ namespace DorraVo
             {
                 if (_isBtrieve)
                 {
-                    m_kalocksql.Index = "PK_locksqlnr";
+                    m_kalocksql.Index = "PK_locksqlkey";
                     m_kalocksql.IndexNumber = 0;
 
                     ((Hashtable)m_kalocksql)["locksqlkey"] = lockkey;

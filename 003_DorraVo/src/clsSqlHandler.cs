@@ -43,6 +43,15 @@ namespace DorraVo
 
         PsqlConnection _pCon;
         PsqlConnection _pConLi;
+        SqlConnection _con;
+
+        clsKaKe _kake = null;
+        clsKaKePVSW _kakePVSW = null;
+        clsKaGaPVSW _kaga = null;
+        clsKaLockPVSW _kalock = null;
+        clsKaKeTiPVSW _kaketi = null;
+        clsKaLiPVSW _kali = null;
+        clsKaLockLIPVSW _kalockLi = null;
 
         string _errorMessage = string.Empty;
         bool   _showError    = false;
@@ -170,6 +179,87 @@ namespace DorraVo
                 _errorNumber = -1;
             }
         }
+        /// <summary>
+        /// Konstructor for the till's front (InterfaceIfSqlImplementation.OpenDatabase): the
+        /// Pervasive databases of PARAM.INI as above with their table handlers, and the SQL Server
+        /// database named by the till for the KE bookings. ErrorNumber is 1 after a SqlException
+        /// and 2 after any other error of SQL Server.
+        /// </summary>
+        public clsSqlHandler(string database, string server, string user, string pw) : this()
+        {
+            sUser = user;
+            sPwd = pw;
+            _kakePVSW = new clsKaKePVSW(sDataPath);
+            _kaga = new clsKaGaPVSW(sDataPath);
+            _kalock = new clsKaLockPVSW(sDataPath);
+            _kaketi = new clsKaKeTiPVSW(sDataPath);
+            _kali = new clsKaLiPVSW(sDataPathLi);
+            _kalockLi = new clsKaLockLIPVSW(sDataPathLi);
+            try
+            {
+                _con = new SqlConnection(setConnectionString(database, server));
+                if (_con.State == ConnectionState.Closed) _con.Open();
+                _kake = new clsKaKe();
+            }
+            catch (SqlException)
+            {
+                _errorNumber = 1;
+            }
+            catch (Exception)
+            {
+                _errorNumber = 2;
+            }
+        }
+
+        /// <summary>
+        /// The SQL Server connection; with Integrated Security=SSPI the Windows login signs on and
+        /// user id and password are not used.
+        /// </summary>
+        private string setConnectionString(string database, string server)
+        {
+            return "Connect Timeout=600;Integrated Security=SSPI;Persist Security Info=False;"
+                + "Initial Catalog=" + database
+                + ";Packet Size=4096;Data Source=" + server
+                + "; user id=" + sUser
+                + "; password=" + sPwd;
+        }
+
+        /// <summary>
+        /// Runs one operation of the till on the table of the record type (art): KE the KE bookings
+        /// on SQL Server, KEPVSW the KE bookings, GA the guests, LOCK the locks and KETI the
+        /// chain-till tables on Pervasive, LI the suppliers and LOCKLI the locks in the supplier
+        /// database. Any other art keeps the handler of the previous call. Afterwards ErrorNumber
+        /// (GetErrorCode) holds the handler's error code.
+        /// </summary>
+        public string ExecuteSqlCommand(int operand, int key, string art, string daten, string bedingung)
+        {
+            string ret_val = string.Empty;
+            try
+            {
+                switch (art)
+                {
+                    case "KE": _handler = _kake; break;
+                    case "KEPVSW": _handler = _kakePVSW; break;
+                    case "GA": _handler = _kaga; break;
+                    case "LOCK": _handler = _kalock; break;
+                    case "KETI": _handler = _kaketi; break;
+                    case "LI": _handler = _kali; break;
+                    case "LOCKLI": _handler = _kalockLi; break;
+                }
+                if (_handler == _kake)
+                    ret_val = _handler.ExecuteSqlKe(_con, operand, key, daten, bedingung);
+                else
+                    ret_val = _handler.ExecuteSqlKe(_handler == _kali || _handler == _kalockLi ? _pConLi : _pCon, operand, key, daten, bedingung);
+                _errorNumber = _handler.GetErrorCode();
+            }
+            catch (Exception ex)
+            {
+                _errorNumber = -1;
+                WriteLogFilePsql("ExecuteSqlCommand " + art + ": " + ex.Message);
+            }
+            return ret_val;
+        }
+
         /// <summary>
         /// Setting of the ConnectionString
         /// </summary>
@@ -898,6 +988,7 @@ namespace DorraVo
             // Closes only connections that are open. When the supplier connection is the same
             // object as the main one, the second check sees it already closed. The hmode argument
             // is not used, and the method always returns 0.
+            if (_con != null) _con.Close();
             if (_pCon.State == ConnectionState.Open)
             {
                 _pCon.Close();   

@@ -143,7 +143,8 @@ namespace BtLib
         string Param(string column, int i) { return "CAST($" + (i + 1) + " AS " + types[column] + ")"; }
 
         /// <summary>The first row of the query (ctid, then the table's columns), or null. Each value is
-        /// given in the .NET type of its column (null: the ctid), converted as the culture writes it.</summary>
+        /// given in the .NET type of its column (null: the ctid), converted from text as Btrieve
+        /// reads a field's text: numbers with a decimal point, dates in ISO form.</summary>
         object[] Fetch(string sql, IEnumerable<string> valueColumns, List<object> values)
         {
             return ddf.Run(con =>
@@ -153,7 +154,7 @@ namespace BtLib
                     cmd.Parameters.Add(new NpgsqlParameter
                     {
                         Value = cv.v == null || cv.v is System.DBNull ? System.DBNull.Value
-                            : cv.c == null ? cv.v : System.Convert.ChangeType(cv.v, columns.Columns[cv.c].DataType, CultureInfo.CurrentCulture)
+                            : cv.c == null ? cv.v : System.Convert.ChangeType(cv.v, columns.Columns[cv.c].DataType, CultureInfo.InvariantCulture)
                     });
                 try
                 {

@@ -1,6 +1,7 @@
 // Stands in for Microsoft SQL Server's statement execution: takes the T-SQL of SQL batches and of
 // sp_executesql calls, writes the few T-SQL forms that the project's statements use in PostgreSQL's
-// words, runs them on PostgreSQL and answers with TDS result sets, row counts and errors.
+// words, runs them on PostgreSQL and answers with TDS result sets, row counts and errors; a stored
+// procedure call runs the PostgreSQL function of that name.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -11,17 +12,12 @@ using NpgsqlTypes;
 
 namespace SqlServer {
     partial class Session {
-        /// <summary>RPC: sp_executesql (ProcID 10) as SqlCommand sends a command with parameters.</summary>
+        /// <summary>RPC: sp_executesql (ProcID 10) as SqlCommand sends a command with parameters, or a stored procedure.</summary>
         void Rpc(byte[] msg) {
             int p = AllHeaders(msg);
             int nameLength = BitConverter.ToUInt16(msg, p);
             string proc = nameLength == 0xFFFF ? "#" + BitConverter.ToUInt16(msg, p + 2) : Encoding.Unicode.GetString(msg, p + 2, nameLength * 2);
             p += nameLength == 0xFFFF ? 6 : 4 + nameLength * 2;
-            if (proc != "#10" && !proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase)) {
-                Error(2812, 16, "Could not find stored procedure '" + proc + "'.");
-                Done(0x02, 0, 0);
-                return;
-            }
             var values = new List<KeyValuePair<string, object>>();
             while (p < msg.Length) {
                 int length = msg[p];
@@ -29,10 +25,39 @@ namespace SqlServer {
                 p += 1 + length * 2 + 1;   // name, status flags
                 values.Add(new KeyValuePair<string, object>(name.TrimStart('@'), ReadValue(msg, ref p)));
             }
+            if (proc != "#10" && !proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase)) {
+                Procedure(proc.ToLowerInvariant(), values);
+                return;
+            }
             var parameters = new List<NpgsqlParameter>();
             for (int i = 2; i < values.Count; i++)    // 0: the statement, 1: the parameter declarations
                 parameters.Add(new NpgsqlParameter(values[i].Key, NpgsqlDbType.Unknown) { Value = AsText(values[i].Value) });
             Execute((string)values[0].Value, parameters);
+        }
+
+        /// <summary>
+        /// A stored procedure is the PostgreSQL function of its name (lowercased), called with the parameters by
+        /// name. One that returns a set answers with its rows; another one's value is the count of the rows it
+        /// changed, which SqlCommand.ExecuteNonQuery returns as for a procedure's INSERT or UPDATE.
+        /// </summary>
+        void Procedure(string name, List<KeyValuePair<string, object>> values) {
+            object set;
+            using (var cmd = new NpgsqlCommand("SELECT bool_or(proretset) FROM pg_proc WHERE proname = $1", pg, tx)) {
+                cmd.Parameters.Add(new NpgsqlParameter { Value = name });
+                set = cmd.ExecuteScalar();
+            }
+            if (!(set is bool)) {
+                Error(2812, 16, "Could not find stored procedure '" + name + "'.");
+                Done(0x02, 0, 0);
+                return;
+            }
+            var parameters = new List<NpgsqlParameter>();
+            var arguments = new List<string>();
+            foreach (var v in values) {
+                parameters.Add(new NpgsqlParameter(v.Key, NpgsqlDbType.Unknown) { Value = AsText(v.Value) });
+                arguments.Add("\"" + v.Key.ToLowerInvariant() + "\" => @" + v.Key);
+            }
+            Execute("SELECT * FROM \"" + name + "\"(" + string.Join(", ", arguments) + ")", parameters, !(bool)set);
         }
 
         /// <summary>Reads one parameter's TYPE_INFO and value, for the types SqlClient sends for the project's SqlDbTypes.</summary>
@@ -116,13 +141,15 @@ namespace SqlServer {
             return sql;
         }
 
-        /// <summary>Runs a statement and answers with its result sets (COLMETADATA, ROWs) and DONE tokens.</summary>
-        void Execute(string sql, List<NpgsqlParameter> parameters) {
+        /// <summary>Runs a statement and answers with its result sets (COLMETADATA, ROWs) and DONE tokens; with
+        /// count, the statement's one value is the count of rows changed.</summary>
+        void Execute(string sql, List<NpgsqlParameter> parameters, bool count = false) {
             try {
                 using (var cmd = new NpgsqlCommand(Translate(sql), pg, tx)) {
                     if (parameters != null) cmd.Parameters.AddRange(parameters.ToArray());
                     using (NpgsqlDataReader r = cmd.ExecuteReader()) {
-                        do {
+                        if (count && r.Read()) Done(0x11, 0xE0, Convert.ToInt64(r.GetValue(0)));   // EXECUTE
+                        else do {
                             if (r.FieldCount == 0) continue;
                             WriteColumns(r);
                             long rows = 0;

@@ -2,7 +2,7 @@
 // System.Data.SqlClient (Mono's) talks to as to SQL Server. Each statement goes on to the PostgreSQL server
 // named by PGHOST/PGPORT/PGUSER; SQL Server database "X" is PostgreSQL database lower("X").
 // Only what the project's SqlClient code uses: pre-login (no TLS), SQL and integrated (SSPI) logins,
-// SQL batches, sp_executesql with parameters, transactions, result sets, row counts and errors.
+// SQL batches, sp_executesql with parameters, stored procedures, transactions, result sets, row counts and errors.
 using System;
 using System.IO;
 using System.Net;

@@ -1,0 +1,142 @@
+using System;
+using System.IO;
+using DorraVo;
+using Xunit;
+
+// Runs in the output folder, which holds the example's PARAM.INI and Btrieve data paths (the Pervasive
+// databases kassepvsw and kassepvswli), against the servers that test.sh starts (SQL Server database "kasse").
+public class DorraVoTests
+{
+    static readonly Random random = new Random();
+    static readonly string server = "127.0.0.1" + (string.IsNullOrEmpty(Environment.GetEnvironmentVariable("TDSPORT")) ? "" : "," + Environment.GetEnvironmentVariable("TDSPORT"));
+    readonly IManagedIFSqlInterface ifsql = new InterfaceIfSqlImplementation();
+
+    string Call(int operation, string type, string record, string condition, int errorCode = 0)
+    {
+        string answer = ifsql.SqlHandler(operation, 0, type, record, condition);
+        Assert.Equal(errorCode, ifsql.GetErrorCode());
+        return answer;
+    }
+
+    /// <summary>Inserts a and b (b after a in key order), reads a by its key, updates it to a2 and reads that,
+    /// reads the range a..b and walks it forward and back, deletes a and reads it: not found.</summary>
+    void Jobs(string type, string a, string b, string a2, Func<string, string> key, string range, string delete)
+    {
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, type, a, "");
+        Call(2, type, b, "");
+        Assert.Equal(a, Call(5, type, key(a), ""));
+        Call(3, type, a2, "");
+        Assert.Equal(a2, Call(5, type, key(a), ""));
+        Assert.Equal(a2, Call(9, type, "", range));
+        Assert.Equal(b, Call(6, type, "", ""));
+        Assert.Equal(a2, Call(7, type, "", ""));
+        Assert.Equal("", Call(7, type, "", "", 4));
+        Call(4, type, "", delete);
+        Assert.Equal("", Call(5, type, key(a), "", 4));
+        ifsql.CloseDatabase(0);
+    }
+
+    // yyMMdd|betrieb|kurz|lvart|zinr|arnr|mwebene|sign|quantity in thousandths|sign|amount in hundredths|bukz|
+    static string Ke(int arnr, string menge, string bukz)
+    {
+        return "240105|01|AB|LV|00012|" + arnr.ToString("D5") + "|1|+|" + menge + "|-|000001234|" + bukz + "|";
+    }
+
+    [Theory]
+    [InlineData("KE")]      // SQL Server
+    [InlineData("KEPVSW")]  // Pervasive and Btrieve
+    public void KE_bookings(string type)
+    {
+        int a = random.Next(10000, 99990);
+        Jobs(type, Ke(a, "000002505", "X"), Ke(a + 1, "000000001", "X"), Ke(a, "000003125", "Y"), r => r,
+            "kesqlarnr=" + a + "-" + (a + 1), "kesqldat=240105|kesqlarnr=" + a);
+    }
+
+    static string Ga(string kurz, string motiv)
+    {
+        return kurz + "|Herr|Dr.|Huber|Hans|||Hauptstr. 1|||A|1010|Wien|0123||hans@x.at|K1||bem||00001234|01|0000000000001205|"
+            + "+|000001250|4711|+|000005000|-|000000100|01|1|0000250|00010|1|0|001000|050000|1|M1|" + motiv + "||||||||M10|"
+            + "01|00005|02|00010|00|00000|00|00000|00|00000|";
+    }
+
+    [Fact]
+    public void Guests()
+    {
+        int n = random.Next(1000000, 9999998);
+        string a = "G" + n, b = "G" + (n + 1);
+        Jobs("GA", Ga(a, "M2"), Ga(b, "M2"), Ga(a, "NEU"), r => r.Substring(0, 9),
+            "gasqlkurz >= '" + a + "'|gasqlkurz <= '" + b + "'", "gasqlkurz = '" + a + "'");
+    }
+
+    static string Lock(string key, int wsnr, string host)
+    {
+        return key.PadRight(32) + "|" + wsnr + "|" + ("WS" + wsnr).PadRight(20) + "|" + host.PadRight(128) + "|";
+    }
+
+    [Theory]
+    [InlineData("LOCK")]    // main database
+    [InlineData("LOCKLI")]  // supplier database
+    public void Locks(string type)
+    {
+        string a = "L" + random.Next(1000000, 9999999), b = a + "B";
+        Jobs(type, Lock(a, 12, "kasse1"), Lock(b, 13, "kasse2"), Lock(a, 14, "kasse9"), r => r,
+            "locksqlkey >= '" + a + "'|locksqlkey <= '" + b + "'", "locksqlkey = '" + a + "'");
+    }
+
+    static string Li(int nr, string name, string minbest)
+    {
+        return nr.ToString("D3") + "|" + name.PadRight(25) + "|" + "Zweig".PadRight(25) + "|" + "Gasse 2".PadRight(25) + "|"
+            + "Graz".PadRight(25) + "|" + "0316".PadRight(25) + "|" + "liefert montags".PadRight(240) + "|030|" + "K77".PadRight(15)
+            + "|" + "0317".PadRight(25) + "|" + "a@b.at".PadRight(30) + "|" + minbest + "|1|0|";
+    }
+
+    [Fact]
+    public void Suppliers()
+    {
+        int n = random.Next(100, 998);
+        Jobs("LI", Li(n, "Obsthof", "000001250"), Li(n + 1, "Bauer", "000000000"), Li(n, "Obsthof Neu", "000009999"), r => r,
+            "lisqlnr >= " + n + "|lisqlnr <= " + (n + 1), "lisqlnr = " + n);
+    }
+
+    // ke|table|sign|subtotal in hundredths|zei|name|wsnr|yyMMdd|hhmm|sperrereko|opened by|reart|dboxretr|
+    static string Keti(long tinr, string sutisch, string name)
+    {
+        return "01|" + tinr.ToString("D16") + "|+|" + sutisch + "|1|" + name + "|012|240105|1230|0|01|BAR   |0|";
+    }
+
+    [Fact]
+    public void Chain_till_tables()
+    {
+        long t = random.Next(100000, 999998);
+        Jobs("KETI", Keti(t, "000002550", "KELLNER1"), Keti(t + 1, "000000100", "KELLNER2"), Keti(t, "000009999", "KELLNER9"),
+            r => r.Substring(0, 20), "ketisqlke = '01'|ketisqltinr >= " + t + "|ketisqltinr <= " + (t + 1), "ketisqltinr = " + t);
+    }
+
+    [Fact]
+    public void Opening_a_missing_SQL_Server_database_gives_error_1()
+    {
+        Assert.Equal(1, ifsql.OpenDatabase(1, "nosuchdatabase", server, "", ""));
+    }
+
+    [Fact]
+    public void The_printer_file_is_the_first_or_last_PA_file_of_the_workstation_folder()
+    {
+        string ws = random.Next(100, 999).ToString();
+        Directory.CreateDirectory("ws" + ws);
+        foreach (string name in new[] { "PA002.bew", "PA001.bew", "XX000.bew" })
+            File.WriteAllText(Path.Combine("ws" + ws, name), "");
+        try
+        {
+            Assert.Equal("PA001.bew", ifsql.GetPrinterFileName(0, ws));
+            Assert.Equal("PA002.bew", ifsql.GetPrinterFileName(2, ws));
+            File.Delete(Path.Combine("ws" + ws, "PA001.bew"));
+            File.Delete(Path.Combine("ws" + ws, "PA002.bew"));
+            Assert.Equal("END", ifsql.GetPrinterFileName(0, ws));
+        }
+        finally
+        {
+            Directory.Delete("ws" + ws, true);
+        }
+    }
+}
