@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp"
+PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp socat"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then

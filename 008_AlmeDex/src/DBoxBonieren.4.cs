@@ -2,11 +2,8 @@ using System;
 using System.Windows.Forms;
 using System.Data;
 using System.Drawing;
-using AlmeDex.MaskeEncDec;
-using AlmeDex.SQL;
 
 using MouseKeyboardLibrary;
-using MaskeTi;
 using System.Management;                      
 
 

@@ -8,7 +8,6 @@ namespace AlmeDex
     using System.IO.Ports;
     using System.Windows.Forms;
     using ExtendedTextBox;
-    using AlmeDex.Interfaces;
     using MouseKeyboardLibrary;
     using System.Collections.Generic;
     using System.Data;

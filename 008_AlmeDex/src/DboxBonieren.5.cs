@@ -17,7 +17,6 @@ using System.Management;
 namespace AlmeDex
 {
     using MProtocol;
-    using Sysbytes.Controls.Forms;
     
     public partial class DboxBonieren : Form
     {

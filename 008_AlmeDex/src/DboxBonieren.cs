@@ -5,18 +5,11 @@ using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 
-using KassePelrivexOledb;
-using KassePelrivexGetSharedValues;
-using KassePelrivexDeviceClasses;
 using AlmeDex;
-using KassePelrivexLogging;
-using KassePelrivexLogging.LogObjects;
-using IceTools;
 using System.Threading;
 using Microsoft.VisualBasic;
 using ExtendedTextBox;
 using System.Collections;
-using KassePelrivexSharedMethods;
 using MouseKeyboardLibrary;
 using Sysbytes.ControlLibrary;
 

@@ -82,7 +82,7 @@ namespace AlmeDex
                 // Applied because StartPosition is Manual. When maximised, the window state
                 // decides the placement.
                 this.Location = new Point(_MKD.KasseDaten.Xpos, _MKD.KasseDaten.Ypos);
-                this.BackColor = VbMasterDesigner.clsVariablen.FormBackColor;
+                this.BackColor = clsVariablen.FormBackColor;
 
                 // Settings load after the window setup, so a parse failure still leaves a
                 // positioned dialog.
@@ -102,7 +102,7 @@ namespace AlmeDex
         {
             if (e.KeyCode == Keys.Escape)
             {
-                KassePelrivexFilePCOM.WriteKasseFile("C", VbMasterDesigner.clsVariablen.Workstation);
+                KassePelrivexFilePCOM.WriteKasseFile("C", clsVariablen.Workstation);
                 this.Close();
             }
             if (e.KeyCode == Keys.Return)
@@ -294,7 +294,7 @@ namespace AlmeDex
         /// </summary>
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("C", VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("C", clsVariablen.Workstation);
             this.Close();
         }
 
@@ -303,31 +303,31 @@ namespace AlmeDex
         /// </summary>
         private void btnZ1_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZM1", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZM1", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnZ2_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZM2", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZM2", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnZ3_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZM3", this.GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZM3", this.GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnZ4_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZM4", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZM4", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
         
         private void btnAlleReBar_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("BAR", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("BAR", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
@@ -345,37 +345,37 @@ namespace AlmeDex
         /// </summary>
         private void btnAdresse_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ADRESSE", VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ADRESSE", clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnSammelre_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("SAMMEL", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("SAMMEL", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }        
 
         private void btnZimmer_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZIMMER", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZIMMER", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnIntern_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("KI", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("KI", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnRabatt_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("RABATT", VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("RABATT", clsVariablen.Workstation);
             this.Close();
         }
 
         private void btnAndereZa_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("ZLG", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+            KassePelrivexFilePCOM.WriteKasseFile("ZLG", GetUebergabeString(), clsVariablen.Workstation);
             this.Close();
         }
 
@@ -419,7 +419,7 @@ namespace AlmeDex
             try
             {
                 this.btnChip.Enabled = false;
-                KassePelrivexFilePCOM.WriteKasseFile("CHIP", GetUebergabeString(), VbMasterDesigner.clsVariablen.Workstation);
+                KassePelrivexFilePCOM.WriteKasseFile("CHIP", GetUebergabeString(), clsVariablen.Workstation);
                 this.Close();
             }
             catch (Exception ex)

@@ -5,7 +5,6 @@ using System.IO;
 using System.Threading;
 using System.Collections;
 
-using NorneraKlass;
 
 namespace AlmeDex
 {

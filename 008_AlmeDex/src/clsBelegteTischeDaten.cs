@@ -7,7 +7,6 @@ using AlmeDex;
 using System.Drawing;
 using System.Net.Sockets;
 using System.Net.NetworkInformation;
-using MprotocolTI;
 using System.Security.Cryptography;
 using System.Management;
 

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 
 using AlmeDex.Forms;
-using AlmeDex.Forms.Bonieren;
 
 
 namespace AlmeDex

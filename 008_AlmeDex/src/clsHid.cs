@@ -5,7 +5,6 @@ using System.Security.Permissions;
 
 
 using AlmeDex;
-using MprotocolTI;
 using System.Threading;
 using System.Windows.Forms;
 

@@ -31,9 +31,6 @@ namespace AlmeDex
         public clsSchlossAddimatAssi(SerialPort port)
         {
             AddimatPort = port;
-            // A threshold of 1 fires on every byte, so HandleIncomingData must return "KE0" until
-            // 9 bytes are buffered.
-            AddimatPort.ReceivedBytesThreshold = 1;
             AddimatPort.RtsEnable = true;
             AddimatPort.DtrEnable = true;
         }

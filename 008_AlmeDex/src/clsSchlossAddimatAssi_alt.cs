@@ -25,8 +25,6 @@ namespace AlmeDex
         public clsSchlossAddimatAssi_alt(SerialPort port)
         {
             AddimatPort = port;
-            // The threshold of 9 matches the frame length, so shorter reads usually mean noise.
-            AddimatPort.ReceivedBytesThreshold = 9;
         }
         public string HandleIncomingData()
         {

@@ -3,8 +3,7 @@ using System;
 namespace AlmeDex
 {
 	/// <summary>
-	/// The frame is "W" followed by three digits. The threshold of 4 raises DataReceived once a
-	/// full frame can be buffered.
+	/// The frame is "W" followed by three digits.
 	/// </summary>
 	internal class clsSchlossAustromat : InterfaceSchloss
 	{	
@@ -13,7 +12,6 @@ namespace AlmeDex
 		public clsSchlossAustromat(System.IO.Ports.SerialPort port)
 		{
 			serialPort = port;
-			serialPort.ReceivedBytesThreshold = 4;
 		}
 
 		#region "Implementation Interface InterfaceSchloss"

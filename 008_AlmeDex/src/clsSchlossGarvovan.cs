@@ -5,8 +5,7 @@ using System.Windows.Forms;
 namespace AlmeDex
 {
 	/// <summary>
-	/// Reader with a fixed 15-character frame. The threshold of 15 raises DataReceived only once a
-	/// whole frame can be in the input buffer.
+	/// Reader with a fixed 15-character frame.
 	/// </summary>
 	internal class clsSchlossGarvovan : InterfaceSchloss
 	{
@@ -15,7 +14,6 @@ namespace AlmeDex
 		public clsSchlossGarvovan(System.IO.Ports.SerialPort adsport)
 		{
 			serialPort = adsport;
-			serialPort.ReceivedBytesThreshold = 15;
 		}
 				
 		#region "Implementation Interface InterfaceSchloss"

@@ -15,7 +15,6 @@ namespace AlmeDex
 			serialPort = port;
 			serialPort.DtrEnable = true;
 			serialPort.RtsEnable = true;
-			serialPort.ReceivedBytesThreshold = 5;
 		}
 
 		#region "Implementation Interface InterfaceSchloss"

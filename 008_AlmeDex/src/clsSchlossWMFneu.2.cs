@@ -16,7 +16,6 @@ namespace AlmeDex
 		public clsSchlossWMFneu(System.IO.Ports.SerialPort port)
 		{
 			serialPort = port;
-            serialPort.ReceivedBytesThreshold = 5;
 		}
 
 		#region "Implementation Interface InterfaceSchloss"

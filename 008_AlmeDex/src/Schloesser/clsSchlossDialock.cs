@@ -14,9 +14,6 @@ namespace AlmeDex.Schloesser
 		public clsSchlossDialock(System.IO.Ports.SerialPort adsport)
 		{
 			serialPort = adsport;
-			// A frame is 10 bytes: eight code characters, the checksum byte at index 8 and one
-			// further byte.
-			serialPort.ReceivedBytesThreshold = 10;
 		}
 
         /// <summary>

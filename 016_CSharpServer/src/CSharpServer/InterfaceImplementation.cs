@@ -234,7 +234,7 @@ namespace CSharpServer
           }
 
           sKellnerKurz=bedkurz;
-          tisch = new frmTischplan(bd, bedkurz, bedkurz2, tiges, rages, zi, wk, tiver, Raum, stnaAnzeigen, visZi, visSTGA, visTiNa, erlRaum, pfad, iniZiWa, iniTiBel, iniSCreen, true, AutoZuordnung,text1,text2,text3,bonst,rekoRR,TiBedG2,vollbild,xpos,ypos);
+          tisch = new frmTischplan(bd, bedkurz, bedkurz2, tiges, rages, zi, wk, tiver, Raum, stnaAnzeigen, visZi, visSTGA, visTiNa, erlRaum, pfad, iniZiWa, iniTiBel, iniSCreen, true, AutoZuordnung,text1,text2,text3,bonst,rekoRR,TiBedG2,vollbild,xpos,ypos,false,false);
           tischplanGeladen=true;
           tisch.timerBelegteTische.Enabled=true;
       }
@@ -567,7 +567,7 @@ namespace CSharpServer
       ArrayList al =new ArrayList();
       foreach(string fileName in fileListe)
       {
-        string name = fileName.Substring(fileName.LastIndexOf("\\")+1); 
+        string name = Path.GetFileName(fileName); 
         al.Add(name);
       }
 
@@ -624,7 +624,7 @@ namespace CSharpServer
       ArrayList al =new ArrayList();
       foreach(string fileName in fileListe)
       {
-        string name = fileName.Substring(fileName.LastIndexOf("\\")+1); 
+        string name = Path.GetFileName(fileName); 
         al.Add(name);
       }
 
@@ -790,7 +790,7 @@ namespace CSharpServer
 
         foreach(string fileEntry in Directory.GetFiles(filePattern,dir))
         {
-           fileSW.WriteLine(fileEntry.Substring(fileEntry.LastIndexOf("\\")+1));
+           fileSW.WriteLine(Path.GetFileName(fileEntry));
          }
 
 

@@ -1,0 +1,89 @@
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace AlmeDex.Forms
+{
+    /// <summary>
+    /// Base of the number-entry dialogs (waiter code, chef code, retro number or room): a title, an
+    /// entry box with touch keypad, an info line, OK and Abbrechen. OK answers the back end "OK" with
+    /// the entry, Abbrechen (also Escape) answers "C"; both close the dialog.
+    /// </summary>
+    public class DboxEingabe : Form
+    {
+        protected readonly Label lblTitel = new Label();
+        protected readonly Label lblInfo = new Label();
+        protected readonly TextBox txtEingabe = new TextBox();
+        private readonly string ws;
+
+        public DboxEingabe(string caption, string ws)
+        {
+            this.ws = ws;
+            InitDialog(this, caption, 400, 480);
+            lblTitel.Font = TouchFont;
+            lblTitel.TextAlign = ContentAlignment.MiddleCenter;
+            lblTitel.Bounds = new Rectangle(12, 12, 376, 32);
+            txtEingabe.Name = "txtEingabe";
+            txtEingabe.Font = new Font("Microsoft Sans Serif", 20.25F, FontStyle.Bold);
+            txtEingabe.TextAlign = HorizontalAlignment.Center;
+            txtEingabe.Bounds = new Rectangle(92, 52, 216, 38);
+            lblInfo.Name = "lblInfo";
+            lblInfo.TextAlign = ContentAlignment.MiddleCenter;
+            lblInfo.Font = new Font("Microsoft Sans Serif", 12F, FontStyle.Bold);
+            lblInfo.Bounds = new Rectangle(12, 94, 376, 26);
+
+            Button btnOK = TouchButton("btnOK", "OK", new Rectangle(12, 400, 182, 66));
+            btnOK.Click += new EventHandler(btnOK_Click);
+            Button btnCancel = TouchButton("btnCancel", "Abbrechen", new Rectangle(206, 400, 182, 66));
+            btnCancel.Click += new EventHandler(btnCancel_Click);
+            AcceptButton = btnOK;
+            CancelButton = btnCancel;
+            Controls.AddRange(new Control[] { lblTitel, txtEingabe, lblInfo, new Ziffernblock(txtEingabe, 92, 130), btnOK, btnCancel });
+        }
+
+        internal static readonly Font TouchFont = new Font("Microsoft Sans Serif", 15.75F, FontStyle.Bold);
+
+        /// <summary>The common frame of the program's touch dialogs.</summary>
+        internal static void InitDialog(Form dialog, string caption, int width, int height)
+        {
+            dialog.Text = caption;
+            dialog.ClientSize = new Size(width, height);
+            dialog.FormBorderStyle = FormBorderStyle.FixedDialog;
+            dialog.StartPosition = FormStartPosition.CenterScreen;
+            dialog.ControlBox = false;
+            dialog.BackColor = clsVariablen.littleFormsColor;
+        }
+
+        internal static Button TouchButton(string name, string text, Rectangle bounds)
+        {
+            Button b = new Button();
+            b.Name = name;
+            b.Text = text;
+            b.Font = TouchFont;
+            b.BackColor = Color.LightSteelBlue;
+            b.Bounds = bounds;
+            return b;
+        }
+
+        protected override void OnVisibleChanged(EventArgs e)
+        {
+            base.OnVisibleChanged(e);
+            if (Visible)
+                txtEingabe.Focus();
+        }
+
+        private void btnOK_Click(object sender, EventArgs e)
+        {
+            KassePelrivexFilePCOM.WriteKasseFile("OK", txtEingabe.Text.Trim(), ws);
+            txtEingabe.Text = string.Empty;
+            Close();
+        }
+
+        private void btnCancel_Click(object sender, EventArgs e)
+        {
+            KassePelrivexFilePCOM.WriteKasseFile("C", ws);
+            txtEingabe.Text = string.Empty;
+            Close();
+        }
+    }
+}
