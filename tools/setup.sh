@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp socat"
+PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -13,6 +13,10 @@ if [ -n "$missing" ]; then
 fi
 # The German UTF-8 locale that the runs use (Mono's console and GTK read it from the C library).
 locale -a 2>/dev/null | grep -qi '^de_DE.utf8$' || { SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo; $SUDO localedef -i de_DE -f UTF-8 de_DE.UTF-8; }
+# CUPS with a PDF printer (cups-pdf, pages into ~/PDF) as the default printer, for the table plan's print.
+SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
+pgrep -x cupsd >/dev/null || $SUDO /usr/sbin/cupsd
+lpstat -d 2>/dev/null | grep -q ': PDF$' || { $SUDO lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd && $SUDO lpadmin -d PDF; } 2>/dev/null
 if [ -z "$KASSE_NOBUILD" ]; then
   dotnet build "$ROOT/Kasse.slnx" -nologo -v q -clp:ErrorsOnly || { echo "build failed"; exit 1; }
 fi

@@ -12,7 +12,7 @@ Public Class frmName
         txtName.Focus()
         If e.KeyboardKeyPressed = "{ENTER}" Then
             TischName = txtName.Text.Trim
-            Me.Close()
+            Me.DialogResult = DialogResult.OK
         Else
             SendKeys.Send(e.KeyboardKeyPressed)
         End If

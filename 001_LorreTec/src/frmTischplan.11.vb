@@ -309,6 +309,26 @@ Partial Public Class frmTischplan
 
     Private Sub NeueZimmerzuordnung_speichern(ByVal tNummer As Long, ByVal zNummer As Long)
 
+        Dim sqlCmd1 As New SqlCommand("INSERT INTO Zimmerzuordnung (Tischnummer, Zimmernummer) values (@p1,@p2)", connButtonTP)
+
+        sqlCmd1.Parameters.Add("@p1", SqlDbType.BigInt, 8, "Tischnummer")
+        sqlCmd1.Parameters.Add("@p2", SqlDbType.BigInt, 8, "Zimmernummer")
+        ZimmerzuordnungDA.InsertCommand = sqlCmd1
+
+        ' The new row is in the Added state, so Update runs the InsertCommand for it.
+        Dim zRow As DataRow = ZimmerzuordnungDT.NewRow
+        zRow.Item("Tischnummer") = tNummer
+        zRow.Item("Zimmernummer") = zNummer
+        ZimmerzuordnungDT.Rows.Add(zRow)
+
+        Try
+            ZimmerzuordnungDA.Update(ZimmerzuordnungDT)
+        Catch ex As Exception
+            ' Nachricht
+            Dim frm As New frmMessagebox(TransText(1521), TransText(1058).Trim, 2, 1)
+            frm.ShowDialog()
+        End Try
+
     End Sub
 
     Private Sub TischZimmerzugehoerigkeit_loeschen(ByVal bTnr As Long)

@@ -211,7 +211,7 @@ Partial Public Class frmTischplan
         len2 = len2 - 7
         tz = CInt(tZusammen.Substring(7, len2))
 
-        Dim IDnummer As Integer = CInt(" " & his & " " & tz & " Inhalt")
+        Dim IDnummer As Integer = CInt("" & his & "" & tz & "")
 
         Return IDnummer
 
@@ -909,10 +909,9 @@ Partial Public Class frmTischplan
 
 #Region "Tischplan verstecken"
     Public Sub Verstecken()
-        Dim hWnd As Integer = Me.Handle.ToInt32
-        ' Flags 131 = 1 + 2 + 128, i.e. SWP_NOSIZE, SWP_NOMOVE and SWP_HIDEWINDOW: the window is
-        ' hidden without being moved or resized.
-        Call SetWindowPos(hWnd, 0, 0, 0, 0, 0, 131)
+        ' Hides the window without moving or resizing it, as SetWindowPos with SWP_NOSIZE,
+        ' SWP_NOMOVE and SWP_HIDEWINDOW (131) does on Windows.
+        Me.Hide()
     End Sub
 #End Region
 

@@ -186,7 +186,7 @@ Partial Public Class frmTischplan
                 System.Reflection.Assembly.GetExecutingAssembly().Location)
 
 
-        Return Kassen_verzeichnis
+        Return appInfo.DirectoryName
     End Function
 
     Private Sub Buttonrotiert_loeschen()

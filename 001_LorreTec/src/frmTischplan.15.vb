@@ -187,6 +187,7 @@ Partial Public Class frmTischplan
         Dim im_Plural As Boolean = False
 
         lstbPseudotische.Items.Clear()
+        btnPseudotische.Visible = True
 
         groesste_Tischlaenge = groesstePseudotischlaenge()
 

@@ -183,6 +183,7 @@ Partial Public Class frmTischplan
         If Tischgestaltung_nichtschliessen Then
         Else
             pnlTisch.Visible = False
+            btnKommatische.Visible = False
             If Tischdatei_erstellt Then
                 Tischdatei_erstellt = False
                 clsDateibearbeiten.Datei_loeschen()
@@ -692,6 +693,7 @@ Partial Public Class frmTischplan
             Tischplan_positionL = Me.Left
             Tischplan_positionT = Me.Top
             pnlTisch.Visible = True
+            btnKommatische.Visible = True
         Else
             ' A second click on the open designer closes it through cancel.
             cmdAbbrechen_Click(sender, e)

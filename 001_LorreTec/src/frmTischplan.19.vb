@@ -180,7 +180,7 @@ Partial Public Class frmTischplan
       Einstellungen_zurueckstellen()
 
       rawbild = clsKassenverzeichnis.aktKassenverzeichnis
-      aktBildroot = rawbild & "\Bitmaps"
+      aktBildroot = Path.Combine(rawbild, "Bitmaps")
       OpenFileDialog.InitialDirectory = aktBildroot
 
       OpenFileDialog.Filter = "Bilddateien (*.bmp, *.gif, *.jpg, *.ico)|*.bmp;*.gif;*.jpg;*.ico"
@@ -188,11 +188,11 @@ Partial Public Class frmTischplan
       If OpenFileDialog.ShowDialog() = DialogResult.OK Then
         aktBild = New PictureBox
 
-        Bild = clsKassenverzeichnis.aktKassenverzeichnis & "\Bitmaps"
+        Bild = Path.Combine(clsKassenverzeichnis.aktKassenverzeichnis, "Bitmaps")
         anfang = Bild.Length
 
         rawbild = OpenFileDialog.FileName
-        ende = rawbild.LastIndexOf("\")
+        ende = rawbild.LastIndexOf(Path.DirectorySeparatorChar)
         laenge = rawbild.Length
 
         mitkein = rawbild
@@ -211,7 +211,7 @@ Partial Public Class frmTischplan
         ' "C:\K\Bitmaps\a.bmp" give "a.bmp". Only this name is stored.
         rawbild = mitkein.Remove(0, laenge - (laenge - anfang) + 1)
 
-        Bild = clsKassenverzeichnis.aktKassenverzeichnis & "\Bitmaps\" & rawbild
+        Bild = Path.Combine(clsKassenverzeichnis.aktKassenverzeichnis, "Bitmaps", rawbild)
 
         aktBild.Image = Image.FromFile(Bild)
         ' AutoSize comes first so the Width and Height saved below are the image's own size.

@@ -173,6 +173,10 @@ Partial Public Class frmTischplan
         ' Any exception in the setup below ends the constructor at the Catch, leaving later steps
         ' undone.
         Try
+            ' The connection comes from PARAMTP.INI in the application's folder, as in the
+            ' 31-parameter constructor.
+            clsKassenverzeichnis.aktKassenverzeichnis = Trim(GetAppDLLPath_alt())
+            sqlConnTP = New clsSQLConnection
             Kultur_auslesen()
             ' The text box and the decimal key must use the same separator. Swiss culture uses
             ' ".", others use ",".

@@ -633,7 +633,7 @@ Partial Public Class frmTischplan
             Dim sDatei As String = clsKassenverzeichnis.aktKassenverzeichnis
             ' Image files are looked up by their Bezeichnung in the Bitmaps folder below
             ' clsKassenverzeichnis.aktKassenverzeichnis.
-            sDatei = "" & sDatei & "\Bitmaps\" & sBez & ""
+            sDatei = Path.Combine(sDatei, "Bitmaps", sBez)
             ' FromFile throws on a missing or unreadable file, which ends the loop and leaves
             ' later rows unplaced. It also keeps the file open while the image lives, so the file
             ' cannot be replaced in the meantime.

@@ -37,7 +37,7 @@ Partial Public Class frmTischplan
             tmpButtonH = tmpButtonH * FaktorAufloesungY 'Höhe- anpassen je nach aktueller Auflösung
             Bezeichnung = Trim(cRow.Item("Bezeichnung"))
             buttonTag = CStr(cRow.Item("ButtonTag"))
-            Dim s As String = clsKassenverzeichnis.aktKassenverzeichnis & "\Bitmaps\" & Bezeichnung
+            Dim s As String = Path.Combine(clsKassenverzeichnis.aktKassenverzeichnis, "Bitmaps", Bezeichnung)
             ' FromFile throws if the file is missing and keeps the file open while the image is
             ' alive.
             tmpPic.Image = System.Drawing.Bitmap.FromFile(s)
@@ -266,15 +266,15 @@ Partial Public Class frmTischplan
 
         Dim dc1 As IntPtr = gfx.GetHdc
         Dim dc2 As IntPtr = memoryGraphics.GetHdc
-        ' BitBlt copies the pixels currently shown on screen, so the form must be visible and
-        ' uncovered when this runs. Only the client area is copied into a bitmap sized to the
-        ' whole form, and the rest stays blank.
-        BitBlt(dc2, 0, 0, ClientRectangle.Width, ClientRectangle.Height, dc1, ClientRectangle.X, ClientRectangle.Y, SRCCOPY)
         ' Each handle must be released before its Graphics is disposed, because a Graphics cannot
         ' be used while its HDC is held.
         gfx.ReleaseHdc(dc1)
         gfx.Dispose()
         memoryGraphics.ReleaseHdc(dc2)
+        ' CopyFromScreen copies the pixels currently shown on screen (as gdi32's BitBlt did), so the
+        ' form must be visible and uncovered when this runs. Only the client area is copied into a
+        ' bitmap sized to the whole form, and the rest stays blank.
+        memoryGraphics.CopyFromScreen(PointToScreen(ClientRectangle.Location), Point.Empty, ClientRectangle.Size)
         memoryGraphics.Dispose()
 
         Dim myPrintDlg As PrintDialog = New PrintDialog

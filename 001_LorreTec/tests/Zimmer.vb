@@ -1,0 +1,45 @@
+' Job 5: hotel rooms and regular guests: a room assigned to a table and taken off again, the automatic
+' assignment at the start, the guest info.
+Public Class Zimmer
+
+    <Fact>
+    Public Sub Zimmer_zuordnen_und_aufheben()
+        Anlegen("INSERT INTO EingecheckteZimmer VALUES (101, 'Huber', 'Anna', 0, 'Vegetarier')")
+        Dim p = Oeffnen(zimmerZuordnen:=True)
+        Klick(p, "btnZizu")
+        Dim liste = CType(K(p, "lstbZimmerzuordnung"), ListBox)
+        Assert.Equal("101 Huber", liste.Items.Cast(Of String)().Single().Trim())
+        liste.SelectedIndex = 0
+        Tippen(liste)
+        Tippen(TischButton(p, "12"))
+        Assert.Equal({"12 101"}, Zeilen("SELECT Tischnummer, Zimmernummer FROM Zimmerzuordnung").Select(Function(z) String.Join(" ", z)))
+        Schliessen(p)
+
+        p = Oeffnen(zimmerZuordnen:=True)
+        Assert.Equal("12/ZI 101 -" & Environment.NewLine & "Huber", TischButton(p, "12").Text)
+        Klick(p, "btnZizu")
+        Tippen(TischButton(p, "12"))
+        Assert.Empty(Zeilen("SELECT * FROM Zimmerzuordnung"))
+        Assert.Equal("12", TischButton(p, "12").Text)
+        Schliessen(p)
+    End Sub
+
+    <Fact>
+    Public Sub Automatisch_zugeordnet_und_Gastinfo()
+        Anlegen("INSERT INTO EingecheckteZimmer VALUES (101, 'Huber', 'Anna', 0, 'Vegetarier')", Tisch(3, "101", 220, 20))
+        Dim p = Oeffnen(zimmerAutomatisch:=True, zimmerGrafisch:=True)
+        Assert.Equal({"101 101"}, Zeilen("SELECT Tischnummer, Zimmernummer FROM Zimmerzuordnung").Select(Function(z) String.Join(" ", z)))
+        Assert.StartsWith("101/ZI 101 -", TischButton(p, "101").Text)
+        Tippen(K(p, "zimZ1"))
+        Klick(p, "btnInfo")
+        Dim info As String = Nothing
+        Antworten.Enqueue(Sub(f)
+                              info = K(f, "lblGastname").Text.Split(ControlChars.Lf)(0) & ": " & K(f, "lblGastinfo").Text
+                              f.Close()
+                          End Sub)
+        Tippen(K(p, "Zimmer 101"))
+        Assert.Equal("Huber: Vegetarier", info)
+        Schliessen(p)
+    End Sub
+
+End Class
