@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat"
+PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat openbox"
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -25,11 +25,13 @@ export PGHOST=127.0.0.1 PGPORT=${PGPORT:-5433} PGUSER=postgres
 export NTLM_USER_FILE=${NTLM_USER_FILE:-$ROOT/stubs/SqlServer/ntlm_user}
 NUGET=${NUGET_PACKAGES:-$HOME/.nuget/packages}
 XUNIT="$NUGET/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-# start_x: a private Xvfb on a free display for this run (DISPLAY set, stopped on exit).
+# start_x [wm]: a private Xvfb on a free display for this run (DISPLAY set, stopped on exit); with "wm" also a
+# window manager (openbox), which activates windows and takes keys to them as on a desktop.
 start_x() {
   local f; f=$(mktemp)
   Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$f" >/dev/null 2>&1 &
   XVFB_PID=$!
   for i in $(seq 100); do [ -s "$f" ] && break; sleep 0.1; done
   export DISPLAY=:$(cat "$f"); rm -f "$f"
+  [ "$1" = wm ] && { openbox >/dev/null 2>&1 & }
 }
