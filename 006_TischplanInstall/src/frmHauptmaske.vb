@@ -127,7 +127,7 @@ Public Class frmHauptmaske
                 ' This is the parent of the executable's folder. For example, "C:\Kasse\Tischplan"
                 ' gives "C:\Kasse". ParamTP.ini, rscript.sql and restore_tischplan.bat are all
                 ' written to this same parent folder.
-                SQLExprRestorePath = Me.GetAppDLLPath.Substring(0, Me.GetAppDLLPath.LastIndexOf("\"))
+                SQLExprRestorePath = Me.GetAppDLLPath.Substring(0, Me.GetAppDLLPath.LastIndexOfAny("\/"))
 
                 Me.RestoreTischplan_ausfuehren(SQLExprRestorePath)
                 Exit Sub
@@ -371,7 +371,7 @@ Public Class frmHauptmaske
         Dim strDateiname As String = "ParamTP.ini"
         Dim hPath As String = Me.GetAppDLLPath()
         Dim iPos As Integer
-        iPos = hPath.LastIndexOf("\")
+        iPos = hPath.LastIndexOfAny("\/")
         hPath = hPath.Substring(0, iPos)
         hPath = hPath + "\" + strDateiname
 
@@ -441,7 +441,7 @@ Public Class frmHauptmaske
     Private Sub Batch_bearbeiten(ByVal Dateiname As String)
         Dim hPath As String = Me.GetAppDLLPath()
         Dim iPos As Integer
-        iPos = hPath.LastIndexOf("\")
+        iPos = hPath.LastIndexOfAny("\/")
         hPath = hPath.Substring(0, iPos)
         hPath = hPath + "\" + Dateiname
 
@@ -558,7 +558,7 @@ Public Class frmHauptmaske
         Dim Dateiname As String = "rscript.sql"
         Dim hPath As String = Me.GetAppDLLPath()
         Dim iPos As Integer
-        iPos = hPath.LastIndexOf("\")
+        iPos = hPath.LastIndexOfAny("\/")
         hPath = hPath.Substring(0, iPos)
         hPath = hPath + "\" + Dateiname
 
@@ -630,7 +630,7 @@ Public Class frmHauptmaske
         Dim iPos As Integer
 
 
-        iPos = hPath.LastIndexOf("\")
+        iPos = hPath.LastIndexOfAny("\/")
         hPath = hPath.Substring(0, iPos)
         hPath = hPath + "\" + Dateiname
 

@@ -138,6 +138,9 @@ namespace SqlServer {
             sql = Regex.Replace(sb.ToString(), @"^(\s*DELETE\s+)(?!FROM\b)", "$1FROM ", RegexOptions.IgnoreCase);   // DELETE t WHERE
             Match top = Regex.Match(sql, @"^(\s*SELECT\s+)TOP\s+(\d+)\s+(.*?);?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
             if (top.Success) sql = top.Groups[1].Value + top.Groups[3].Value + " LIMIT " + top.Groups[2].Value;
+            // the server's version and data folder
+            sql = Regex.Replace(sql, @"@@VERSION\b", "version()", RegexOptions.IgnoreCase);
+            sql = Regex.Replace(sql, @"SERVERPROPERTY\('InstanceDefaultDataPath'\)", "current_setting('data_directory')", RegexOptions.IgnoreCase);
             return sql;
         }
 

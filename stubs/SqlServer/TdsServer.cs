@@ -1,7 +1,7 @@
 // Stands in for Microsoft SQL Server, which can't be had here: a small TDS 7.4 server on 127.0.0.1 that
 // System.Data.SqlClient (Mono's) talks to as to SQL Server. Each statement goes on to the PostgreSQL server
 // named by PGHOST/PGPORT/PGUSER; SQL Server database "X" is PostgreSQL database lower("X").
-// Only what the project's SqlClient code uses: pre-login (no TLS), SQL and integrated (SSPI) logins,
+// Only what the project's SqlClient code uses: named instances (SQL Server Browser), pre-login (no TLS), SQL and integrated (SSPI) logins,
 // SQL batches, sp_executesql with parameters, stored procedures, transactions, result sets, row counts and errors.
 using System;
 using System.IO;
@@ -15,12 +15,34 @@ namespace SqlServer {
     static class Program {
         static void Main(string[] args) {
             int port = args.Length > 0 ? int.Parse(args[0]) : 1433;
-            var listener = new TcpListener(IPAddress.Loopback, port);
+            // Also on this machine's own name, by which a named instance ("<machine>\KASSE") is reached.
+            var listener = new TcpListener(IPAddress.Any, port);
             listener.Start();
+            new Thread(() => Browser(port)) { IsBackground = true }.Start();
             Console.WriteLine("SQL Server stand-in listening on 127.0.0.1:" + port);
             while (true) {
                 TcpClient client = listener.AcceptTcpClient();
                 new Thread(() => new Session(client).Run()) { IsBackground = true }.Start();
+            }
+        }
+
+        /// <summary>
+        /// SQL Server Browser (UDP 1434): answers an instance lookup (CLNT_UCAST_INST) with this server's TCP port,
+        /// so that any instance name on this machine is this server. Where another stand-in holds the port, it answers.
+        /// </summary>
+        static void Browser(int port) {
+            UdpClient udp;
+            try { udp = new UdpClient(1434); } catch (SocketException) { return; }
+            while (true) {
+                var from = new IPEndPoint(IPAddress.Any, 0);
+                byte[] q = udp.Receive(ref from);
+                if (q.Length < 2 || q[0] != 4) continue;
+                byte[] text = Encoding.ASCII.GetBytes("ServerName;" + Environment.MachineName + ";InstanceName;"
+                    + Encoding.ASCII.GetString(q, 1, q.Length - 1).TrimEnd('\0') + ";IsClustered;No;Version;16.0.1000.6;tcp;" + port + ";;");
+                var r = new byte[3 + text.Length];
+                r[0] = 5; r[1] = (byte)text.Length; r[2] = (byte)(text.Length >> 8);
+                text.CopyTo(r, 3);
+                udp.Send(r, r.Length, from);
             }
         }
     }
