@@ -33,7 +33,8 @@ namespace AlmeDex
 
         public frmMaskenMain(string ws, string initData)
         {
-            new Thread(Splash.ShowSplashScreen).Start();
+            Thread splash = new Thread(Splash.ShowSplashScreen);
+            splash.Start();
             for (int i = 0; i < 100 && !Application.OpenForms.OfType<SplashScreen.SplashScreenForm>().Any(); i++)
                 Thread.Sleep(20);
             Splash.UdpateStatusText("Einstellungen werden gelesen");
@@ -45,7 +46,9 @@ namespace AlmeDex
             if (initData != null)
                 daten.SetInitData(initData);
             clsVariablen.Path = daten.Arbeitsverzeichnis ?? string.Empty;
-            clsVariablen.curExePath = Application.ExecutablePath;
+            // The till's folder (param.ini, the screen report's files) is the current folder, written
+            // as Windows does, so that GetPathOfKasse finds its end.
+            clsVariablen.curExePath = Environment.CurrentDirectory + "\\" + Path.GetFileName(Application.ExecutablePath);
             clsVariablen.Workstation = WriteLog.Workstation = ws;
             clsVariablen.HeaderList = ini.HeaderList;
             clsVariablen.FontSizeListView = ini.FontSize;
@@ -87,6 +90,9 @@ namespace AlmeDex
             tmCodeMaske.Interval = 100;
             tmCodeMaske.Tick += new EventHandler(tmCodeMaske_Tick);
             Splash.CloseSplashScreen();
+            // Mono's window system is not safe for two window threads at once: the main window's
+            // message loop starts once the splash screen's has ended.
+            splash.Join(5000);
         }
 
         protected override void OnShown(EventArgs e)

@@ -61,6 +61,8 @@ namespace Klik.Windows.Forms.SizeLib.v3
         private void MainContainer_Resize(object sender, EventArgs e)
         {
             Size now = mainContainer.ClientSize;
+            // A window's own scaling to its font (AutoScaleMode) comes before its handle: it is no resize to follow.
+            if (!mainContainer.IsHandleCreated) { lastSize = now; return; }
             if (now.Width == 0 || now.Height == 0 || lastSize.Width == 0 || lastSize.Height == 0 || now == lastSize) return;
             double fx = (double)now.Width / lastSize.Width, fy = (double)now.Height / lastSize.Height;
             Size start = MainContainerStartSize.IsEmpty ? lastSize : MainContainerStartSize;
