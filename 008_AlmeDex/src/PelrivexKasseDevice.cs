@@ -17,6 +17,9 @@ namespace AlmeDex
         private readonly clsShowMessageBox showMessageBox;
         private readonly clsDbox2Buttons dbox2Buttons;
         private readonly clsRetrZi retrZi;
+        private readonly clsRechnungsDruck rechnungsDruck;
+        private readonly clsRekorr rekorr;
+        private readonly clsDboxGaDisp gaDisp;
         // The order-entry state (clsBonierfenster) joins once its window DboxBonieren builds.
         private object bonierfenster = null;
 
@@ -29,6 +32,9 @@ namespace AlmeDex
             showMessageBox = new clsShowMessageBox(this);
             dbox2Buttons = new clsDbox2Buttons(this);
             retrZi = new clsRetrZi(this);
+            rechnungsDruck = new clsRechnungsDruck(this);
+            rekorr = new clsRekorr(this);
+            gaDisp = new clsDboxGaDisp(this);
             state = powerOn;
         }
 
@@ -88,6 +94,43 @@ namespace AlmeDex
                     KasseDaten.Messageboxdaten = new PelrivexKasseMessageBox("Info", KasseDaten.Daten2,
                         mbox.Length > 1 ? (MessageBoxButtons)int.Parse(mbox[0]) : MessageBoxButtons.OK, MessageBoxIcon.None, 0);
                     (KasseDaten.SchlossAktiviert ? showMessageBox : state).KasseSetMBOX(this);
+                    break;
+                // The invoice (clsRechnungsDruck) and what follows it; the address of a bill in
+                // correction goes to the correction.
+                case "SHOW-DBOXREDRUCK":
+                    CreateMask(rechnungsDruck);
+                    break;
+                case "SHOW-DBOXADRESSE":
+                case "SHOW-DBOXADRESSEGADISP":
+                case "SHOW-DBOXADRESSEGADISPSA":
+                case "SHOW-DBOXHKS":
+                    if (state != rekorr || KasseDaten.Daten != "ADRESSE")
+                        state = rechnungsDruck;
+                    state.HandleDaten(this);
+                    break;
+                // The bill correction (clsRekorr): its dialogs, then the back end's data for them.
+                case "SHOW-DBOXREDISP":
+                case "SHOW-DBOXWEDISPR":
+                    CreateMask(rekorr);
+                    break;
+                case "REFRESH-DBOXREDISP":
+                case "SHOWDBOXZDAT":
+                case "RETOURDAT":
+                case "GAKURZ":
+                case "SETFOCUSADRESSE":
+                case "REFRESHADRESSE":
+                case "BILDSCHIRM":
+                    state.HandleDaten(this);
+                    break;
+                case "REFRESH-DBOXWEDISPR":
+                case "WEDISPRRETOUR":
+                    state.HandleMask2(this);
+                    break;
+                case "SHOW-DBOXTIREKORR":
+                    state.HandleMask(this);
+                    break;
+                case "SHOW-DBOXGADISP":
+                    CreateMask(gaDisp);
                     break;
                 default:
                     WriteLog.WriteLogFile("Unbekannte Anweisung: " + instruction);
