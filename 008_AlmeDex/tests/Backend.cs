@@ -7,6 +7,9 @@ using System.Threading;
 using System.Windows.Forms;
 using AlmeDex;
 
+// The front-ends started in this process share the program's static state: one test at a time.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace AlmeDex.Tests
 {
     /// <summary>
@@ -23,6 +26,7 @@ namespace AlmeDex.Tests
         private Thread ui;
         private Process process;
         private Form clicked;
+        private readonly System.Collections.Generic.HashSet<Form> seen = new System.Collections.Generic.HashSet<Form>();
         private string oldDirectory;
 
         public Backend()
@@ -68,9 +72,9 @@ namespace AlmeDex.Tests
 
         /// <summary>
         /// Waits for the answer (calling poll meanwhile), reads and deletes it; in this process it
-        /// then waits until the dialog last clicked has closed.
+        /// then waits until the dialog last clicked has closed (unless it stays open).
         /// </summary>
-        public string[] Answer(Action poll = null)
+        public string[] Answer(Action poll = null, bool staysOpen = false)
         {
             string file = Path.Combine(Dir, "maske-code001.txt");
             string[] lines = Wait(() =>
@@ -80,14 +84,16 @@ namespace AlmeDex.Tests
                 return File.Exists(file) ? File.ReadAllLines(file, Cp1252) : new string[0];
             }, 30);
             File.Delete(file);
-            if (clicked != null)
+            if (clicked != null && !staysOpen)
                 Wait(() => OnUi(() => !clicked.Visible));
             return lines;
         }
 
         public T Dialog<T>() where T : Form
         {
-            return Wait(() => OnUi(() => Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible)));
+            T dialog = Wait(() => OnUi(() => Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible)));
+            seen.Add(dialog);
+            return dialog;
         }
 
         public static Control Find(Form f, string name)
@@ -133,6 +139,11 @@ namespace AlmeDex.Tests
         {
             if (main != null)
             {
+                // A dialog still open would keep its message loop (and the window thread) running;
+                // and dialogs shown modally are not disposed when they close.
+                main.Invoke((Action)(() => { foreach (Form f in seen.Where(f => f.Visible).ToList()) f.Close(); }));
+                Wait(() => OnUi(() => seen.All(f => !f.Visible)));
+                main.Invoke((Action)(() => { foreach (Form f in seen) f.Dispose(); }));
                 main.BeginInvoke((Action)main.Close);
                 ui.Join(20000);
                 Environment.CurrentDirectory = oldDirectory;

@@ -1,0 +1,131 @@
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using AlmeDex.Forms;
+using Xunit;
+
+namespace AlmeDex.Tests
+{
+    /// <summary>
+    /// Bill correction and the guest file, from the front-end's start with the test as the back end:
+    /// a bill rebooked by period and by guest, the screen report of a bill, a guest searched by name
+    /// on the PSQL guest file.
+    /// </summary>
+    public class RekorrTests
+    {
+        static readonly string[] Rechnungen = { "1001|250310|12|Huber|4590", "1002|250312|7|Maier|12350" };
+
+        static DBoxRekorr OpenRekorr(Backend b)
+        {
+            b.Send("SHOW-DBOXREDISP");
+            Assert.Equal(new[] { "OK" }, b.Answer());
+            return b.Dialog<DBoxRekorr>();
+        }
+
+        static void Choose(Backend b, Form f, string list, int row)
+        {
+            b.OnUi(() => ((ListView)Backend.Find(f, list)).Items[row].Selected = true);
+        }
+
+        [Fact]
+        public void BillOfAPeriodIsRebookedOntoATable()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                DBoxRekorr rekorr = OpenRekorr(b);
+                b.Click(rekorr, "btnZeitraum");
+                Assert.Equal(new[] { "DATUM" }, b.Answer(staysOpen: true));
+
+                b.Send("SHOWDBOXZDAT", "1|250315|250301|250315|Rechnungen vom - bis");
+                b.Click(b.Dialog<frmShowDboxZDat>(), "btnOK");
+                Assert.Equal(new[] { "OK", "250301|250315|" }, b.Answer());
+
+                b.Send("RETOURDAT", "250301|250315");
+                b.Send(new[] { "REFRESH-DBOXREDISP" }.Concat(Rechnungen).ToArray());
+                Backend.Wait(() => b.OnUi(() => ((ListView)Backend.Find(rekorr, "lstAuswahl")).Items.Count == 2));
+                Assert.Equal(new System.DateTime(2025, 3, 1).ToShortDateString() + " - " + new System.DateTime(2025, 3, 15).ToShortDateString(),
+                    b.OnUi(() => Backend.Find(rekorr, "lblZeitraum").Text));
+                Choose(b, rekorr, "lstAuswahl", 1);
+                b.Click(rekorr, "btnOK");
+                Assert.Equal(new[] { "OK", "1002|" }, b.Answer(staysOpen: true));
+
+                b.Send("SHOW-DBOXTIREKORR", "7");
+                b.Click(b.Dialog<DboxTiRekorr>(), "btnOK");
+                Assert.Equal(new[] { "OK", "7|" }, b.Answer());
+                b.Click(rekorr, "btnCancel");
+                Assert.Equal(new[] { "C" }, b.Answer());
+            }
+        }
+
+        [Fact]
+        public void BillOfAGuestFromTheGuestFileIsRebooked()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                DBoxRekorr rekorr = OpenRekorr(b);
+                b.Click(rekorr, "btnGast");
+                DboxGaDisp gaeste = b.Dialog<DboxGaDisp>();
+                b.OnUi(() => Backend.Find(gaeste, "txtSuche").Text = "mai");
+                b.Click(gaeste, "btnSuchen");
+                Backend.Wait(() => b.OnUi(() => ((ListView)Backend.Find(gaeste, "lstGaeste")).Items.Count == 1));
+                Choose(b, gaeste, "lstGaeste", 0);
+                b.Click(gaeste, "btnOK");
+                Assert.Equal(new[] { "GAST", "MAIER001|" }, b.Answer());
+
+                b.Send("GAKURZ", "MAIER001");
+                b.Send("REFRESH-DBOXREDISP", Rechnungen[1]);
+                Backend.Wait(() => b.OnUi(() => ((ListView)Backend.Find(rekorr, "lstAuswahl")).Items.Count == 1));
+                Assert.Equal("Gast: MAIER001", b.OnUi(() => Backend.Find(rekorr, "lblGast").Text));
+                Choose(b, rekorr, "lstAuswahl", 0);
+                b.Click(rekorr, "btnOK");
+                Assert.Equal(new[] { "OK", "1002|" }, b.Answer(staysOpen: true));
+            }
+        }
+
+        [Fact]
+        public void ScreenReportOfABillGoesToTheReportEngine()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                DBoxRekorr rekorr = OpenRekorr(b);
+                b.Send(new[] { "REFRESH-DBOXREDISP" }.Concat(Rechnungen).ToArray());
+                Backend.Wait(() => b.OnUi(() => ((ListView)Backend.Find(rekorr, "lstAuswahl")).Items.Count == 2));
+                Choose(b, rekorr, "lstAuswahl", 0);
+                b.Click(rekorr, "btnBildschirm");
+                Assert.Equal(new[] { "BILDSCHIRM", "1001|" }, b.Answer(staysOpen: true));
+
+                // The back end has written the report's settings (the example's vbdru001.bew).
+                b.Send("BILDSCHIRM");
+                string shown = Path.Combine(b.Dir, "crpe32.txt");
+                Backend.Wait(() => File.Exists(shown));
+                Assert.Equal(new[] { "Report=" + b.Dir + "\\rechnung.rpt", "Title=Rechnung 1001", "Window=0,0,800,600 style 0",
+                    "SelectionFormula={KARE.RENR} = 1001", "Formula=Firma='Gasthof Beispiel'" }, File.ReadAllLines(shown));
+            }
+        }
+
+        [Fact]
+        public void GuestIsFoundByNameOnThePsqlGuestFileOrNot()
+        {
+            using (Backend b = new Backend())
+            {
+                File.WriteAllLines(Path.Combine(b.Dir, "param.ini"), new[] { "[SQL]", "SQLDB=1", "SQLSERVER=127.0.0.1", "SQLDATENBANK=almedexpvsw;." });
+                b.StartHere();
+                b.Send("SHOW-DBOXGADISP");
+                DboxGaDisp gaeste = b.Dialog<DboxGaDisp>();
+                ListView lst = (ListView)Backend.Find(gaeste, "lstGaeste");
+                b.OnUi(() => Backend.Find(gaeste, "txtSuche").Text = "xyz");
+                b.Click(gaeste, "btnSuchen");
+                Backend.Wait(() => b.OnUi(() => Backend.Find(gaeste, "lblInfo").Text == "Kein Gast gefunden"));
+                Assert.Equal(0, b.OnUi(() => lst.Items.Count));
+
+                b.OnUi(() => Backend.Find(gaeste, "txtSuche").Text = "HUB");
+                b.Click(gaeste, "btnSuchen");
+                Backend.Wait(() => b.OnUi(() => lst.Items.Count == 1));
+                Assert.Equal("Josef Huber", b.OnUi(() => lst.Items[0].SubItems[1].Text));
+                Choose(b, gaeste, "lstGaeste", 0);
+                b.Click(gaeste, "btnOK");
+                Assert.Equal(new[] { "OK", "HUBER001|" }, b.Answer());
+            }
+        }
+    }
+}
