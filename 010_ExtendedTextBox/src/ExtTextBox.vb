@@ -271,7 +271,14 @@ Public Property DecimalKommaDigits As Integer
 
             Case enmInputType.Numeric10Space1
                 ' Digits 0 to 9 and one separator: the till's quantity entry ("0,000"), which is read
-                ' with Decimal.Parse.
+                ' with Decimal.Parse. A minus, where accepted, turns the quantity's sign as in Decimal
+                ' (the order window's +/- key).
+                If mAcceptMinus = True And keyC = tmpMinus And Decimal.TryParse(Text, tmpDecimal) = True Then
+                    If tmpDecimal = 0 Then Return True
+                    Text = If(tmpDecimal > 0, Text.Insert(0, "-"), Text.Remove(0, 1))
+                    SelectionStart = Text.Length
+                    Return False
+                End If
                 If (keyC >= "0"c And keyC <= "9"c) Or (keyC = tmpChar And Split(Text, tmpChar).Length <= 1) Then
                     Return True
                 Else

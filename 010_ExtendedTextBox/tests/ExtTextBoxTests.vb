@@ -77,12 +77,12 @@ Public Class ExtTextBoxTests
 
     <Fact>
     Public Sub Numeric10Space1_takes_digits_and_one_separator_and_nothing_else()
-        ' The till's quantity entry: the text must stay readable by Decimal.Parse, even with the
-        ' minus accepted.
+        ' The till's quantity entry: the text must stay readable by Decimal.Parse; the minus, where
+        ' accepted, turns the sign of the whole quantity.
         Dim b = Box(ExtTextBox.enmInputType.Numeric10Space1, True)
         b.Type("1a2,5- ,3x")
-        Assert.Equal("12,53", b.Text)
-        Assert.Equal(12.53D, Decimal.Parse(b.Text))
+        Assert.Equal("-12,53", b.Text)
+        Assert.Equal(-12.53D, Decimal.Parse(b.Text))
     End Sub
 
 End Class
