@@ -1,6 +1,7 @@
 // Stand-in for SLResizer of the outside library Klik.Windows.Forms.SizeLib (v3): when its main
 // container changes size, every control inside is moved and sized in proportion, and its font is
-// scaled (unless an SLControl entry says ResizeFont = false); AfterResize reports the scales.
+// scaled (unless an SLControl entry says ResizeFont = false); AfterResize reports the scales, also
+// once when a form that is the main container loads.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -48,6 +49,7 @@ namespace Klik.Windows.Forms.SizeLib.v3
                 if (mainContainer != null) mainContainer.Resize -= MainContainer_Resize;
                 mainContainer = value;
                 if (mainContainer != null) mainContainer.Resize += MainContainer_Resize;
+                if (mainContainer is Form) ((Form)mainContainer).Load += (o, e) => Report();
             }
         }
 
@@ -68,6 +70,14 @@ namespace Klik.Windows.Forms.SizeLib.v3
             lastSize = now;
             Scale(mainContainer.Controls, fx, fy, fs);
             if (AfterResize != null) AfterResize(this, new AfterResizeEventArgs(xs, ys, fs));
+        }
+
+        /// <summary>A form that loads reports its scales to its start size once.</summary>
+        private void Report()
+        {
+            Size now = mainContainer.ClientSize, start = MainContainerStartSize.IsEmpty ? now : MainContainerStartSize;
+            double xs = (double)now.Width / start.Width, ys = (double)now.Height / start.Height;
+            if (AfterResize != null) AfterResize(this, new AfterResizeEventArgs(xs, ys, Math.Min(xs, ys)));
         }
 
         private void Scale(Control.ControlCollection children, double fx, double fy, double fs)

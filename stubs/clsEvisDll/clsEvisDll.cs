@@ -1,12 +1,13 @@
 // Stand-in for clsEvisDll, the wrapper of the Evis chip reader's Windows DLL (Third*/TXRX_* calls).
 // A device can't be had here: this plain stand-in is one reader that opens on any port, with one chip
 // lying on it (status 10) whose categories, user number and balance live in memory. Calls answer 0
-// (done) as the DLL does.
+// (done) as the DLL does. A test lays its chip by setting UserNumber and Balance.
 public static class clsEvisDll
 {
     private static bool open;
     private static byte department, userCategory, priceCategory;
-    private static uint userNumber, balance, maxBalance = 65535;
+    private static uint maxBalance = 65535;
+    public static uint UserNumber, Balance;
 
     public static bool ThirdInitObj(ref short obj) { obj = 1; return true; }
 
@@ -28,7 +29,7 @@ public static class clsEvisDll
 
     public static short TXRX_KategorieLesen(short obj, ref byte dep, ref byte userCat, ref byte priceCat, ref uint user)
     {
-        dep = department; userCat = userCategory; priceCat = priceCategory; user = userNumber;
+        dep = department; userCat = userCategory; priceCat = priceCategory; user = UserNumber;
         return (short)(open ? 0 : 1);
     }
 
@@ -36,14 +37,14 @@ public static class clsEvisDll
 
     public static short TXRX_BetragLesen(short obj, ref uint value, ref uint max)
     {
-        value = balance; max = maxBalance;
+        value = Balance; max = maxBalance;
         return (short)(open ? 0 : 1);
     }
 
     public static short TXRX_BetragSchreiben(short obj, ushort max, uint value)
     {
         if (!open) return 1;
-        maxBalance = max; balance = value;
+        maxBalance = max; Balance = value;
         return 0;
     }
 }
