@@ -556,6 +556,7 @@ namespace AlmeDex
 
                 //05.02.2015 Chipbutton wieder freigeben
                 _MKD.KasseDaten.IsChipButtonBoniersystem = false;
+                clsVariablen.IsChipStatusAktiv = false;
 
                 isChipButtonDisabledValueTooSmall = false;
                 isChipPolling = false;

@@ -1,3 +1,4 @@
+using System;
 using System.Windows.Forms;
 
 namespace AlmeDex
@@ -7,7 +8,9 @@ namespace AlmeDex
     /// the session data and the current state, and hands each instruction of the back end to the
     /// state that handles it. Line 1 of the instruction file names the instruction; KasseDaten.Daten
     /// gets it without a leading "SHOW-DBOX" or "REFRESH-DBOX" (so "SHOW-DBOXCHEF" gives "CHEF"),
-    /// Daten2 gets line 2 and KasseList the list lines.
+    /// Daten2 gets line 2 and KasseList the list lines. The order window's instructions name their
+    /// BonierBefehle member: "SHOW-DBOXRABATT" is ShowRabatt, "REFRESH-DBOXPREISE" RefreshPreise,
+    /// "SHOW-DBOXCHIPABBUCHEN" ChipAbbuchen.
     /// </summary>
     public class PelrivexKasseDevice
     {
@@ -17,8 +20,8 @@ namespace AlmeDex
         private readonly clsShowMessageBox showMessageBox;
         private readonly clsDbox2Buttons dbox2Buttons;
         private readonly clsRetrZi retrZi;
-        // The order-entry state (clsBonierfenster) joins once its window DboxBonieren builds.
-        private object bonierfenster = null;
+        private readonly clsBonierfenster bonierfenster;
+        private readonly clsDboxTischUebergabe tischUebergabe;
 
         public PelrivexKasseDevice(string ws, PelrivexKasseDaten kasseDaten)
         {
@@ -29,6 +32,8 @@ namespace AlmeDex
             showMessageBox = new clsShowMessageBox(this);
             dbox2Buttons = new clsDbox2Buttons(this);
             retrZi = new clsRetrZi(this);
+            bonierfenster = new clsBonierfenster(this);
+            tischUebergabe = new clsDboxTischUebergabe(this);
             state = powerOn;
         }
 
@@ -41,7 +46,7 @@ namespace AlmeDex
             return state;
         }
 
-        public dynamic GetBonierfenster
+        public clsBonierfenster GetBonierfenster
         {
             get { return bonierfenster; }
         }
@@ -56,7 +61,11 @@ namespace AlmeDex
         /// A dialog instruction switches to its state and opens the dialog (modal: instructions that
         /// arrive meanwhile are handled inside); a data instruction goes to the current state.
         /// SHOW-MBOX shows a message box (line 2: MessageBoxButtons value|text) through the current
-        /// state, or through clsShowMessageBox while a key lock is in use.
+        /// state, or through clsShowMessageBox while a key lock is in use. SHOW-DBOXBONIEREN opens
+        /// the order window on the record of line 2, which it reads from Daten (field 24: the table
+        /// in hundredths); REFRESH-TISCH* hands its list lines to it as the table's positions,
+        /// REFRESH-SPLITT1 keeps them for splitting the bill; SHOW-DBOXTISCHUEBERGABE hands Daten
+        /// line 2 (a field to put the cursor in once the dialog is open).
         /// </summary>
         public void HandleInstruction(string instruction, string data)
         {
@@ -89,10 +98,53 @@ namespace AlmeDex
                         mbox.Length > 1 ? (MessageBoxButtons)int.Parse(mbox[0]) : MessageBoxButtons.OK, MessageBoxIcon.None, 0);
                     (KasseDaten.SchlossAktiviert ? showMessageBox : state).KasseSetMBOX(this);
                     break;
+                case "SHOW-DBOXBONIEREN":
+                    long tisch;
+                    string[] record = data.Split('|');
+                    KasseDaten.Tischnummer = record.Length > 24 && long.TryParse(record[24], out tisch) ? tisch : 0;
+                    KasseDaten.Daten = data;
+                    CreateMask(bonierfenster);
+                    break;
+                case "REFRESH-TISCH":
+                case "REFRESH-TISCH-SOFORT":
+                case "REFRESH-TISCH-PGUP":
+                case "REFRESH-TISCH-PGDN":
+                    KasseDaten.ListeBonierteArtikel = KasseDaten.KasseList;
+                    KasseDaten.Daten = "REFRESH";
+                    if (state == bonierfenster)
+                        bonierfenster.HandleMask2(this);
+                    break;
+                case "REFRESH-SPLITT1":
+                    bonierfenster.BonierListe = KasseDaten.KasseList;
+                    break;
+                case "SHOW-DBOXTISCHUEBERGABE":
+                    KasseDaten.Daten = data;
+                    CreateMask(tischUebergabe);
+                    break;
                 default:
-                    WriteLog.WriteLogFile("Unbekannte Anweisung: " + instruction);
+                    BonierBefehle befehl;
+                    if (!IsBonierBefehl(KasseDaten.Daten, out befehl))
+                    {
+                        WriteLog.WriteLogFile("Unbekannte Anweisung: " + instruction);
+                        break;
+                    }
+                    KasseDaten.BonierBefehleEnum = befehl;
+                    if (befehl == BonierBefehle.ShowBeilagen)
+                        KasseDaten.BeilagenListe = KasseDaten.KasseList;
+                    bonierfenster.HandleDaten(this);
                     break;
             }
+        }
+
+        private static bool IsBonierBefehl(string name, out BonierBefehle befehl)
+        {
+            befehl = BonierBefehle.ShowRabatt;
+            if (name.Length == 0 || !char.IsLetter(name[0]))
+                return false;
+            foreach (string prefix in new string[] { "Show", "Refresh", string.Empty })
+                if (Enum.TryParse(prefix + name, true, out befehl))
+                    return true;
+            return false;
         }
 
         private void CreateMask(IKassePelrivexState next)

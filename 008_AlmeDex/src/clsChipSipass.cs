@@ -143,8 +143,8 @@ namespace AlmeDex
                 serialPort.DtrEnable = true;
                 serialPort.ReadTimeout = 200;
                 // DataReceived fires only once at least 3 bytes are waiting, which is the length
-                // of a short status reply.
-                serialPort.ReceivedBytesThreshold = 3;
+                // of a short status reply. Mono's SerialPort has no ReceivedBytesThreshold and
+                // raises no DataReceived: StartReader's thread (Empfangen) raises it so.
                 serialPort.DataReceived += new SerialDataReceivedEventHandler(serialPort_DataReceived);
 
             }
@@ -318,6 +318,12 @@ namespace AlmeDex
                 isPollingStopped = false;
                 tmPoll.Enabled = true;
                 tmPoll.Start();
+                if (empfang == null)
+                {
+                    empfang = new System.Threading.Thread(Empfangen);
+                    empfang.IsBackground = true;
+                    empfang.Start();
+                }
                   
             }
             catch (Exception ex)
@@ -326,6 +332,27 @@ namespace AlmeDex
             }
 
 
+        }
+
+        private System.Threading.Thread empfang;
+
+        /// <summary>
+        /// Raises DataReceived as Windows does, once 3 bytes are waiting, until the port is gone.
+        /// </summary>
+        private void Empfangen()
+        {
+            while (serialPort != null)
+            {
+                try
+                {
+                    if (serialPort.IsOpen && serialPort.BytesToRead >= 3)
+                        serialPort_DataReceived(serialPort, null);
+                }
+                catch (Exception)
+                {
+                }
+                System.Threading.Thread.Sleep(10);
+            }
         }
 
         /// <summary>

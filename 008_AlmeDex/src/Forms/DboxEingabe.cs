@@ -14,7 +14,8 @@ namespace AlmeDex.Forms
         protected readonly Label lblTitel = new Label();
         protected readonly Label lblInfo = new Label();
         protected readonly TextBox txtEingabe = new TextBox();
-        private readonly string ws;
+        protected readonly Ziffernblock ziffernblock;
+        protected readonly string ws;
 
         public DboxEingabe(string caption, string ws)
         {
@@ -38,7 +39,8 @@ namespace AlmeDex.Forms
             btnCancel.Click += new EventHandler(btnCancel_Click);
             AcceptButton = btnOK;
             CancelButton = btnCancel;
-            Controls.AddRange(new Control[] { lblTitel, txtEingabe, lblInfo, new Ziffernblock(txtEingabe, 92, 130), btnOK, btnCancel });
+            ziffernblock = new Ziffernblock(txtEingabe, 92, 130);
+            Controls.AddRange(new Control[] { lblTitel, txtEingabe, lblInfo, ziffernblock, btnOK, btnCancel });
         }
 
         internal static readonly Font TouchFont = new Font("Microsoft Sans Serif", 15.75F, FontStyle.Bold);
@@ -65,6 +67,22 @@ namespace AlmeDex.Forms
             return b;
         }
 
+        /// <summary>The lists of the program's touch dialogs: one row selected, whole rows.</summary>
+        internal static ListView TouchList(string name, Rectangle bounds, params string[] columns)
+        {
+            ListView l = new ListView();
+            l.Name = name;
+            l.Bounds = bounds;
+            l.View = View.Details;
+            l.FullRowSelect = true;
+            l.HideSelection = false;
+            l.MultiSelect = false;
+            l.Font = new Font("Microsoft Sans Serif", 12F);
+            foreach (string c in columns)
+                l.Columns.Add(c, (bounds.Width - 4) / columns.Length);
+            return l;
+        }
+
         protected override void OnVisibleChanged(EventArgs e)
         {
             base.OnVisibleChanged(e);
@@ -72,17 +90,30 @@ namespace AlmeDex.Forms
                 txtEingabe.Focus();
         }
 
-        private void btnOK_Click(object sender, EventArgs e)
+        /// <summary>The answer of OK: "OK" with the entry; a dialog that answers otherwise overrides it.</summary>
+        protected virtual void AnswerOK()
         {
             KassePelrivexFilePCOM.WriteKasseFile("OK", txtEingabe.Text.Trim(), ws);
+        }
+
+        protected virtual void AnswerCancel()
+        {
+            KassePelrivexFilePCOM.WriteKasseFile("C", ws);
+        }
+
+        private void btnOK_Click(object sender, EventArgs e)
+        {
+            AnswerOK();
             txtEingabe.Text = string.Empty;
+            DialogResult = DialogResult.OK;
             Close();
         }
 
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            KassePelrivexFilePCOM.WriteKasseFile("C", ws);
+            AnswerCancel();
             txtEingabe.Text = string.Empty;
+            DialogResult = DialogResult.Cancel;
             Close();
         }
     }
