@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
@@ -6,6 +7,10 @@ using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using AlmeDex;
+
+// The front-ends that the tests start in this process share its statics and current folder, and
+// Windows Forms on Mono takes one program at a time: the tests run one after the other.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
 
 namespace AlmeDex.Tests
 {
@@ -23,10 +28,19 @@ namespace AlmeDex.Tests
         private Thread ui;
         private Process process;
         private Form clicked;
+        private readonly List<Form> seen = new List<Form>();
         private string oldDirectory;
 
-        public Backend()
+        private readonly string flags, chip;
+
+        /// <summary>
+        /// flags and chip are the start line's flags and chip reader fields (reader|port|baud|data
+        /// bits); the sections' colour is 17 (black on cyan).
+        /// </summary>
+        public Backend(string flags = "0000000", string chip = "||0|0")
         {
+            this.flags = flags;
+            this.chip = chip;
             Directory.CreateDirectory(Dir);
             foreach (string f in Directory.GetFiles(Path.Combine(Bin, "..", "..", "..", "..", "example")))
                 File.Copy(f, Path.Combine(Dir, Path.GetFileName(f)));
@@ -34,11 +48,16 @@ namespace AlmeDex.Tests
 
         private string[] Args
         {
-            get { return new[] { "001", "0000000|" + Dir + "|" + Dir + "|+|0|+|0|Test|||||0|0||||||0" }; }
+            get { return new[] { "001", flags + "|" + Dir + "|" + Dir + "|+|0|+|0|Test|||" + chip + "||||||17" }; }
         }
 
         public Backend StartHere()
         {
+            // The program's static settings start fresh, as in a process of its own.
+            foreach (System.Reflection.FieldInfo f in typeof(clsVariablen).GetFields(System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic))
+                if (!f.IsLiteral && !f.IsInitOnly)
+                    f.SetValue(null, f.FieldType.IsValueType ? Activator.CreateInstance(f.FieldType) : null);
+            typeof(clsVariablen).TypeInitializer.Invoke(null, null);
             oldDirectory = Environment.CurrentDirectory;
             Environment.CurrentDirectory = Dir;
             ui = new Thread(() => typeof(frmMaskenMain).Assembly.EntryPoint.Invoke(null, new object[] { Args }));
@@ -87,7 +106,9 @@ namespace AlmeDex.Tests
 
         public T Dialog<T>() where T : Form
         {
-            return Wait(() => OnUi(() => Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible)));
+            T dialog = Wait(() => OnUi(() => Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible)));
+            seen.Add(dialog);
+            return dialog;
         }
 
         public static Control Find(Form f, string name)
@@ -101,6 +122,52 @@ namespace AlmeDex.Tests
             clicked = f;
             foreach (string name in names)
                 main.BeginInvoke((Action)(() => ((Button)Find(f, name)).PerformClick()));
+        }
+
+        /// <summary>
+        /// Clicks the first button of a window that stays open which pick chooses (keys made at run
+        /// time have no name), once it is there.
+        /// </summary>
+        public void Press(Form f, Func<Button, bool> pick)
+        {
+            Button b = Wait(() => OnUi(() => Buttons(f).FirstOrDefault(x => x.Visible && pick(x))));
+            main.BeginInvoke((Action)b.PerformClick);
+        }
+
+        public void Press(Form f, string name)
+        {
+            Press(f, x => x.Name == name);
+        }
+
+        /// <summary>
+        /// Raises the window's Activated event, as a window manager does when the window comes to
+        /// the front (plain Xvfb has none).
+        /// </summary>
+        public void Activate(Form f)
+        {
+            OnUi(() => typeof(Form).GetMethod("OnActivated", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(f, new object[] { EventArgs.Empty }));
+        }
+
+        /// <summary>
+        /// Types on the keyboard into the window's focused control: a character message for each
+        /// character, a key message for each \r (Return). (The program's on-screen keys send their
+        /// keys by SendKeys, which Mono hands only to the window a window manager has activated.)
+        /// </summary>
+        public void Keyboard(Form f, string keys)
+        {
+            System.Reflection.MethodInfo wndProc = typeof(Control).GetMethod("WndProc", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            OnUi(() =>
+            {
+                Control c = f.ActiveControl;
+                foreach (char k in keys)
+                    wndProc.Invoke(c, new object[] { k == '\r' ? Message.Create(c.Handle, 0x100, (IntPtr)Keys.Return, IntPtr.Zero) : Message.Create(c.Handle, 0x102, (IntPtr)k, IntPtr.Zero) });
+                return true;
+            });
+        }
+
+        public static IEnumerable<Button> Buttons(Control c)
+        {
+            return c.Controls.Cast<Control>().SelectMany(x => (x is Button ? new[] { (Button)x } : new Button[0]).Concat(Buttons(x)));
         }
 
         public void Type(Form f, string digits)
@@ -133,6 +200,14 @@ namespace AlmeDex.Tests
         {
             if (main != null)
             {
+                // Closes the dialogs that the test left open, innermost first, each once its modal
+                // loop has ended, then disposes every window it met and ends the program.
+                foreach (Form f in OnUi(() => Application.OpenForms.Cast<Form>().Where(f => f != main && f.Modal).Reverse().ToArray()))
+                {
+                    main.Invoke((Action)f.Close);
+                    Wait(() => OnUi(() => !f.Modal));
+                }
+                main.Invoke((Action)(() => seen.ForEach(f => f.Dispose())));
                 main.BeginInvoke((Action)main.Close);
                 ui.Join(20000);
                 Environment.CurrentDirectory = oldDirectory;
