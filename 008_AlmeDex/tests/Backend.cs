@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
@@ -7,7 +8,8 @@ using System.Threading;
 using System.Windows.Forms;
 using AlmeDex;
 
-// The front-ends started in this process share the program's static state: one test at a time.
+// The front-ends that the tests start in this process share its statics and current folder, and
+// Windows Forms on Mono takes one program at a time: the tests run one after the other.
 [assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
 
 namespace AlmeDex.Tests
@@ -26,11 +28,19 @@ namespace AlmeDex.Tests
         private Thread ui;
         private Process process;
         private Form clicked;
-        private readonly System.Collections.Generic.HashSet<Form> seen = new System.Collections.Generic.HashSet<Form>();
+        private readonly List<Form> seen = new List<Form>();
         private string oldDirectory;
 
-        public Backend()
+        private readonly string flags, chip;
+
+        /// <summary>
+        /// flags and chip are the start line's flags and chip reader fields (reader|port|baud|data
+        /// bits); the sections' colour is 17 (black on cyan).
+        /// </summary>
+        public Backend(string flags = "0000000", string chip = "||0|0")
         {
+            this.flags = flags;
+            this.chip = chip;
             Directory.CreateDirectory(Dir);
             foreach (string f in Directory.GetFiles(Path.Combine(Bin, "..", "..", "..", "..", "example")))
                 File.Copy(f, Path.Combine(Dir, Path.GetFileName(f)));
@@ -38,11 +48,16 @@ namespace AlmeDex.Tests
 
         private string[] Args
         {
-            get { return new[] { "001", "0000000|" + Dir + "|" + Dir + "|+|0|+|0|Test|||||0|0||||||0" }; }
+            get { return new[] { "001", flags + "|" + Dir + "|" + Dir + "|+|0|+|0|Test|||" + chip + "||||||17" }; }
         }
 
         public Backend StartHere()
         {
+            // The program's static settings start fresh, as in a process of its own.
+            foreach (System.Reflection.FieldInfo f in typeof(clsVariablen).GetFields(System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic))
+                if (!f.IsLiteral && !f.IsInitOnly)
+                    f.SetValue(null, f.FieldType.IsValueType ? Activator.CreateInstance(f.FieldType) : null);
+            typeof(clsVariablen).TypeInitializer.Invoke(null, null);
             oldDirectory = Environment.CurrentDirectory;
             Environment.CurrentDirectory = Dir;
             ui = new Thread(() => typeof(frmMaskenMain).Assembly.EntryPoint.Invoke(null, new object[] { Args }));
@@ -109,6 +124,52 @@ namespace AlmeDex.Tests
                 main.BeginInvoke((Action)(() => ((Button)Find(f, name)).PerformClick()));
         }
 
+        /// <summary>
+        /// Clicks the first button of a window that stays open which pick chooses (keys made at run
+        /// time have no name), once it is there.
+        /// </summary>
+        public void Press(Form f, Func<Button, bool> pick)
+        {
+            Button b = Wait(() => OnUi(() => Buttons(f).FirstOrDefault(x => x.Visible && pick(x))));
+            main.BeginInvoke((Action)b.PerformClick);
+        }
+
+        public void Press(Form f, string name)
+        {
+            Press(f, x => x.Name == name);
+        }
+
+        /// <summary>
+        /// Raises the window's Activated event, as a window manager does when the window comes to
+        /// the front (plain Xvfb has none).
+        /// </summary>
+        public void Activate(Form f)
+        {
+            OnUi(() => typeof(Form).GetMethod("OnActivated", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(f, new object[] { EventArgs.Empty }));
+        }
+
+        /// <summary>
+        /// Types on the keyboard into the window's focused control: a character message for each
+        /// character, a key message for each \r (Return). (The program's on-screen keys send their
+        /// keys by SendKeys, which Mono hands only to the window a window manager has activated.)
+        /// </summary>
+        public void Keyboard(Form f, string keys)
+        {
+            System.Reflection.MethodInfo wndProc = typeof(Control).GetMethod("WndProc", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            OnUi(() =>
+            {
+                Control c = f.ActiveControl;
+                foreach (char k in keys)
+                    wndProc.Invoke(c, new object[] { k == '\r' ? Message.Create(c.Handle, 0x100, (IntPtr)Keys.Return, IntPtr.Zero) : Message.Create(c.Handle, 0x102, (IntPtr)k, IntPtr.Zero) });
+                return true;
+            });
+        }
+
+        public static IEnumerable<Button> Buttons(Control c)
+        {
+            return c.Controls.Cast<Control>().SelectMany(x => (x is Button ? new[] { (Button)x } : new Button[0]).Concat(Buttons(x)));
+        }
+
         public void Type(Form f, string digits)
         {
             Click(f, digits.Select(c => "btn" + c).ToArray());
@@ -139,11 +200,14 @@ namespace AlmeDex.Tests
         {
             if (main != null)
             {
-                // A dialog still open would keep its message loop (and the window thread) running;
-                // and dialogs shown modally are not disposed when they close.
-                main.Invoke((Action)(() => { foreach (Form f in seen.Where(f => f.Visible).ToList()) f.Close(); }));
-                Wait(() => OnUi(() => seen.All(f => !f.Visible)));
-                main.Invoke((Action)(() => { foreach (Form f in seen) f.Dispose(); }));
+                // Closes the dialogs that the test left open, innermost first, each once its modal
+                // loop has ended, then disposes every window it met and ends the program.
+                foreach (Form f in OnUi(() => Application.OpenForms.Cast<Form>().Where(f => f != main && f.Modal).Reverse().ToArray()))
+                {
+                    main.Invoke((Action)f.Close);
+                    Wait(() => OnUi(() => !f.Modal));
+                }
+                main.Invoke((Action)(() => seen.ForEach(f => f.Dispose())));
                 main.BeginInvoke((Action)main.Close);
                 ui.Join(20000);
                 Environment.CurrentDirectory = oldDirectory;
