@@ -4,8 +4,9 @@ using System.Windows.Forms;
 namespace AlmeDex
 {
     /// <summary>
-    /// State without a mask of its own. Message-box requests are answered with the stored data,
-    /// KasseSetMBOX and HandleMask2 do nothing, and most other members throw.
+    /// State of a received message: CreateMask shows its lines in the message box. Message-box
+    /// requests are answered with the stored data, KasseSetMBOX and HandleMask2 do nothing, and most
+    /// other members throw.
     /// </summary>
     public class clsMessageEmpfangen : IKassePelrivexState
     {
@@ -30,7 +31,9 @@ namespace AlmeDex
         {
             try
             {
-                
+                // The received message lines, shown in the message box; its OK answers "OK".
+                OD.KasseDaten.Messageboxdaten = new PelrivexKasseMessageBox("Nachricht", string.Join(Environment.NewLine, OD.KasseDaten.KasseList.ToArray()), MessageBoxButtons.OK, MessageBoxIcon.Information, 0);
+                clsHelpFunc.ShowMessageBox(OD);
             }
             catch (Exception ex)
             {

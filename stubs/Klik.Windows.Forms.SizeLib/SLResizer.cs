@@ -61,6 +61,9 @@ namespace Klik.Windows.Forms.SizeLib.v3
         private void MainContainer_Resize(object sender, EventArgs e)
         {
             Size now = mainContainer.ClientSize;
+            // Before the window exists its size changes only by the form's own auto-scaling, which
+            // scales the controls itself.
+            if (!mainContainer.IsHandleCreated) { lastSize = now; return; }
             if (now.Width == 0 || now.Height == 0 || lastSize.Width == 0 || lastSize.Height == 0 || now == lastSize) return;
             double fx = (double)now.Width / lastSize.Width, fy = (double)now.Height / lastSize.Height;
             Size start = MainContainerStartSize.IsEmpty ? lastSize : MainContainerStartSize;
