@@ -22,8 +22,10 @@ namespace AlmeDex
             string path = clsVariablen.GetPathOfKasse(false) + "kassa.exe";
             try
             {
-                FileStream fs = File.Open(tempPath, FileMode.Open, FileAccess.ReadWrite);
-                fs.Close();
+                // Mono shares no open mode between processes: a back end there holds a lock on the
+                // marker, which Lock then refuses (IOException) as Windows refuses the open file.
+                using (FileStream fs = File.Open(tempPath, FileMode.Open, FileAccess.ReadWrite))
+                    fs.Lock(0, 1);
                 // When c:\wkckasse exists, that installation is used and its folder is passed as a
                 // second argument.
                 if (Directory.Exists(@"c:\wkckasse"))
@@ -101,7 +103,9 @@ namespace AlmeDex
             {
                 // Returns true when the marker could be deleted. File.Delete does not throw for a
                 // missing file, so a missing marker also returns true. An IOException, such as a
-                // file still held by the back end, returns false.
+                // file still held (under Mono: locked) by the back end, returns false.
+                using (FileStream fs = File.Open(tempPath, FileMode.OpenOrCreate, FileAccess.ReadWrite))
+                    fs.Lock(0, 1);
                 File.Delete(tempPath);
                 return true;
             }

@@ -11,10 +11,11 @@ using Splash = AlmeDex.SplashScreen.SplashScreen;
 namespace AlmeDex
 {
     /// <summary>
-    /// The front-end's main window. Its start reads the settings (maske.ini in the current folder,
-    /// param.ini beside the program's till path), takes the back end's start line (SetInitData: the
-    /// working folder in field 1, the article folder in field 2), loads the back end's files and
-    /// then polls code-maske&lt;ws&gt;.txt, handing each instruction to the PelrivexKasseDevice. It
+    /// The front-end's main window. Its start reads the settings (maske.ini and param.ini in the
+    /// current folder, which is the till folder), takes the back end's start line (SetInitData: the
+    /// working folder in field 1, the article folder in field 2), loads the back end's files,
+    /// starts the back end if it isn't running (clsCheckKasse), then polls code-maske&lt;ws&gt;.txt,
+    /// handing each instruction to the PelrivexKasseDevice, and ends when the back end stops. It
     /// also runs the key lock of a login (InitSerialSchloss).
     /// </summary>
     public class frmMaskenMain : Form
@@ -29,6 +30,7 @@ namespace AlmeDex
         private readonly clsReadIni ini;
         private readonly PelrivexKasseDevice device;
         private readonly System.Windows.Forms.Timer tmCodeMaske = new System.Windows.Forms.Timer();
+        private readonly System.Windows.Forms.Timer tmCheckKasse = new System.Windows.Forms.Timer();
         private InterfaceSchloss schloss;
 
         public frmMaskenMain(string ws, string initData)
@@ -45,7 +47,8 @@ namespace AlmeDex
             if (initData != null)
                 daten.SetInitData(initData);
             clsVariablen.Path = daten.Arbeitsverzeichnis ?? string.Empty;
-            clsVariablen.curExePath = Application.ExecutablePath;
+            // The till folder (param.ini, kassa.exe, WS<ws>\prstart.bew) is the current folder.
+            clsVariablen.curExePath = Environment.CurrentDirectory + "\\" + Path.GetFileName(Application.ExecutablePath);
             clsVariablen.Workstation = WriteLog.Workstation = ws;
             clsVariablen.HeaderList = ini.HeaderList;
             clsVariablen.FontSizeListView = ini.FontSize;
@@ -83,9 +86,13 @@ namespace AlmeDex
                 WindowState = FormWindowState.Maximized;
             StartPosition = FormStartPosition.Manual;
             Location = new Point(daten.Xpos, daten.Ypos);
+            if (!clsVariablen.DoNotCheckKasseStart)
+                clsCheckKasse.StartKasseIfNotRunning(ws);
             device.PowerOn();
             tmCodeMaske.Interval = 100;
             tmCodeMaske.Tick += new EventHandler(tmCodeMaske_Tick);
+            tmCheckKasse.Interval = 2000;
+            tmCheckKasse.Tick += new EventHandler(tmCheckKasse_Tick);
             Splash.CloseSplashScreen();
         }
 
@@ -93,6 +100,14 @@ namespace AlmeDex
         {
             base.OnShown(e);
             tmCodeMaske.Enabled = true;
+            tmCheckKasse.Enabled = true;
+        }
+
+        /// <summary>Ends the front-end once the back end has stopped.</summary>
+        private void tmCheckKasse_Tick(object sender, EventArgs e)
+        {
+            if (clsCheckKasse.EndMaskeIfKasseNotRunning(device.WS, this, false))
+                Close();
         }
 
         /// <summary>
