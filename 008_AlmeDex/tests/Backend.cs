@@ -7,6 +7,9 @@ using System.Threading;
 using System.Windows.Forms;
 using AlmeDex;
 
+// The front-end's state is static (one front-end a process): its tests run one after another.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace AlmeDex.Tests
 {
     /// <summary>
@@ -46,6 +49,12 @@ namespace AlmeDex.Tests
             ui.Start();
             main = Wait(() => Application.OpenForms.OfType<frmMaskenMain>().FirstOrDefault(f => f.Visible));
             return this;
+        }
+
+        /// <summary>The front-end's process (StartProcess).</summary>
+        public Process Process
+        {
+            get { return process; }
         }
 
         public Backend StartProcess(string preload)
