@@ -25,6 +25,13 @@ namespace AlmeDex
         private readonly clsDboxGaDisp gaDisp;
         private readonly clsBonierfenster bonierfenster;
         private readonly clsDboxTischUebergabe tischUebergabe;
+        private readonly clsZimmerList zimmerList;
+        private readonly clsDboxFunktionen funktionen;
+        private readonly clsSplitten splitten;
+        private readonly clsBelegteTische belegteTische;
+        private readonly clsDboxZlDisp zlDisp;
+        private readonly clsInterneKonten interneKonten;
+        private readonly clsMessageEmpfangen messageEmpfangen;
 
         public PelrivexKasseDevice(string ws, PelrivexKasseDaten kasseDaten)
         {
@@ -40,6 +47,13 @@ namespace AlmeDex
             gaDisp = new clsDboxGaDisp(this);
             bonierfenster = new clsBonierfenster(this);
             tischUebergabe = new clsDboxTischUebergabe(this);
+            zimmerList = new clsZimmerList(this);
+            funktionen = new clsDboxFunktionen(this);
+            splitten = new clsSplitten(this);
+            belegteTische = new clsBelegteTische(this);
+            zlDisp = new clsDboxZlDisp(this);
+            interneKonten = new clsInterneKonten(this);
+            messageEmpfangen = new clsMessageEmpfangen(this);
             state = powerOn;
         }
 
@@ -72,6 +86,11 @@ namespace AlmeDex
         /// in hundredths); REFRESH-TISCH* hands its list lines to it as the table's positions,
         /// REFRESH-SPLITT1 keeps them for splitting the bill; SHOW-DBOXTISCHUEBERGABE hands Daten
         /// line 2 (a field to put the cursor in once the dialog is open).
+        /// ZLDISP fills the chef's or the table functions' list, else shows the open tables. A
+        /// message received (clsMessageEmpfangen), the waiter overview, the stock, payment and
+        /// system lists show without a state of their own; SHOW-KASSE brings the back end's window
+        /// to front. ZADISP in the order window is the order window's. ORDISP's line 2 is the
+        /// data that DboxBelegteTische reads from Daten.
         /// </summary>
         public void HandleInstruction(string instruction, string data)
         {
@@ -88,7 +107,68 @@ namespace AlmeDex
                     CreateMask(anmeldung);
                     break;
                 case "SHOW-DBOXZLDISP":
+                    if (state == funktionen || state == anmeldung && KasseDaten.ActualForm is DBoxCodeChef)
+                        state.HandleDaten(this);
+                    else
+                        CreateMask(zlDisp);
+                    break;
+                case "SHOW-DBOXTISCHFUNKTIONEN":
+                    CreateMask(funktionen);
+                    break;
+                case "SHOW-DBOXBONSTATUS":
+                case "INS1":
+                case "INS2":
+                case "UPD1":
+                case "UPD2":
+                case "DEL1":
+                case "DEL2":
+                case "SHOW-TISCH":
                     state.HandleDaten(this);
+                    break;
+                case "SHOW-DBOXMESSAGESENDEN":
+                    KasseDaten.Daten = "SHOWMESSAGE";
+                    funktionen.HandleDaten(this);
+                    break;
+                case "SHOW-DBOXMESSAGEEMPFANGEN":
+                    messageEmpfangen.CreateMask(this);
+                    break;
+                case "REFRESH-SPLITT1":
+                    bonierfenster.BonierListe = KasseDaten.KasseList;
+                    splitten.HandleMask(this);
+                    break;
+                case "SHOW-DBOXSPLITT":
+                    CreateMask(splitten);
+                    break;
+                case "REFRESH-GANAMEZI":
+                    // The room lines, read from the instruction's copy (its first line is skipped).
+                    clsHelpFunc.LoadZimmerToDataTable(clsVariablen.GetPath + "code-maske" + WS + ".sav");
+                    break;
+                case "SHOW-DBOXZIMMER":
+                    CreateMask(zimmerList);
+                    break;
+                case "SHOW-DBOXORDISP":
+                    KasseDaten.Daten = data;
+                    CreateMask(belegteTische);
+                    break;
+                case "SHOW-DBOXKIDISP":
+                    CreateMask(interneKonten);
+                    break;
+                case "SHOW-DBOXKEDISP":
+                    new DboxBedienerUebersicht(this).ShowDialog();
+                    break;
+                case "SHOW-DBOXLAGDISP":
+                    new DboxZlDisp(this).ShowDialog();
+                    break;
+                case "SHOW-DBOXZADISP":
+                    if (state == bonierfenster)
+                        goto default;
+                    new DboxZlDisp(this, true).ShowDialog();
+                    break;
+                case "SHOW-DBOXSYSINFO":
+                    new Forms.DboxSystemInfo(this).ShowDialog();
+                    break;
+                case "SHOW-KASSE":
+                    clsHelpFunc.BringExternWindowToFront(WS);
                     break;
                 case "SHOW-DBOX3BUTTONS":
                     CreateMask(dbox2Buttons);
@@ -156,9 +236,6 @@ namespace AlmeDex
                     KasseDaten.Daten = "REFRESH";
                     if (state == bonierfenster)
                         bonierfenster.HandleMask2(this);
-                    break;
-                case "REFRESH-SPLITT1":
-                    bonierfenster.BonierListe = KasseDaten.KasseList;
                     break;
                 case "SHOW-DBOXTISCHUEBERGABE":
                     KasseDaten.Daten = data;

@@ -67,6 +67,12 @@ namespace AlmeDex.Tests
             return this;
         }
 
+        /// <summary>The front-end's process (StartProcess).</summary>
+        public Process Process
+        {
+            get { return process; }
+        }
+
         public Backend StartProcess(string preload)
         {
             ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + Path.Combine(Bin, "AlmeDex.exe") + "\" " + string.Join(" ", Args.Select(a => "\"" + a + "\"")));
