@@ -54,7 +54,7 @@ namespace KeyboardClassLibrary
         // key: the SendKeys text (null: the caption itself; "": the Shift key).
         void Add(string caption, string key, int x, int y, int w, int h)
         {
-            var b = new Button { Text = caption, Bounds = new Rectangle(x, y, w - 2, h - 2), TabStop = false,
+            var b = new Key { Text = caption, Bounds = new Rectangle(x, y, w - 2, h - 2), TabStop = false,
                 BackColor = SystemColors.Window, Font = new Font(FontFamily.GenericSansSerif, Math.Max(8f, h / 4f)) };
             b.Click += delegate
             {
@@ -65,5 +65,17 @@ namespace KeyboardClassLibrary
         }
 
         protected override void OnResize(EventArgs e) { base.OnResize(e); Build(); }
+
+        // A key pressed with the mouse takes no focus from the text box that the host types into.
+        class Key : Button
+        {
+            protected override void WndProc(ref Message m)
+            {
+                bool press = m.Msg == 0x201 || m.Msg == 0x203; // WM_LBUTTONDOWN, WM_LBUTTONDBLCLK
+                if (press) SetStyle(ControlStyles.Selectable, false);
+                base.WndProc(ref m);
+                if (press) SetStyle(ControlStyles.Selectable, true);
+            }
+        }
     }
 }
