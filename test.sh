@@ -8,10 +8,7 @@ trap '"$ROOT/tools/servers.sh" stop; kill $XVFB_PID' EXIT
 passed=0; failed=0
 for dll in $(ls */tests/bin/Debug/net48/*.Tests.dll | sort); do
   out=$(mktemp); xml=$(mktemp)
-  for try in 1 2; do   # once more when the X server refused the connection (seen now and then under load)
-    (cd "$(dirname "$dll")" && timeout 900 mono "$XUNIT" "$(basename "$dll")" -noshadow -xml "$xml") >"$out" 2>&1
-    grep -q "Could not open display" "$out" || break
-  done
+  (cd "$(dirname "$dll")" && timeout 900 mono "$XUNIT" "$(basename "$dll")" -noshadow -xml "$xml") >"$out" 2>&1
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   if [ -z "$p" ]; then p=0; f=1; fi

@@ -25,11 +25,12 @@ export PGHOST=127.0.0.1 PGPORT=${PGPORT:-5433} PGUSER=postgres
 export NTLM_USER_FILE=${NTLM_USER_FILE:-$ROOT/stubs/SqlServer/ntlm_user}
 NUGET=${NUGET_PACKAGES:-$HOME/.nuget/packages}
 XUNIT="$NUGET/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-# start_x [wm]: a private Xvfb on a free display for this run (DISPLAY set, stopped on exit); with "wm" also a
+# start_x [wm]: a private Xvfb on a free display for this run (DISPLAY set, stopped on exit; -noreset: the server
+# would reset when its last client leaves and drop the connections that come meanwhile); with "wm" also a
 # window manager (openbox), which activates windows and takes keys to them as on a desktop.
 start_x() {
   local f; f=$(mktemp)
-  Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$f" >/dev/null 2>&1 &
+  Xvfb -displayfd 3 -noreset -screen 0 1280x1024x24 -nolisten tcp 3>"$f" >/dev/null 2>&1 &
   XVFB_PID=$!
   for i in $(seq 100); do [ -s "$f" ] && break; sleep 0.1; done
   export DISPLAY=:$(cat "$f"); rm -f "$f"
