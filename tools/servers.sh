@@ -20,8 +20,7 @@ start)
     psql -qAt -d postgres -c "SELECT 1 FROM pg_database WHERE datname='$db'" | grep -q 1 || createdb "$db"
     psql -q -v ON_ERROR_STOP=1 -d "$db" -f "$f" >/dev/null || { echo "schema $f failed"; exit 1; }
   done
-  PGHOST=${PGHOST:-127.0.0.1} PGUSER=${PGUSER:-postgres} \
-    mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe "${TDSPORT:-1433}" >"$DATA/sqlserver.log" 2>&1 &
+  mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe "${TDSPORT:-1433}" >"$DATA/sqlserver.log" 2>&1 &
   echo $! > "$STATE/sqlserver.pid"
   for i in $(seq 100); do grep -qs listening "$DATA/sqlserver.log" || ! kill -0 $! 2>/dev/null && break; sleep 0.1; done
   grep -qs listening "$DATA/sqlserver.log" || { echo "SQL Server stand-in did not start:"; cat "$DATA/sqlserver.log"; }

@@ -5,16 +5,15 @@ CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
 PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat openbox"
+SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
-  SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
   $SUDO apt-get update -q >/dev/null && DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y -q $missing >/dev/null || { echo "could not install:$missing"; exit 1; }
 fi
 # The German UTF-8 locale that the runs use (Mono's console and GTK read it from the C library).
-locale -a 2>/dev/null | grep -qi '^de_DE.utf8$' || { SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo; $SUDO localedef -i de_DE -f UTF-8 de_DE.UTF-8; }
+locale -a 2>/dev/null | grep -qi '^de_DE.utf8$' || $SUDO localedef -i de_DE -f UTF-8 de_DE.UTF-8
 # CUPS with a PDF printer (cups-pdf, pages into ~/PDF) as the default printer, for the table plan's print.
-SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
 pgrep -x cupsd >/dev/null || $SUDO /usr/sbin/cupsd
 lpstat -d 2>/dev/null | grep -q ': PDF$' || { $SUDO lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd && $SUDO lpadmin -d PDF; } 2>/dev/null
 if [ -z "$KASSE_NOBUILD" ]; then
