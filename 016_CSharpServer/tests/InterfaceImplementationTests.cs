@@ -189,11 +189,16 @@ public class InterfaceImplementationTests : IDisposable
     Assert.Equal(-1, server.GetAttrib("bon.txt"));
   }
 
+  // GetFileDate answers the date of the file IsFileExisting looked up last (none for a missing one).
   [Fact]
-  public void File_size_or_zero_and_no_date()
+  public void File_size_or_zero_and_its_date()
   {
-    Datei("gross.txt", "12345");
+    File.SetLastWriteTime(Datei("gross.txt", "12345"), new DateTime(2024, 1, 5, 10, 30, 0));
+    File.SetLastWriteTime(Datei("leer.txt"), new DateTime(2023, 12, 31, 23, 59, 58));
     Assert.Equal(5, server.IsFileExisting(kasse + "\\gross.txt"));
+    Assert.Equal("05.01.2024 10:30:00", server.GetFileDate());
+    Assert.Equal(0, server.IsFileExisting(kasse + "\\leer.txt"));
+    Assert.Equal("31.12.2023 23:59:58", server.GetFileDate());
     Assert.Equal(0, server.IsFileExisting(kasse + "\\fehlt.txt"));
     Assert.Equal("", server.GetFileDate());
   }

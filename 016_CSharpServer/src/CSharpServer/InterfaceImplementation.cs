@@ -831,9 +831,11 @@ namespace CSharpServer
     {
       try
       {
+        fileDate = string.Empty;
         if (File.Exists(filepath))
         {
           FileInfo fi =new FileInfo(filepath);
+          fileDate = fi.LastWriteTime.ToString();
 
           if (fi.Length>0)
           {
