@@ -90,7 +90,8 @@ namespace DorraVo {
 
         public void StartMaske(string wsnr) {
             try {
-
+                ws = wsnr;
+                new Thread(new ThreadStart(StartMaskeThread)).Start();
             } catch (Exception ex) {
                 MessageBox.Show("Funktion StartMaske: " + ex.Message);
             }
@@ -98,7 +99,7 @@ namespace DorraVo {
 
         private void StartMaskeThread() {
             try {
-
+                System.Diagnostics.Process.Start(System.IO.Directory.GetCurrentDirectory() + "\\AlmeDex.exe", ws);
             } catch (Exception ex) {
                 MessageBox.Show("Funktion StartMaske: " + ex.Message);
             }

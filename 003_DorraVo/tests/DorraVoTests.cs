@@ -1,5 +1,7 @@
 using System;
+using System.Diagnostics;
 using System.IO;
+using System.Threading;
 using DorraVo;
 using Xunit;
 
@@ -137,6 +139,27 @@ public class DorraVoTests
         finally
         {
             Directory.Delete("ws" + ws, true);
+        }
+    }
+
+    // The front-end of the till folder (here a script in its place) is started for the workstation.
+    [Fact]
+    public void StartMaske_starts_the_front_end_of_the_till_folder_for_the_workstation()
+    {
+        File.WriteAllText("AlmeDex.exe", "#!/bin/sh\necho \"$@ $(pwd)\" > maske.txt\n");
+        Process.Start("chmod", "+x AlmeDex.exe").WaitForExit();
+        try
+        {
+            ifsql.StartMaske("001");
+            string started = "";
+            for (int i = 0; i < 100 && started == ""; i++, Thread.Sleep(100))
+                started = File.Exists("maske.txt") ? File.ReadAllText("maske.txt").Trim() : "";
+            Assert.Equal("001 " + Directory.GetCurrentDirectory(), started);
+        }
+        finally
+        {
+            File.Delete("AlmeDex.exe");
+            File.Delete("maske.txt");
         }
     }
 }
