@@ -56,6 +56,19 @@ public class FrmLayoutTests
             new object[] { new DragEventArgs(new DataObject(b), 0, s.X, s.Y, DragDropEffects.Move, DragDropEffects.Move) });
     }
 
+    // A press and release of the left mouse button at (5, 5) of a button, handed to it as the window
+    // system does (Mono's message queue), so that a drag the press starts takes the release.
+    static void MouseClick(Button b)
+    {
+        Assembly forms = typeof(Control).Assembly;
+        Type msg = forms.GetType("System.Windows.Forms.Msg");
+        MethodInfo post = forms.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage",
+            BindingFlags.Static | BindingFlags.NonPublic, null, new[] { typeof(IntPtr), msg, typeof(IntPtr), typeof(IntPtr) }, null);
+        post.Invoke(null, new object[] { b.Handle, Enum.ToObject(msg, 0x201), (IntPtr)1, (IntPtr)0x50005 });
+        post.Invoke(null, new object[] { b.Handle, Enum.ToObject(msg, 0x202), IntPtr.Zero, (IntPtr)0x50005 });
+        Application.DoEvents();
+    }
+
     [Fact]
     public void Buttons_added_moved_and_deleted_for_a_sparte_are_saved_and_open_again_from_buttons_xml()
     {
@@ -65,7 +78,7 @@ public class FrmLayoutTests
         Button schnitzel = Buttons(f).Single(b => (string)b.Tag == "102");
         Drop(f, schnitzel, new Point(200, 150));
         Click(f, "btnDelete");
-        Buttons(f).Single(b => (string)b.Tag == "101").PerformClick();
+        MouseClick(Buttons(f).Single(b => (string)b.Tag == "101"));
         Click(f, "btnDelete");
         schnitzel.PerformClick();
         Click(f, "btnSaveLayout");

@@ -98,11 +98,13 @@ namespace WeldeRix
         }
  
         /// <summary>
-        /// The button itself is the drag data, so the drop handlers move this same instance.
+        /// The button itself is the drag data, so the drop handlers move this same instance. In
+        /// delete mode no drag starts, which would take the mouse-up and with it the Click.
         /// </summary>
         void button1_MouseDown(object sender, MouseEventArgs e)
         {
-            ((Button)sender).DoDragDrop((System.Windows.Forms.Button)sender, DragDropEffects.Move);
+            if (!bDelete)
+                ((Button)sender).DoDragDrop((System.Windows.Forms.Button)sender, DragDropEffects.Move);
         }
  
         private void Form1_DragOver(object sender, DragEventArgs e)
