@@ -4,7 +4,7 @@
 CALLER_PWD=$PWD
 cd "$(dirname "${BASH_SOURCE[0]}")/.."
 ROOT=$PWD
-PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat openbox"
+PACKAGES="locales mono-complete xvfb xauth libgdiplus postgresql msitools wixl gss-ntlmssp cups printer-driver-cups-pdf socat openbox trayer"
 SUDO=""; [ "$(id -u)" != 0 ] && SUDO=sudo
 missing=""
 for p in $PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
@@ -26,12 +26,13 @@ NUGET=${NUGET_PACKAGES:-$HOME/.nuget/packages}
 XUNIT="$NUGET/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 # start_x [wm]: a private Xvfb on a free display for this run (DISPLAY set, stopped on exit; -noreset: the server
 # would reset when its last client leaves and drop the connections that come meanwhile); with "wm" also a
-# window manager (openbox), which activates windows and takes keys to them as on a desktop.
+# window manager (openbox), which activates windows and takes keys to them as on a desktop, and a system tray (trayer)
+# for the programs' tray icons.
 start_x() {
   local f; f=$(mktemp)
   Xvfb -displayfd 3 -noreset -screen 0 1280x1024x24 -nolisten tcp 3>"$f" >/dev/null 2>&1 &
   XVFB_PID=$!
   for i in $(seq 100); do [ -s "$f" ] && break; sleep 0.1; done
   export DISPLAY=:$(cat "$f"); rm -f "$f"
-  [ "$1" = wm ] && { openbox >/dev/null 2>&1 & }
+  [ "$1" = wm ] && { openbox >/dev/null 2>&1 & trayer >/dev/null 2>&1 & }
 }
