@@ -79,9 +79,11 @@ namespace AlmeDex
 
         /// <summary>
         /// A dialog instruction switches to its state and opens the dialog (modal: instructions that
-        /// arrive meanwhile are handled inside); a data instruction goes to the current state.
+        /// arrive meanwhile are handled inside; a dialog over the order window gives the state back
+        /// to it once closed); a data instruction goes to the current state.
         /// SHOW-MBOX shows a message box (line 2: MessageBoxButtons value|text) through the current
-        /// state, or through clsShowMessageBox while a key lock is in use. SHOW-DBOXBONIEREN opens
+        /// state (the start state where that shows none), or through clsShowMessageBox while a key
+        /// lock is in use. SHOW-DBOXBONIEREN opens
         /// the order window on the record of line 2, which it reads from Daten (field 24: the table
         /// in hundredths); REFRESH-TISCH* hands its list lines to it as the table's positions,
         /// REFRESH-SPLITT1 keeps them for splitting the bill; SHOW-DBOXTISCHUEBERGABE hands Daten
@@ -182,7 +184,8 @@ namespace AlmeDex
                     KasseDaten.Daten2 = mbox[mbox.Length - 1];
                     KasseDaten.Messageboxdaten = new PelrivexKasseMessageBox("Info", KasseDaten.Daten2,
                         mbox.Length > 1 ? (MessageBoxButtons)int.Parse(mbox[0]) : MessageBoxButtons.OK, MessageBoxIcon.None, 0);
-                    (KasseDaten.SchlossAktiviert ? showMessageBox : state).KasseSetMBOX(this);
+                    (KasseDaten.SchlossAktiviert ? showMessageBox : state == retrZi || state == rechnungsDruck || state == zimmerList
+                        || state == splitten ? powerOn : state).KasseSetMBOX(this);
                     break;
                 // The invoice (clsRechnungsDruck) and what follows it; the address of a bill in
                 // correction goes to the correction.
@@ -269,8 +272,11 @@ namespace AlmeDex
 
         private void CreateMask(IKassePelrivexState next)
         {
+            IKassePelrivexState previous = state;
             state = next;
             state.CreateMask(this);
+            if (previous == bonierfenster)
+                state = previous;
         }
     }
 }

@@ -115,5 +115,22 @@ namespace AlmeDex.Tests
                 Assert.Equal(new[] { "OK", "77|" }, b.Answer());
             }
         }
+
+        [Fact]
+        public void MessageBoxAfterAClosedDialogIsShownAndAnswered()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                b.Send("SHOW-DBOXRETRZI");
+                frmShowDboxRetr zimmer = b.Dialog<frmShowDboxRetr>();
+                b.Type(zimmer, "99");
+                b.Click(zimmer, "btnOK");
+                Assert.Equal(new[] { "OK", "99|" }, b.Answer());
+
+                b.Send("SHOW-MBOX", "0|Zimmer 99 ist nicht belegt");
+                b.Click(b.Dialog<frmShowMessageBox>(), "btnOK");
+                Assert.Equal(new[] { "OK" }, b.Answer());
+            }
+        }
     }
 }

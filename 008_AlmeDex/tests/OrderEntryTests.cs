@@ -167,6 +167,23 @@ namespace AlmeDex.Tests
         }
 
         [Fact]
+        public void PositionsReachTheWindowAgainAfterADialogOverIt()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                b.Send("REFRESH-TISCH", Position("00001", "Cola 0,3", 2, 280));
+                DboxBonieren w = Open(b);
+                b.Send("SHOW-DBOX3BUTTONS", "Bon drucken?|Ja|Nein|");
+                b.Click(b.Dialog<frmShow3Buttons>(), "btn1");
+                Assert.Equal(new[] { "OK", "1|" }, b.Answer());
+                b.Press(w, x => "102".Equals(x.Tag));
+                Assert.Equal("BONIERUNG", b.Answer()[0]);
+                Refreshed(b, w, Position("00001", "Cola 0,3", 2, 280), Position("00002", "Apfelsaft 0,3", 1, 260));
+                Assert.Equal(new[] { "Cola 0,3", "Apfelsaft 0,3" }, Rows(b, w));
+            }
+        }
+
+        [Fact]
         public void DiscountOnThePosition()
         {
             using (Backend b = new Backend().StartHere())
