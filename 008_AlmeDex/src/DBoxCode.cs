@@ -27,13 +27,12 @@ namespace AlmeDex
         }
 
         /// <summary>
-        /// Shows the back end's message (Daten2), for example a wrong code, and acknowledges it with
-        /// "OK".
+        /// Shows the back end's message box (Messageboxdaten), for example a wrong code, and answers
+        /// the button chosen.
         /// </summary>
         public void SetMessageBox()
         {
-            new frmShowMessageBox(_MKD.KasseDaten.Daten2, "Achtung", MessageBoxButtons.OK).ShowDialog();
-            KassePelrivexFilePCOM.WriteKasseFile("OK", _MKD.WS);
+            clsHelpFunc.ShowMessageBox(_MKD);
         }
     }
 }

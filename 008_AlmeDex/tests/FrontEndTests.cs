@@ -38,6 +38,25 @@ namespace AlmeDex.Tests
         }
 
         [Fact]
+        public void MessageBoxAfterTheLoginOffersTheButtonsAsked()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                b.Send("SHOW-DBOXANMELDUNG", Anmeldung);
+                DBoxCode code = b.Dialog<DBoxCode>();
+                b.Type(code, "1234");
+                b.Click(code, "btnOK");
+                Assert.Equal(new[] { "OK", "1234|" }, b.Answer());
+
+                b.Send("SHOW-MBOX", (int)MessageBoxButtons.YesNo + "|Tagesabschluss jetzt?");
+                frmShowMessageBox box = b.Dialog<frmShowMessageBox>();
+                Assert.Equal(new[] { "Ja", "Nein" }, b.OnUi(() => Backend.Buttons(box).Select(x => x.Text).ToArray()));
+                b.Click(box, "btnNo");
+                Assert.Equal(new[] { "N" }, b.Answer());
+            }
+        }
+
+        [Fact]
         public void ChefLogsInAndSeesHisList()
         {
             using (Backend b = new Backend().StartHere())
