@@ -1,5 +1,7 @@
 using System;
+using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using AlmeDex.Forms;
 using Xunit;
@@ -141,6 +143,26 @@ namespace AlmeDex.Tests
                 b.OnUi(() => ((ListBox)Backend.Find(text, "lstTexte")).SelectedIndex = 1);
                 b.Click(text, "btnOK");
                 Assert.Equal(new[] { "OK", "2|" }, b.Answer());
+            }
+        }
+
+        [Fact]
+        public void EmptyPriceIsRefusedAndTheDialogStaysOpen()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                Open(b);
+                b.Send("SHOW-DBOXPREIS", "Tagesempfehlung");
+                DboxPreis preis = b.Dialog<DboxPreis>();
+                b.Click(preis, "btnOK");
+                Form fehler = Backend.Wait(() => b.OnUi(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")));
+                // The order window's message (Mono's message box keeps its text in msgbox_text), and no answer.
+                Assert.StartsWith("Fehler bei der Eingabe", (string)fehler.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(fehler));
+                Assert.False(File.Exists(Path.Combine(b.Dir, "maske-code001.txt")));
+                b.OnUi(() => { fehler.Close(); return true; });
+                b.Type(preis, "9");
+                b.Click(preis, "btnOK");
+                Assert.Equal(new[] { "OK", "0000900|" }, b.Answer());
             }
         }
 

@@ -103,7 +103,17 @@ namespace AlmeDex.Forms
 
         private void btnOK_Click(object sender, EventArgs e)
         {
-            AnswerOK();
+            try
+            {
+                AnswerOK();
+            }
+            catch (Exception ex) when (ex is FormatException || ex is OverflowException)
+            {
+                // An entry that is no number is refused as the order window refuses one: no answer,
+                // the dialog stays open.
+                MessageBox.Show("Fehler bei der Eingabe " + ex.Message);
+                return;
+            }
             txtEingabe.Text = string.Empty;
             DialogResult = DialogResult.OK;
             Close();
