@@ -721,8 +721,8 @@ Partial Public Class frmTischplan
   End Sub
 
   ''' <summary>
-  ''' The selected position is looked up in alBelegte_Tische, so the list box and that list must
-  ''' keep the same order. If the index lies past its end, 0 is handed on.
+  ''' The selected entry is read from the list box itself: alBelegte_Tische, which filled it, is read
+  ''' anew after that (every tick of timerBelegteTische, every rebuild) and then holds other tables.
   ''' </summary>
   Private Sub lstbPseudotische_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstbPseudotische.Click
     Dim indexpt As Integer = 0
@@ -732,8 +732,8 @@ Partial Public Class frmTischplan
     If selectedIndex = -1 Then
       Exit Sub
     End If
-    If Not alBelegte_Tische.Count = 0 Then
-      For Each listBoxSelectedValue In alBelegte_Tische
+    If Not lstbPseudotische.Items.Count = 0 Then
+      For Each listBoxSelectedValue In lstbPseudotische.Items
         If indexpt = selectedIndex Then
           aktpseudotische = CDbl(Trim(listBoxSelectedValue))
           Exit For

@@ -29,7 +29,12 @@ Public Class BelegteTische
     <Fact>
     Public Sub Pseudotisch_waehlen()
         Anlegen("INSERT INTO BelegteTische VALUES (1100, '01', '01', '')", "INSERT INTO BelegteTische VALUES (9900, '01', '01', '')")
-        Dim p = Oeffnen()
+        Dim p = Oeffnen(kellnerschloss:=True)
+        p.timerBelegteTische.Enabled = True ' as the host opens it: the waiter locks are read every second
+        Dim bis = Now.AddSeconds(1.5)
+        While Now < bis
+            Application.DoEvents()
+        End While
         Klick(p, "btnPseudotische")
         Dim liste = CType(K(p, "lstbPseudotische"), ListBox)
         Assert.Equal({"99"}, liste.Items.Cast(Of String)().Select(Function(t) t.Trim()))
