@@ -1594,7 +1594,7 @@ Public Class OvalButton
     ''' <summary>
     ''' Every resize that reaches here sets the size back to xWidth × xHeight through the width and
     ''' height setters. Size changes made elsewhere, such as the designer Size, therefore do not
-    ''' stick.
+    ''' stick. What it draws here is unturned, so Paint draws the table again after it (turned).
     ''' </summary>
     Private Sub OvalButton_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
         Dim g As Graphics = CreateGraphics()
@@ -1609,6 +1609,7 @@ Public Class OvalButton
         End If
 
         g.DrawString(xtext, Font, TextBrush, (width - sz.Width) / 2, (height - sz.Height) / 2)
+        Refresh()
     End Sub
 
     Private Sub OvalButton_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint

@@ -87,4 +87,20 @@ Public Class Tischgestaltung
         Schliessen(p)
     End Sub
 
+    <Fact>
+    Public Sub Gedrehter_flacher_Tisch_beim_Oeffnen_gedreht()
+        Anlegen(Tisch(3, "13", 200, 100), "UPDATE Tischplan SET TischButton = 0, Winkel = 30 WHERE ID = 3")
+        Dim p = Oeffnen()
+        Dim t = K(p, "Button 3")
+        For i = 1 To 20
+            Application.DoEvents()
+        Next
+        ' What the screen shows: the corner of the turned table's box is left in the plan's colour.
+        Dim bild As New Drawing.Bitmap(t.Width, t.Height)
+        Drawing.Graphics.FromImage(bild).CopyFromScreen(t.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, t.Size)
+        Assert.Equal(-16744448, bild.GetPixel(t.Width \ 2, t.Height \ 2).ToArgb())
+        Assert.NotEqual(-16744448, bild.GetPixel(1, 1).ToArgb())
+        Schliessen(p)
+    End Sub
+
 End Class
