@@ -21,7 +21,7 @@ namespace AlmeDex
     {
         private readonly PelrivexKasseDevice _MKD;
         private readonly bool antwort;
-        private readonly clsGadispDaten gadisp;
+        private clsGadispDaten gadisp;
         private readonly TextBox txtSuche = new TextBox();
         private readonly ComboBox cboFeld = new ComboBox();
         private readonly CheckBox chkGesperrt = new CheckBox();
@@ -36,7 +36,7 @@ namespace AlmeDex
         public string[] Gast { get; private set; }
 
         public DboxGaDisp(PelrivexKasseDevice mkd)
-            : this(mkd, (mkd.KasseDaten.Daten2 ?? string.Empty).Trim().StartsWith("1"), true)
+            : this(mkd, false, true)
         {
         }
 
@@ -50,16 +50,6 @@ namespace AlmeDex
             _MKD = mkd;
             this.antwort = antwort;
             DboxEingabe.InitDialog(this, "Gästekartei", 1000, 720);
-            if (!clsVariablen.IsPsqlData)
-            {
-                string datei = clsVariablen.GetPath + "ga" + mkd.WS + ".txt";
-                if (clsVariablen.tabGastDetails == null || File.GetLastWriteTime(datei) != clsVariablen.gaFilenameDatum)
-                {
-                    clsGadispDaten.CreateTableGadispDaten(datei);
-                    clsVariablen.gaFilenameDatum = File.GetLastWriteTime(datei);
-                }
-            }
-            gadisp = new clsGadispDaten(anzSaTische, false);
 
             txtSuche.Name = "txtSuche";
             txtSuche.Font = DboxEingabe.TouchFont;
@@ -90,6 +80,38 @@ namespace AlmeDex
             btnCancel.Click += new EventHandler(btnCancel_Click);
             CancelButton = btnCancel;
             Controls.AddRange(new Control[] { txtSuche, cboFeld, chkGesperrt, btnSuchen, lstGaeste, lblInfo, tastatur, btnOK, btnCancel });
+            if (!antwort)
+                Laden(anzSaTische);
+        }
+
+        /// <summary>
+        /// clsDboxGaDisp shows its window again for each SHOW-DBOXGADISP: each showing starts a new
+        /// search with that call's line 2 and the guest file as it is then.
+        /// </summary>
+        protected override void OnVisibleChanged(EventArgs e)
+        {
+            if (Visible && antwort)
+            {
+                txtSuche.Text = string.Empty;
+                chkGesperrt.Checked = false;
+                cboFeld.SelectedIndex = 0;
+                Laden((_MKD.KasseDaten.Daten2 ?? string.Empty).Trim().StartsWith("1"));
+            }
+            base.OnVisibleChanged(e);
+        }
+
+        private void Laden(bool anzSaTische)
+        {
+            if (!clsVariablen.IsPsqlData)
+            {
+                string datei = clsVariablen.GetPath + "ga" + _MKD.WS + ".txt";
+                if (clsVariablen.tabGastDetails == null || File.GetLastWriteTime(datei) != clsVariablen.gaFilenameDatum)
+                {
+                    clsGadispDaten.CreateTableGadispDaten(datei);
+                    clsVariablen.gaFilenameDatum = File.GetLastWriteTime(datei);
+                }
+            }
+            gadisp = new clsGadispDaten(anzSaTische, false);
             Suchen();
         }
 

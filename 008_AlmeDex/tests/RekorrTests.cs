@@ -8,8 +8,8 @@ namespace AlmeDex.Tests
 {
     /// <summary>
     /// Bill correction and the guest file, from the front-end's start with the test as the back end:
-    /// a bill rebooked by period and by guest, the screen report of a bill, a guest searched by name
-    /// on the PSQL guest file.
+    /// a bill rebooked by period and by guest, the screen report of a bill, the guest search shown
+    /// again, a guest searched by name on the PSQL guest file.
     /// </summary>
     public class RekorrTests
     {
@@ -100,6 +100,33 @@ namespace AlmeDex.Tests
                 Backend.Wait(() => File.Exists(shown));
                 Assert.Equal(new[] { "Report=" + b.Dir + "\\rechnung.rpt", "Title=Rechnung 1001", "Window=0,0,800,600 style 0",
                     "SelectionFormula={KARE.RENR} = 1001", "Formula=Firma='Gasthof Beispiel'" }, File.ReadAllLines(shown));
+            }
+        }
+
+        [Fact]
+        public void GuestSearchShownAgainTakesItsOwnLineTwoAndTheGuestFileAsItIsThen()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                b.Send("SHOW-DBOXGADISP", "1");
+                DboxGaDisp gaeste = b.Dialog<DboxGaDisp>();
+                ListView lst = (ListView)Backend.Find(gaeste, "lstGaeste");
+                b.OnUi(() => Backend.Find(gaeste, "txtSuche").Text = "HUB");
+                b.Click(gaeste, "btnSuchen");
+                Backend.Wait(() => b.OnUi(() => lst.Items.Count == 1));
+                Choose(b, gaeste, "lstGaeste", 0);
+                b.Click(gaeste, "btnOK");
+                Assert.Equal(new[] { "OK", "HUBER001|" }, b.Answer());
+
+                File.AppendAllText(Path.Combine(b.Dir, "ga001.txt"), "MOSER001|Eva Moser||Ring 2|A-1010 Wien|0|0\r\n");
+                b.Send("SHOW-DBOXGADISP", "");
+                Assert.Same(gaeste, b.Dialog<DboxGaDisp>());
+                Backend.Wait(() => b.OnUi(() => lst.Items.Count == 3));
+                string[] kurz = b.OnUi(() => lst.Items.Cast<ListViewItem>().Select(i => i.Text).ToArray());
+                Assert.Equal(new[] { "HUBER001", "MAIER001", "MOSER001" }, kurz.OrderBy(k => k));
+                Choose(b, gaeste, "lstGaeste", System.Array.IndexOf(kurz, "MOSER001"));
+                b.Click(gaeste, "btnOK");
+                Assert.Equal(new[] { "OK", "MOSER001|" }, b.Answer());
             }
         }
 
