@@ -49,9 +49,12 @@ namespace AlmeDex.Tests
                 b.Click(rekorr, "btnOK");
                 Assert.Equal(new[] { "OK", "1002|" }, b.Answer(staysOpen: true));
 
-                b.Send("SHOW-DBOXTIREKORR", "7");
-                b.Click(b.Dialog<DboxTiRekorr>(), "btnOK");
-                Assert.Equal(new[] { "OK", "7|" }, b.Answer());
+                // Typed over, the preset table shown selected is replaced.
+                b.Send("SHOW-DBOXTIREKORR", "21");
+                DboxTiRekorr tisch = b.Dialog<DboxTiRekorr>();
+                b.Type(tisch, "15");
+                b.Click(tisch, "btnOK");
+                Assert.Equal(new[] { "OK", "15|" }, b.Answer());
                 b.Click(rekorr, "btnCancel");
                 Assert.Equal(new[] { "C" }, b.Answer());
             }

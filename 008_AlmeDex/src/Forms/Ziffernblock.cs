@@ -5,8 +5,8 @@ using System.Windows.Forms;
 namespace AlmeDex.Forms
 {
     /// <summary>
-    /// The touch keypad of the entry dialogs: digit keys (and a comma where one is added) append to
-    /// the target box, "C" clears it.
+    /// The touch keypad of the entry dialogs: digit keys (and a comma where one is added) type into
+    /// the target box as keys do (over its selected text), "C" clears it.
     /// </summary>
     public class Ziffernblock : Panel
     {
@@ -34,7 +34,10 @@ namespace AlmeDex.Forms
         private void Key_Click(object sender, EventArgs e)
         {
             string key = ((Button)sender).Text;
-            Target.Text = key == "C" ? string.Empty : Target.Text + key;
+            if (key == "C")
+                Target.Text = string.Empty;
+            else
+                Target.SelectedText = key;
             Target.Focus();
             Target.SelectionStart = Target.Text.Length;
         }
