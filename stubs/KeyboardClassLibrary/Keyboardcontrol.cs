@@ -38,24 +38,24 @@ namespace KeyboardClassLibrary
         {
             while (Controls.Count > 0) Controls[0].Dispose();
             int first = type == BoW.Standard ? 0 : 1, y = 0;
-            int w = Math.Max(Width / 12, 20), h = Math.Max(Height / (Rows.Length - first + 1), 20);
-            for (int r = first; r < Rows.Length; r++, y += h)
+            for (int r = first; r < Rows.Length; r++, y++)
                 for (int i = 0; i < Rows[r].Length; i++)
                 {
                     string c = Rows[r][i].ToString();
-                    Add(shift ? c : c.ToLower(), null, (int)((i + (r - first) % 2 * 0.5) * w), y, w, h);
+                    Add(shift ? c : c.ToLower(), null, i + (r - first) % 2 * 0.5f, y, 1);
                 }
-            Add("Shift", "", 0, y, 2 * w, h);
-            Add("", " ", 2 * w, y, 6 * w, h);
-            Add("<-", "{BACKSPACE}", 8 * w, y, 2 * w, h);
-            Add("Enter", "{ENTER}", 10 * w, y, 2 * w, h);
+            Add("Shift", "", 0, y, 2);
+            Add("", " ", 2, y, 6);
+            Add("<-", "{BACKSPACE}", 8, y, 2);
+            Add("Enter", "{ENTER}", 10, y, 2);
+            PerformLayout();
         }
 
-        // key: the SendKeys text (null: the caption itself; "": the Shift key).
-        void Add(string caption, string key, int x, int y, int w, int h)
+        // key: the SendKeys text (null: the caption itself; "": the Shift key); x, row and width in
+        // keys of a grid 12 keys wide (set out by OnLayout).
+        void Add(string caption, string key, float x, int row, float width)
         {
-            var b = new Key { Text = caption, Bounds = new Rectangle(x, y, w - 2, h - 2), TabStop = false,
-                BackColor = SystemColors.Window, Font = new Font(FontFamily.GenericSansSerif, Math.Max(8f, h / 4f)) };
+            var b = new Key { Text = caption, Tag = new RectangleF(x, row, width, 1), TabStop = false, BackColor = SystemColors.Window };
             b.Click += delegate
             {
                 if (key == "") { shift = !shift; Build(); }
@@ -64,11 +64,25 @@ namespace KeyboardClassLibrary
             Controls.Add(b);
         }
 
-        protected override void OnResize(EventArgs e) { base.OnResize(e); Build(); }
+        // The keys fill the size that the host gives the control, also after a host scaled them with it.
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            base.OnLayout(e);
+            float w = Math.Max(Width / 12f, 20), h = Math.Max(Height / (Rows.Length - (type == BoW.Standard ? 0 : 1) + 1f), 20);
+            foreach (Control b in Controls)
+            {
+                RectangleF k = (RectangleF)b.Tag;
+                b.Bounds = new Rectangle((int)(k.X * w), (int)(k.Y * h), (int)(k.Width * w) - 2, (int)h - 2);
+                if (Math.Abs(b.Font.Size - Math.Max(8f, h / 4)) > 0.1) b.Font = new Font(FontFamily.GenericSansSerif, Math.Max(8f, h / 4));
+            }
+        }
 
         // A key pressed with the mouse takes no focus from the text box that the host types into.
         class Key : Button
         {
+            // A font that a host scaled with its window gives way to the keyboard's own again.
+            protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); if (Parent != null) Parent.PerformLayout(); }
+
             protected override void WndProc(ref Message m)
             {
                 bool press = m.Msg == 0x201 || m.Msg == 0x203; // WM_LBUTTONDOWN, WM_LBUTTONDBLCLK
