@@ -5,15 +5,15 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using AlmeDex.Forms;
-using MProtocol;
 using Xunit;
 
 namespace AlmeDex.Tests
 {
     /// <summary>
     /// Chip payment through each reader the start line can name, and charging and managing chips:
-    /// the Evis and Microtronic readers are their stand-ins (the test lays the chip on them), the
-    /// Sipass reader is a socat pseudo-terminal pair on which the test plays the reader.
+    /// the Evis and Microtronic readers are their stand-ins (the test lays the chip in the till
+    /// folder's chipleser.txt, as a user does), the Sipass reader is a socat pseudo-terminal pair on
+    /// which the test plays the reader.
     /// </summary>
     public class ChipTests
     {
@@ -22,42 +22,33 @@ namespace AlmeDex.Tests
         [Fact]
         public void PaysByEvisChip()
         {
-            clsEvisDll.UserNumber = 4711;
-            clsEvisDll.Balance = 2000;
             // Flag 6: the reader is polled.
-            using (Backend b = new Backend("0000001", "E|1|9600|8").StartHere())
+            using (Backend b = new Backend("0000001", "E|1|9600|8"))
             {
+                File.WriteAllText(Path.Combine(b.Dir, "chipleser.txt"), "4711|2000");
+                b.StartHere();
                 DboxBonieren w = OrderEntryTests.Open(b);
                 Assert.Equal(new[] { "CHIPSTATUS", ChipStatusEvis }, b.Answer());
                 Pay(b, w, "4711|1500");
-                Assert.Equal(1500u, clsEvisDll.Balance);
+                Assert.Equal("4711|1500", File.ReadAllText(Path.Combine(b.Dir, "chipleser.txt")));
             }
         }
 
         [Fact]
         public void PaysByMicrotronicChip()
         {
-            Mpr reader = new Mpr();
-            byte aka, bka;
-            byte[] block = new byte[8];
-            Mpu.SetField(block, 5, 3, 4711);
-            reader.WriteBlock(0xC002, block, 0xff, out aka, out bka);
-            Mpu.SetField(block, 0, 3, 2000);
-            reader.WriteBlock(1, block, 0xff, out aka, out bka);
             using (Backend b = new Backend("0000001", "M|1|9600|8"))
             {
+                File.WriteAllText(Path.Combine(b.Dir, "chipleser.txt"), "4711|2000");
                 // The reader's access code (eight bytes) comes before [MASKE].
                 string ini = Path.Combine(b.Dir, "maske.ini");
                 File.WriteAllText(ini, "[MICROTRONIC]\r\nACCKEY=1,2,3,4\r\nACCCODE=5,6,7,8\r\n" + File.ReadAllText(ini));
                 b.StartHere();
                 DboxBonieren w = OrderEntryTests.Open(b);
-                Assert.Equal(new[] { "CHIPSTATUS", "1|1|000|000|000|0000004711|000002000|000000000||0|" }, b.Answer());
+                Assert.Equal(new[] { "CHIPSTATUS", "1|4711|000|000|000|0000004711|000002000|000000000||0|" }, b.Answer());
                 // The Microtronic chip is named by its serial number.
-                Pay(b, w, "1|1500");
-                byte[] value = new byte[8];
-                byte fuse;
-                reader.ReadBlock(1, value, out bka, out fuse);
-                Assert.Equal(1500u, Mpu.GetField(value, 0, 3));
+                Pay(b, w, "4711|1500");
+                Assert.Equal("4711|1500", File.ReadAllText(Path.Combine(b.Dir, "chipleser.txt")));
             }
         }
 
@@ -78,10 +69,10 @@ namespace AlmeDex.Tests
         [Fact]
         public void ChargesAndManagesChips()
         {
-            clsEvisDll.UserNumber = 4711;
-            clsEvisDll.Balance = 2000;
-            using (Backend b = new Backend("0000000", "E|1|9600|8").StartHere())
+            using (Backend b = new Backend("0000000", "E|1|9600|8"))
             {
+                File.WriteAllText(Path.Combine(b.Dir, "chipleser.txt"), "4711|2000");
+                b.StartHere();
                 DboxBonieren w = OrderEntryTests.Open(b);
                 b.Send("SHOW-DBOXCHIPAUFWERTEN");
                 frmDboxChipAufwerten aufwerten = b.Dialog<frmDboxChipAufwerten>();
@@ -89,7 +80,7 @@ namespace AlmeDex.Tests
                 b.Type(aufwerten, "10");
                 b.Click(aufwerten, "btnOK");
                 Assert.Equal(new[] { "OK", "000001000|" + ChipStatusEvis.Replace("000002000", "000003000") }, b.Answer());
-                Assert.Equal(3000u, clsEvisDll.Balance);
+                Assert.Equal("4711|3000", File.ReadAllText(Path.Combine(b.Dir, "chipleser.txt")));
 
                 b.Send("SHOW-DBOXCHIPVERWALTUNG");
                 frmShowDboxChipVerwaltung verwaltung = b.Dialog<frmShowDboxChipVerwaltung>();

@@ -1,8 +1,11 @@
 // Stand-in for the outside Microtronic chip-reader library MProtocol (Mpr: the reader, Mpu: field
 // packing in a block). A device can't be had here: this plain stand-in is one reader on the port
-// named to Init, with one chip lying on it whose blocks live in memory (an application header block
-// 0xC002 and the vend block 1), so the program's reading and writing of a balance runs through.
+// named to Init. The chip lying on it is the line "number|balance in cents" of chipleser.txt in the
+// current folder (the till folder), which the user writes (no file or an empty one: no chip): the
+// number is its serial and user number (header block 0xC002), the balance is in its vend block 1 (the
+// blocks' other bytes live in memory). Each poll and block read reads it; a written block writes it back.
 using System.Collections.Generic;
+using System.IO;
 
 namespace MProtocol
 {
@@ -11,6 +14,15 @@ namespace MProtocol
         private static readonly Dictionary<string, byte[]> accessCodes = new Dictionary<string, byte[]>();
         private static readonly Dictionary<int, byte[]> blocks = new Dictionary<int, byte[]> { { 0xC002, new byte[8] }, { 1, new byte[8] } };
         private static string port = string.Empty;
+
+        // The chip on the reader: number and balance (laid into its blocks), or null when none lies there.
+        private static uint[] Chip()
+        {
+            string line = File.Exists("chipleser.txt") ? File.ReadAllText("chipleser.txt").Trim() : string.Empty;
+            uint[] chip = line.Length == 0 ? null : System.Array.ConvertAll(line.Split('|'), uint.Parse);
+            if (chip != null) { Mpu.SetField(blocks[0xC002], 5, 3, chip[0]); Mpu.SetField(blocks[1], 0, 3, chip[1]); }
+            return chip;
+        }
 
         public static uint PutAccs(string name, byte[] acc) { accessCodes[name] = (byte[])acc.Clone(); return 0; }
 
@@ -37,7 +49,8 @@ namespace MProtocol
 
         public void DoPoll(int command, int timeout, int retry, ref byte state, ref byte type, ref uint serial, ref uint atq)
         {
-            state = 0x07; type = 1; serial = 1; atq = 0;
+            uint[] chip = Chip();
+            state = (byte)(chip == null ? 0 : 0x07); type = 1; serial = chip == null ? 0 : chip[0]; atq = 0;
         }
 
         public uint GetBlockAttr(int block, out byte type, out byte aka, out byte bka, out byte fuse, out ushort number, out ushort length)
@@ -49,7 +62,7 @@ namespace MProtocol
         public uint ReadBlock(int block, byte[] buffer, out byte bka, out byte fuse)
         {
             bka = 1; fuse = 0xff;
-            if (!blocks.ContainsKey(block)) return 0x0201;
+            if (!blocks.ContainsKey(block) || Chip() == null) return 0x0201;
             blocks[block].CopyTo(buffer, 0);
             return 0;
         }
@@ -57,9 +70,11 @@ namespace MProtocol
         public uint WriteBlock(int block, byte[] buffer, byte mask, out byte aka, out byte bka)
         {
             aka = 1; bka = 1;
-            if (!blocks.ContainsKey(block)) return 0x0201;
+            uint[] chip = Chip();
+            if (!blocks.ContainsKey(block) || chip == null) return 0x0201;
             for (int i = 0; i < 8; i++)
                 if ((mask & (1 << i)) != 0) blocks[block][i] = buffer[i];
+            File.WriteAllText("chipleser.txt", chip[0] + "|" + Mpu.GetField(blocks[1], 0, 3));
             return 0;
         }
     }
