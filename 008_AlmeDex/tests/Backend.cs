@@ -171,6 +171,12 @@ namespace AlmeDex.Tests
             });
         }
 
+        /// <summary>Waits for the box of MessageBox.Show (Mono's MessageBoxForm).</summary>
+        public Form SystemMessageBox()
+        {
+            return Wait(() => OnUi(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")));
+        }
+
         public static IEnumerable<Button> Buttons(Control c)
         {
             return c.Controls.Cast<Control>().SelectMany(x => (x is Button ? new[] { (Button)x } : new Button[0]).Concat(Buttons(x)));

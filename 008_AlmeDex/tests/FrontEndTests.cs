@@ -15,7 +15,7 @@ namespace AlmeDex.Tests
         const string Anmeldung = "00|||||||||250315|0|0400";
 
         [Fact]
-        public void WaiterLogsInByCode_WrongCodeMessageAndCancel()
+        public void WaiterLogsInByCode_MessagesWithTheButtonsAskedAndCancel()
         {
             using (Backend b = new Backend().StartHere())
             {
@@ -31,28 +31,16 @@ namespace AlmeDex.Tests
                 b.Click(box, "btnOK");
                 Assert.Equal(new[] { "OK" }, b.Answer());
 
-                b.Send("SHOW-DBOXANMELDUNG", Anmeldung);
-                b.Click(b.Dialog<DBoxCode>(), "btnCancel");
-                Assert.Equal(new[] { "C" }, b.Answer());
-            }
-        }
-
-        [Fact]
-        public void MessageBoxAfterTheLoginOffersTheButtonsAsked()
-        {
-            using (Backend b = new Backend().StartHere())
-            {
-                b.Send("SHOW-DBOXANMELDUNG", Anmeldung);
-                DBoxCode code = b.Dialog<DBoxCode>();
-                b.Type(code, "1234");
-                b.Click(code, "btnOK");
-                Assert.Equal(new[] { "OK", "1234|" }, b.Answer());
-
+                // A box offers the buttons asked and answers the one chosen.
                 b.Send("SHOW-MBOX", (int)MessageBoxButtons.YesNo + "|Tagesabschluss jetzt?");
-                frmShowMessageBox box = b.Dialog<frmShowMessageBox>();
+                box = b.Dialog<frmShowMessageBox>();
                 Assert.Equal(new[] { "Ja", "Nein" }, b.OnUi(() => Backend.Buttons(box).Select(x => x.Text).ToArray()));
                 b.Click(box, "btnNo");
                 Assert.Equal(new[] { "N" }, b.Answer());
+
+                b.Send("SHOW-DBOXANMELDUNG", Anmeldung);
+                b.Click(b.Dialog<DBoxCode>(), "btnCancel");
+                Assert.Equal(new[] { "C" }, b.Answer());
             }
         }
 

@@ -90,7 +90,7 @@ namespace AlmeDex.Tests
             {
                 b.Send("SHOW-KASSE");
                 b.Send("SHOW-DBOXSYSINFO");
-                Form error = Backend.Wait(() => b.OnUi(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")));
+                Form error = b.SystemMessageBox();
                 b.OnUi(() => { error.Close(); return true; });
                 DboxSystemInfo info = b.Dialog<DboxSystemInfo>();
                 b.Click(info, "btnClose");

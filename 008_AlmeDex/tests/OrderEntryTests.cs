@@ -155,7 +155,7 @@ namespace AlmeDex.Tests
                 b.Send("SHOW-DBOXPREIS", "Tagesempfehlung");
                 DboxPreis preis = b.Dialog<DboxPreis>();
                 b.Click(preis, "btnOK");
-                Form fehler = Backend.Wait(() => b.OnUi(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")));
+                Form fehler = b.SystemMessageBox();
                 // The order window's message (Mono's message box keeps its text in msgbox_text), and no answer.
                 Assert.StartsWith("Fehler bei der Eingabe", (string)fehler.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(fehler));
                 Assert.False(File.Exists(Path.Combine(b.Dir, "maske-code001.txt")));
