@@ -900,6 +900,8 @@ Partial Public Class frmTischplan
     Public Sub Zimmerzuordnung_speichern(ByVal tNr As Long, ByVal zNr As Long)
 
         NeueZimmerzuordnung_speichern(tNr, zNr)
+        ButtonDataset_erstellen(Aktueller_Raum, 1)
+        nurButtons_neuaufbauen()
         ' With nothing selected, SelectedIndex is -1, so 0 is passed.
         ZimmerListbox_auslesen(lstbZimmerzuordnung.SelectedIndex + 1)
         Bitmap_sendback()

@@ -381,6 +381,8 @@ Partial Public Class frmTischplan
                             ' In Zusatztabelle speichern und bei SQL Datanbank und übergabe
 
                             NeueZimmerzuordnung_speichern(CLng(sButtonTischnummer), ZimmerNr)
+                            ButtonDataset_erstellen(Aktueller_Raum, 1)
+                            nurButtons_neuaufbauen()
                             ' Moves to the list entry after the one just linked. With no
                             ' selection, -1 + 1 passes 0.
                             ZimmerListbox_auslesen(lstbZimmerzuordnung.SelectedIndex + 1)
@@ -421,6 +423,8 @@ Partial Public Class frmTischplan
 
 
                             NeueZimmerzuordnung_speichern(CLng(sButtonTischnummer), ZimmerNr)
+                            ButtonDataset_erstellen(Aktueller_Raum, 1)
+                            nurButtons_neuaufbauen()
                             ZimmerListbox_auslesen(lstbZimmerzuordnung.SelectedIndex + 1)
                             mButton.BackColor = origBackColor
                             mButton.ForeColor = origForecolor

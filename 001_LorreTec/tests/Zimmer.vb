@@ -13,11 +13,7 @@ Public Class Zimmer
         Tippen(liste)
         Tippen(TischButton(p, "12"))
         Assert.Equal({"12 101"}, Zeilen("SELECT Tischnummer, Zimmernummer FROM Zimmerzuordnung").Select(Function(z) String.Join(" ", z)))
-        Schliessen(p)
-
-        p = Oeffnen(zimmerZuordnen:=True)
-        Assert.Equal("12/ZI 101 -" & Environment.NewLine & "Huber", TischButton(p, "12").Text)
-        Klick(p, "btnZizu")
+        Assert.Equal("12/ZI 101 -" & Environment.NewLine & "Huber", TischButton(p, "12").Text) ' at once, and taken off by the next tap
         Tippen(TischButton(p, "12"))
         Assert.Empty(Zeilen("SELECT * FROM Zimmerzuordnung"))
         Assert.Equal("12", TischButton(p, "12").Text)
