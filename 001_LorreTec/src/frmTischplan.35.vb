@@ -640,6 +640,8 @@ Partial Public Class frmTischplan
             If (vglbelegteTischeDT <> belegteTischeDT.Rows.Count) Or (vglbelegteTischeDT = 99999) Then 'Bei veränderten Schlössern 
                 ErstelleAlleButtonsZimmerNeu()
                 TischButtonsEinstellen()
+                ' The buttons made take their tables out of alBelegte_Tische: the rest are the pseudo tables.
+                Pseudotische_auslesen()
                 If vglZimmeraktiv And Not mitZimmergestartet Then
                     ZimmerRaum_Mousedown(vglButtonZimmer, Nothing)
                 End If

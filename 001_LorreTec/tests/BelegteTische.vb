@@ -38,8 +38,13 @@ Public Class BelegteTische
         Klick(p, "btnPseudotische")
         Dim liste = CType(K(p, "lstbPseudotische"), ListBox)
         Assert.Equal({"99"}, liste.Items.Cast(Of String)().Select(Function(t) t.Trim()))
-        liste.SelectedIndex = 0
-        Tippen(liste)
+        Sql("INSERT INTO BelegteTische VALUES (9700, '01', '01', '')") ' the timer's rebuild lists it, not the tables on the plan
+        bis = Now.AddSeconds(1.5)
+        While Now < bis
+            Application.DoEvents()
+        End While
+        Assert.Equal({"97", "99"}, liste.Items.Cast(Of String)().Select(Function(t) t.Trim()))
+        Tippen(liste, 5, liste.ItemHeight + 5)
         Assert.Equal(9900L, p.Tischnummer_GALRETOR_uebergeben())
         Assert.True(p.IsDisposed)
         Schliessen(p)
