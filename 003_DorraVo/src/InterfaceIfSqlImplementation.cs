@@ -99,7 +99,7 @@ namespace DorraVo {
 
         private void StartMaskeThread() {
             try {
-                System.Diagnostics.Process.Start(System.IO.Directory.GetCurrentDirectory() + "\\AlmeDex.exe", ws);
+                System.Diagnostics.Process.Start(System.IO.Directory.GetCurrentDirectory() + "\\maske.exe", ws);
             } catch (Exception ex) {
                 MessageBox.Show("Funktion StartMaske: " + ex.Message);
             }

@@ -146,8 +146,8 @@ public class DorraVoTests
     [Fact]
     public void StartMaske_starts_the_front_end_of_the_till_folder_for_the_workstation()
     {
-        File.WriteAllText("AlmeDex.exe", "#!/bin/sh\necho \"$@ $(pwd)\" > maske.txt\n");
-        Process.Start("chmod", "+x AlmeDex.exe").WaitForExit();
+        File.WriteAllText("maske.exe", "#!/bin/sh\necho \"$@ $(pwd)\" > maske.txt\n");
+        Process.Start("chmod", "+x maske.exe").WaitForExit();
         try
         {
             ifsql.StartMaske("001");
@@ -158,7 +158,7 @@ public class DorraVoTests
         }
         finally
         {
-            File.Delete("AlmeDex.exe");
+            File.Delete("maske.exe");
             File.Delete("maske.txt");
         }
     }

@@ -6,7 +6,7 @@ namespace AlmeDex
     static class Program
     {
         /// <summary>
-        /// AlmeDex.exe [workstation [start line]]: the workstation (else the first WS of maske.ini)
+        /// maske.exe [workstation [start line]]: the workstation (else the first WS of maske.ini)
         /// and the back end's start line for PelrivexKasseDaten.SetInitData.
         /// </summary>
         [STAThread]

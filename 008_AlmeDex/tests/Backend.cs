@@ -75,7 +75,7 @@ namespace AlmeDex.Tests
 
         public Backend StartProcess(string preload)
         {
-            ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + Path.Combine(Bin, "AlmeDex.exe") + "\" " + string.Join(" ", Args.Select(a => "\"" + a + "\"")));
+            ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + Path.Combine(Bin, "maske.exe") + "\" " + string.Join(" ", Args.Select(a => "\"" + a + "\"")));
             psi.WorkingDirectory = Dir;
             psi.UseShellExecute = false;
             psi.EnvironmentVariables["LD_PRELOAD"] = preload;
