@@ -18,10 +18,7 @@ Public Class BelegteTische
         Assert.Equal("paBT1: 49", Seite(p))
         Sql("INSERT INTO BelegteTische VALUES (5300, '01', '01', 'Neu')")
         p.timerBelegteTische.Enabled = True
-        Dim bis = Now.AddSeconds(2.5)
-        While Now < bis
-            Application.DoEvents()
-        End While
+        Warten(2.5)
         Assert.Contains(Alle(K(p, "paBT2")), Function(c) c.Text.StartsWith("53") AndAlso c.Text.Contains("Neu"))
         Schliessen(p)
     End Sub
@@ -31,18 +28,12 @@ Public Class BelegteTische
         Anlegen("INSERT INTO BelegteTische VALUES (1100, '01', '01', '')", "INSERT INTO BelegteTische VALUES (9900, '01', '01', '')")
         Dim p = Oeffnen(kellnerschloss:=True)
         p.timerBelegteTische.Enabled = True ' as the host opens it: the waiter locks are read every second
-        Dim bis = Now.AddSeconds(1.5)
-        While Now < bis
-            Application.DoEvents()
-        End While
+        Warten(1.5)
         Klick(p, "btnPseudotische")
         Dim liste = CType(K(p, "lstbPseudotische"), ListBox)
         Assert.Equal({"99"}, liste.Items.Cast(Of String)().Select(Function(t) t.Trim()))
         Sql("INSERT INTO BelegteTische VALUES (9700, '01', '01', '')") ' the timer's rebuild lists it, not the tables on the plan
-        bis = Now.AddSeconds(1.5)
-        While Now < bis
-            Application.DoEvents()
-        End While
+        Warten(1.5)
         Assert.Equal({"97", "99"}, liste.Items.Cast(Of String)().Select(Function(t) t.Trim()))
         Tippen(liste, 5, liste.ItemHeight + 5)
         Assert.Equal(9900L, p.Tischnummer_GALRETOR_uebergeben())

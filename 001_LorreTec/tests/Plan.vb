@@ -171,6 +171,14 @@ Module Plan
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Lets the plan's own timers run for that many seconds.</summary>
+    Public Sub Warten(sekunden As Double)
+        Dim bis = Now.AddSeconds(sekunden)
+        While Now < bis
+            Application.DoEvents()
+        End While
+    End Sub
+
     ''' <summary>A press and release on the control, as a tap gives it.</summary>
     Public Sub Tippen(c As Control, Optional x As Integer = 5, Optional y As Integer = 5)
         Maus(c, "OnMouseDown", x, y)
