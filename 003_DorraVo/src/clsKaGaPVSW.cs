@@ -147,7 +147,7 @@ namespace DorraVo
                 {
                     //Nach dem Umschlüsseln kein Kurzname mehr!
                     gasqlkurz = separateDaten[0].Trim();
-                    if (op == 5)
+                    if (op == 5 && keynumber == 0)
                         return;
 
                     gasqlanrede = separateDaten[1].Trim();
@@ -224,6 +224,8 @@ namespace DorraVo
             catch (System.Exception exc)
             {
                 MessageBox.Show("SplittDaten: Fehler " + data + " " + exc.Message);
+                _errorStatusMeldung = "SplittDaten: Fehler " + exc.Message;
+                _errorCode = -1;
             }
         }
         private void SplittBedingungNeu(string bedingung)
@@ -296,7 +298,7 @@ namespace DorraVo
                         }
                         if (data.Contains("'"))
                         {
-                            ilaenge = 8;
+                            ilaenge = Math.Min(8, data.Trim().Length - data.IndexOf('\'') - 2);
 
                             s = data.Trim().Substring(data.IndexOf('\'') + 1, ilaenge);
 
@@ -922,6 +924,8 @@ namespace DorraVo
                         _errorCode = ergebnis;
 
                     _errorCode = ergebnis;
+                    if (_errorCode != 0)
+                        return;
 
                     // Haben wir Rabatte?
                     m_kagasqlrabatte[@"gasqlkurz"] = gasqlkurz;
@@ -942,6 +946,8 @@ namespace DorraVo
                         _errorCode = ergebnis2;
 
                     _errorCode = ergebnis2;
+                    if (_errorCode != 0)
+                        return;
 
                     // Haben wir Motive?
                     m_kagasqlmotive[@"gasqlkurz"] = gasqlkurz;
@@ -1097,6 +1103,8 @@ namespace DorraVo
                     _errorCode = m_kagasql.Write(Operation.Update);
                     if (_errorCode == 5)
                         _errorCode = 5;
+                    if (_errorCode != 0)
+                        return;
 
                     // Haben wir Rabatte?
                     m_kagasqlrabatte.Index = "PK_gasqlkurz";
@@ -1118,6 +1126,8 @@ namespace DorraVo
                     _errorCode = m_kagasqlrabatte.Write(Operation.Update);
                     if (_errorCode == 5)
                         _errorCode = 5;
+                    if (_errorCode != 0)
+                        return;
 
                     // Haben wir Motive?
                     m_kagasqlmotive.Index = "PK_gasqlkurz";
@@ -1172,9 +1182,9 @@ namespace DorraVo
                 m_kagasqlrabatte.IndexNumber = 0;
                 m_kagasqlrabatte[@"gasqlkurz"] = gakey;
 
-                _errorCode = m_kagasqlrabatte.Read(Operation.ReadEqual);
+                int status = m_kagasqlrabatte.Read(Operation.ReadEqual);
                 BtLib.Record record = m_kagasqlrabatte;
-                if (_errorCode > 0)
+                if (status > 0)
                     return string.Empty;
 
                 sb.Append(string.Format("{0:D2}", int.Parse(record["gasqlrabwg1"].ToString())) + sep);
@@ -1222,8 +1232,8 @@ namespace DorraVo
                 m_kagasqlmotive.IndexNumber = 0;
                 m_kagasqlmotive[@"gasqlkurz"] = gakey;
 
-                _errorCode = m_kagasqlmotive.Read(Operation.ReadEqual);
-                if (_errorCode > 0)
+                int status = m_kagasqlmotive.Read(Operation.ReadEqual);
+                if (status > 0)
                     return string.Empty;
 
                 BtLib.Record record = m_kagasqlmotive;
@@ -1278,7 +1288,7 @@ namespace DorraVo
                 }
                 if (keynumber == 3)//gasqlke!!
                 {
-                    orderby = @" ORDER BY gasqlke, gasqltinrka" + ASCDESC;
+                    orderby = @" ORDER BY gasqlke" + ASCDESC + ", gasqltinrka" + ASCDESC;
                 }
                 if (keynumber == 4)
                 {
@@ -1413,7 +1423,7 @@ namespace DorraVo
                 counter++;
 
             _errorCode = 0;
-            if (counter < dtGa.Rows.Count)
+            if (counter >= 0 && counter < dtGa.Rows.Count)
             {
                 _errorCode = 0;
                 return SetRetvalDatensatz(dtGa.Rows[counter]);
@@ -1436,7 +1446,7 @@ namespace DorraVo
             _errorCode = 0;
             if (dtGa.Rows.Count > 0)
             {
-                if (counter < 0)
+                if (counter < 0 || counter >= dtGa.Rows.Count)
                 {
                     _errorCode = 4;
                     return string.Empty;
@@ -1464,7 +1474,7 @@ namespace DorraVo
                 switch (operand)
                 {
                     //Insert,TbkOpInsertPlus
-                    case 2: InsertDaten(con);
+                    case 2: if (_errorCode == 0) InsertDaten(con);
                         break;
                     case 4:
                         // TkOpDelete
@@ -1473,7 +1483,7 @@ namespace DorraVo
                         break;
                     case 3:
                         // TbkOpUpdate
-                        UpdateDaten(con);
+                        if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case 9:     // TkOpGetGrGt
                         SplittBedingungNeu(bedingung);
