@@ -170,6 +170,7 @@ namespace DorraVo
             catch (Exception e)
             {
                 MessageBox.Show("SplittDaten: Fehler " + data + " " + e.Message);
+                _errorCode = -1;
             }
         }
 
@@ -334,6 +335,7 @@ namespace DorraVo
             catch (Exception e)
             {
                 MessageBox.Show("SplittBedingung: " + e.Message);
+                throw;
             }
             finally
             {
@@ -509,12 +511,9 @@ namespace DorraVo
 
             try
             {
-                // A closed connection is opened but the insert is not run on this call; the caller
-                // sees error code 0 and an unchanged record.
                 if (con.State == System.Data.ConnectionState.Closed)
                 {
                     con.Open();
-                    return;
                 }
 
                 var cmd = new SqlCommand();
@@ -562,7 +561,6 @@ namespace DorraVo
                 if (con.State == System.Data.ConnectionState.Closed)
                 {
                     con.Open();
-                    return;
                 }
                 var cmd = new SqlCommand();
                 // The WHERE text comes from SplittBedingung; an empty condition leaves "WHERE"
@@ -608,7 +606,6 @@ namespace DorraVo
                 if (con.State == System.Data.ConnectionState.Closed)
                 {
                     con.Open();
-                    return;
                 }
                 var cmd = new SqlCommand();
                 
@@ -652,7 +649,6 @@ namespace DorraVo
                 if (con.State == System.Data.ConnectionState.Closed)
                 {
                     con.Open();
-                    return string.Empty;
                 }
                 var cmd = new SqlCommand();
 
@@ -703,7 +699,6 @@ namespace DorraVo
                 if (con.State == System.Data.ConnectionState.Closed)
                 {
                     con.Open();
-                    return string.Empty;
                 }
 
                 var cmd = new SqlCommand();
@@ -752,10 +747,12 @@ namespace DorraVo
 
         /// <summary>
         /// Steps forward in the cached result of the last GetGrGl. Past the end it returns empty
-        /// with code 9 and the counter stays beyond the last row.
+        /// with code 9.
         /// </summary>
         private string GetNext()
         {
+            if (counter < 0)
+                counter = -1;
             counter++;
 
             _errorCode = 0;
@@ -773,11 +770,12 @@ namespace DorraVo
         }
 
         /// <summary>
-        /// Steps back in the cached result. Below the first row it returns empty with code 4; the
-        /// counter keeps going negative on repeated calls.
+        /// Steps back in the cached result. Below the first row it returns empty with code 4.
         /// </summary>
         private string GetPrev()
         {
+            if (counter > dtKake.Rows.Count)
+                counter = dtKake.Rows.Count;
             counter--;
 
             _errorCode = 0;
@@ -810,21 +808,21 @@ namespace DorraVo
             string retval = daten;
             try
             {
-                
+                _errorCode = 0;
                 SplittDaten(daten);
 
                 // Operation codes not listed here do nothing and return the input data unchanged.
                 switch (operand)
                 {
                     case clsOpernand.SqlInsert:
-                        InsertDaten(con);
+                        if (_errorCode == 0) InsertDaten(con);
                         break;
                     case clsOpernand.SqlDelete:
                         SplittBedingung(bedingung);
                         DeleteDaten(con);
                         break;
                     case clsOpernand.SqlUpdate:
-                        UpdateDaten(con);
+                        if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case clsOpernand.SqlGetGrGl:
                         SplittBedingung(bedingung);
