@@ -126,6 +126,8 @@ namespace DorraVo
             catch (Exception ex)
             {
                 MessageBox.Show("SplittDaten: Fehler " + data + " " + ex.Message);
+                _errorStatusMeldung = "SplittDaten: Fehler " + ex.Message;
+                _errorCode = -1;
             }
         }
 
@@ -506,7 +508,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     PsqlCommand cmd = new PsqlCommand();
                     string completestatement = "DELETE kaketisql" + _wherebedingung;
@@ -607,7 +608,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     if (ASCDESC.Trim() == "DESC") isDesc = true;
                     else
@@ -671,7 +671,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     PsqlCommand cmd = new PsqlCommand();
 
@@ -772,7 +771,7 @@ namespace DorraVo
         {
             if (isDesc) counter--; else counter++;
             _errorCode = 0;
-            if (counter < dtKake.Rows.Count)
+            if (counter >= 0 && counter < dtKake.Rows.Count)
             {
                 _errorCode = 0;
                 return SetRetvalDatensatz(dtKake.Rows[counter]);
@@ -790,7 +789,7 @@ namespace DorraVo
             _errorCode = 0;
             if (dtKake.Rows.Count > 0)
             {
-                if (counter < 0)
+                if (counter < 0 || counter >= dtKake.Rows.Count)
                 {
                     _errorCode = 4;
                     return string.Empty;
@@ -815,14 +814,14 @@ namespace DorraVo
                 switch (operand)
                 {
                     case 2:
-                        InsertDaten(con);
+                        if (_errorCode == 0) InsertDaten(con);
                         break;
                     case 4:
                         SplittBedingungNeu(bedingung);
                         DeleteDaten(con);
                         break;
                     case 3:
-                        UpdateDaten(con);
+                        if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case 9:
                         SplittBedingungNeu(bedingung);
