@@ -123,6 +123,8 @@ namespace DorraVo
             catch (System.Exception ex)
             {
                 MessageBox.Show("SplittDaten: Fehler " + data+" "+ex.Message);
+                _errorStatusMeldung = "SplittDaten: Fehler " + ex.Message;
+                _errorCode = -1;
             }
         }
         private void SplittBedingungNeu(string bedingung)
@@ -450,7 +452,6 @@ namespace DorraVo
                         {
                             con.Open();
                         }
-                        else
                         {
                             PsqlCommand cmd = new PsqlCommand();
                             string cmdString = "DELETE kalisql" + _wherebedingung;
@@ -542,7 +543,6 @@ namespace DorraVo
                         con.Open();
 
                     }
-                    else
                     {
                         if (ASCDESC.Trim() == "DESC") isDesc = true; else isDesc = false;
                         PsqlCommand cmd = new PsqlCommand();
@@ -638,7 +638,7 @@ namespace DorraVo
             if (isDesc) counter--;
             else counter++;
             _errorCode = 0;
-            if (counter < dtKake.Rows.Count)
+            if (counter >= 0 && counter < dtKake.Rows.Count)
             {
                 _errorCode = 0;
                 return SetRetvalDatensatz(dtKake.Rows[counter]);
@@ -655,7 +655,7 @@ namespace DorraVo
             else counter--;
             _errorCode = 0; if (dtKake.Rows.Count > 0)
             {
-                if (counter < 0)
+                if (counter < 0 || counter >= dtKake.Rows.Count)
                 {
                     _errorCode = (int)retErrorcode.Bof;
                     return string.Empty;
@@ -680,14 +680,14 @@ namespace DorraVo
                 switch (operand)
                 {
                     case (int)operator1.Insert:
-                        InsertDaten(con);
+                        if (_errorCode == 0) InsertDaten(con);
                         break;
                     case (int)operator1.Delete:
                         SplittBedingungNeu(bedingung);
                         DeleteDaten(con);
                         break;
                     case (int)operator1.Update:
-                        UpdateDaten(con);
+                        if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case (int)operator1.LikeFirst:
                         SplittBedingungNeu(bedingung);
