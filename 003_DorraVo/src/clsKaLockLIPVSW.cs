@@ -87,6 +87,7 @@ namespace DorraVo
             catch (Exception ex)
             {
                 MessageBox.Show("SplittDaten: Fehler " + data + " " + ex.Message);
+                _errorCode = -1;
             }
         }
 
@@ -409,7 +410,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     PsqlCommand myCommand = new PsqlCommand();
 
@@ -504,7 +504,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     if (ASCDESC.Trim() == "DESC")
                         isDesc = true;
@@ -678,7 +677,7 @@ namespace DorraVo
                 {
                     case 2:
                         {
-                            InsertDaten(con);
+                            if (_errorCode == 0) InsertDaten(con);
                            
                             break;
                         }
@@ -693,7 +692,7 @@ namespace DorraVo
                         }
                     case 3:
                         {
-                            UpdateDaten(con);
+                            if (_errorCode == 0) UpdateDaten(con);
 
                             break;
                         }
