@@ -74,6 +74,7 @@ namespace DorraVo
             catch (System.Exception e)
             {
                 System.Windows.Forms.MessageBox.Show("SplittDaten: Fehler " + data + " " + e.Message);
+                _errorCode = -1;
             }
         }
 
@@ -373,7 +374,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     PsqlCommand cmd = new PsqlCommand();
                     string query = "DELETE kalocksql" + _wherebedingung;
@@ -461,7 +461,6 @@ namespace DorraVo
                 {
                     con.Open();
                 }
-                else
                 {
                     if (ASCDESC.Trim() == "DESC")
                         isDesc = true;
@@ -572,7 +571,7 @@ namespace DorraVo
                 counter++;
 
             _errorCode = 0;
-            if (counter < dtKaLock.Rows.Count)
+            if (counter >= 0 && counter < dtKaLock.Rows.Count)
             {
                 _errorCode = 0;
                 return SetRetvalDatensatz(dtKaLock.Rows[counter]);
@@ -594,7 +593,7 @@ namespace DorraVo
             _errorCode = 0;
             if (dtKaLock.Rows.Count > 0)
             {
-                if (counter < 0)
+                if (counter < 0 || counter >= dtKaLock.Rows.Count)
                 {
                     _errorCode = 4;
                     return string.Empty;
@@ -619,9 +618,9 @@ namespace DorraVo
                 SplittDaten(daten);
                 switch (operand)
                 {
-                    case (int)RECORD_OPERAND.OP_INSERT: InsertDaten(con); break;
+                    case (int)RECORD_OPERAND.OP_INSERT: if (_errorCode == 0) InsertDaten(con); break;
                     case (int)RECORD_OPERAND.OP_DELETE: SplittBedingungNeu(bedingung); DeleteDaten(con); break;
-                    case (int)RECORD_OPERAND.OP_UPDATE: UpdateDaten(con); break;
+                    case (int)RECORD_OPERAND.OP_UPDATE: if (_errorCode == 0) UpdateDaten(con); break;
                     case (int)RECORD_OPERAND.OP_GETGRGL: SplittBedingungNeu(bedingung); retVal = GetGrGl(con);
                         clsWriteLog.WriteLogFile("GetGrGl " + retVal);
                         break;
