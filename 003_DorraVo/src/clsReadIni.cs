@@ -83,7 +83,7 @@ namespace DorraVo
                     return;
                 }
 
-                if ((swRead == 1) && (input.ToUpper().Contains("REM")))
+                if ((swRead == 1) && (input.Trim().ToUpper().StartsWith("REM")))
                 {
                     //do nothing; 
                     return;

@@ -142,10 +142,10 @@ namespace AlmeDex
             try
             {
                
-                // A section header only switches state when no section is active; a second [MASKE]
+                // A section header switches state unless [MASKE] is active; a second [MASKE]
                 // inside [MASKE] is caught below by the '[' check instead.
                 if ((input.Trim() == "[MASKE]")
-                    && (swRead == 0))
+                    && (swRead != 1))
                 {
                     swRead = 1;
                     return;
@@ -158,10 +158,9 @@ namespace AlmeDex
                     swRead = 2;
                     return;
                 }
-                // Any line containing "REM" anywhere, including in a value, is skipped completely
-                // inside [MASKE].
+                // A line starting with "REM" is skipped completely inside [MASKE].
                 if (swRead == 1 
-                    && input.ToUpper().Contains("REM"))
+                    && input.Trim().ToUpper().StartsWith("REM"))
                 {
                     //Hier nichts machen. Keine Action ausführen! 
                     return;
