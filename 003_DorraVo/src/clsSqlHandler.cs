@@ -863,7 +863,7 @@ namespace DorraVo
                 if (File.Exists(path))
                 {
                     sSql = 
-@"CREATE TABLE kagasqlstaaten IN DICTIONARY USING 'kagasqlstaaten' (staatID CHAR(4) NOT NULL, staat CHAR(60),filler CHAR (189))"; 
+@"CREATE TABLE kagasqlstaaten IN DICTIONARY USING 'kagasqlstaaten.mkd' (staatID CHAR(4) NOT NULL, staat CHAR(60),filler CHAR (189))"; 
                 }
                 else
                 {
@@ -994,7 +994,7 @@ namespace DorraVo
                 _pCon.Close();   
             }
             // The supplier connection is null when the constructor failed before it was assigned.
-            if (_pConLi.State == ConnectionState.Open) _pConLi.Close();
+            if (_pConLi != null && _pConLi.State == ConnectionState.Open) _pConLi.Close();
             return 0;
         }
 
