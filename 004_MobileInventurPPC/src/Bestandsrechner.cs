@@ -332,7 +332,7 @@ namespace MobileInventurPPC {
 				textBoxLagerartikel.Focus();
 				return;
 			}
-			if (Convert.ToDouble(textBoxNochVorhanden.Text) == 0)
+			if (textBoxNochVorhanden.Text == String.Empty || Convert.ToDouble(textBoxNochVorhanden.Text) == 0)
 			{
 				textBoxNochVorhanden.Focus();
 				return;
@@ -351,6 +351,10 @@ namespace MobileInventurPPC {
 				MessageBox.Show("Teilmenge größer als Lagerartikel");
 				textBoxLagerartikel.Text = String.Empty;
 				textBoxNochVorhanden.Text = String.Empty;
+				kommaLager = false;
+				kommaRest = false;
+				dezimalstelleLager = 1;
+				dezimalstelleRest = 1;
 				textBoxLagerartikel.Focus();
 			}
 			else
