@@ -187,8 +187,9 @@ namespace MobileInventurPPC {
 
 			while ((Z = SR1.ReadLine()) != null)
 			{
-				// Each line must be at least three characters long; the first two are kept, the
+				// Lines shorter than three characters are skipped; the first two are kept, the
 				// third is replaced by a space and the rest is appended.
+				if (Z.Length < 3) continue;
 				Stand = Z.Substring(0,2)+" "+Z.Substring(3);
 				comboBoxLager.Items.Add(Stand);
 			}
