@@ -525,7 +525,7 @@ namespace AlmeDex {
 
         /// <summary>
         /// The view only moves when more than eight rows exist and a row lies past the current
-        /// page. Only a negative origposition changes aktposition here.
+        /// page. A negative origposition realigns aktposition; otherwise it advances by eight rows.
         /// </summary>
         public bool PageDown() {
 
@@ -540,6 +540,10 @@ namespace AlmeDex {
                 aktposition = origposition + 8;
 
                 origposition = aktposition;
+
+            } else {
+
+                aktposition += 8;
 
             }
 
@@ -592,8 +596,8 @@ namespace AlmeDex {
         }
 
         /// <summary>
-        /// This property formats field 2 of whichever row was parsed last. Both branches cut at the
-        /// last ',' so that the decimals are dropped.
+        /// This property formats field 2 of whichever row was parsed last. A Swiss setting cuts at the
+        /// last '.', otherwise at the last ',', so that the decimals are dropped.
         /// </summary>
         public string FMenge {
             get {
@@ -601,9 +605,9 @@ namespace AlmeDex {
 
                 if (clsVariablen.schweiz) {
                     if (vorz == "-")
-                        s = vorz + s.Substring(0, s.LastIndexOf(','));
+                        s = vorz + s.Substring(0, s.LastIndexOf('.'));
                     else
-                        s = s.Substring(0, s.LastIndexOf(','));
+                        s = s.Substring(0, s.LastIndexOf('.'));
                 } else {
                     if (vorz == "-")
                         s = vorz + s.Substring(0, s.LastIndexOf(','));
@@ -632,7 +636,7 @@ namespace AlmeDex {
 
 
         public string FPreis {
-            get { return string.Format("{0:F}", double.Parse(tipreis)); }
+            get { return string.Format("{0:F}", double.Parse(tipreis) / 100); }
         }
 
 
