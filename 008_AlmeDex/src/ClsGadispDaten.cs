@@ -179,6 +179,7 @@ namespace AlmeDex
                         string name = rdr.GetString(0);
                     }
                     rdr.Close();
+                    dest.Rows.Clear();
                     PsqlDataAdapter dataadapter = new PsqlDataAdapter(m_cmd);
 
                     // Fill runs the same command again, so the query is executed twice.
@@ -281,8 +282,8 @@ namespace AlmeDex
                     if (likeFilter != null)
                         m_cmd.Parameters.Add(new PsqlParameter("filter", likeFilter));
                     PsqlDataAdapter dataadapter = new PsqlDataAdapter(m_cmd);
-                    // Fill adds to dest without clearing it first, so rows from earlier calls stay
-                    // there.
+                    // dest is cleared before Fill, so rows from earlier calls do not stay there.
+                    dest.Rows.Clear();
                     dataadapter.Fill(dest);
                 }
                 else
@@ -374,10 +375,10 @@ namespace AlmeDex
                     // unlike the list constructor, which skips any line without exactly seven.
                     string[] array = zeile.Split(split);
                     DataRow dr = tabGastDetails.NewRow();
-                    // Integer division runs before the widening to double, so the cents are
-                    // dropped: 12345 becomes 123, formatted "123.00". A non-numeric or missing
+                    // The division runs in double, so the cents are kept: 12345 becomes 123.45,
+                    // formatted "123.45". A non-numeric or missing
                     // sixth field throws and ends the whole load.
-                    double dummy = long.Parse(array[5]) / 100L;
+                    double dummy = long.Parse(array[5]) / 100.0;
                     dr[5] = string.Format("{0:F}", dummy);
                     dr[0] = array[0].Trim();
                     dr[1] = array[1].Trim();
