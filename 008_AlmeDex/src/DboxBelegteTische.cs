@@ -80,13 +80,14 @@ namespace AlmeDex
                     }
                 }
 
-                // The data object is rebuilt until its load reports no IoError; there is no retry
-                // limit, so a lasting error keeps the constructor in this loop.
+                // The data object is rebuilt until its load reports no IoError; after each IoError
+                // the user decides whether to retry or to go on with the data as loaded.
                 bool retryPervasiveCall = true;
                 while (retryPervasiveCall)
                 {
                     belegteTische = new clsBelegteTischeDaten( _MKD);
-                    retryPervasiveCall = belegteTische.IoError;
+                    retryPervasiveCall = belegteTische.IoError &&
+                        MessageBox.Show("Fehler beim Lesen der Daten. Erneut versuchen?", "Achtung", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) == DialogResult.Retry;
                 }
                 if (mkd.KasseDaten.Vollbild) this.WindowState = FormWindowState.Maximized;
                 else this.WindowState = FormWindowState.Normal;
