@@ -58,7 +58,7 @@ namespace AlmeDex
                     Controls.Remove(this.pnArtikel);
                    
                     pnArtikel = (Panel)clsVariablen.hashArtikelPanel[searchSparte];
-                    int js = 0;
+                    int js = nextsite == true ? 71 : 0;
                     // The prices are consumed in the panel's control order, and js counts only
                     // SBButtons. Adding other controls to a cached panel does not move the price
                     // positions, but reordering the buttons does.
@@ -81,8 +81,8 @@ namespace AlmeDex
                             if (tmpctb.Tag2 != null)
                             {
                                 // The arrow buttons are marked with Tag2 "####" and keep their
-                                // fixed text.
-                                if(tmpctb.Tag2.ToString() != "####")
+                                // fixed text. Blank spacers keep their empty text.
+                                if(tmpctb.Tag2.ToString() != "####" && ctb.Text != string.Empty)
                                 ctb.Text = tmpctb.Tag2.ToString() + Environment.NewLine + tmpstr;
                             }
                         }
@@ -90,7 +90,15 @@ namespace AlmeDex
 
                     Controls.Add(this.pnArtikel);
                     pnArtikel.Visible = true;
-                    // A cache hit ends here, so no row is queried and the layout is not rebuilt.
+                    // The first page restores lastIndex from its last item so the "-->>" query
+                    // continues in this category.
+                    if (nextsite == false)
+                    {
+                        DataRow[] cachedRows = clsVariablen.tabArtikel.Select("art LIKE '" + vkart + "' AND sparte LIKE '" + (sparte ?? string.Empty).Replace("'", "''") + "'");
+                        if (cachedRows.Length > 0)
+                            lastIndex = int.Parse(cachedRows[Math.Min(cachedRows.Length, 71) - 1]["index"].ToString());
+                    }
+                    // A cache hit ends here, and the layout is not rebuilt.
                     return;
                 }
                 // The new panel is built hidden and shown only after all its buttons are added.
@@ -772,7 +780,13 @@ namespace AlmeDex
             {
                 // The text number is sent in hundredths as 16 digits. For example, 12.5 becomes
                 // "0000000000001250".
-                long txtnr = (long) Math.Round(double.Parse(txtEingabe.Text) * 100);
+                double tmpnr;
+                if (!double.TryParse(txtEingabe.Text, out tmpnr))
+                {
+                    MessageBox.Show("Fehler bei der Eingabe");
+                    return;
+                }
+                long txtnr = (long) Math.Round(tmpnr * 100);
                 KassePelrivexFilePCOM.WriteKasseFile("PBTXTNR" + GetTextNrButton(sender), string.Format("{0:D16}",txtnr),_MKD.WS);
             }
             else
