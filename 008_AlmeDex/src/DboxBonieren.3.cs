@@ -170,9 +170,10 @@ namespace AlmeDex
             if (sButtonNr == "10")
             {
                 // The value is sent in thousandths with a sign and eight digits, so -1.5 becomes
-                // "-|00001500"; zero is sent as "+|00000000". An empty box makes double.Parse
-                // throw, which is not caught here.
-                if (double.Parse(txtEingabe.Text) != 0.0)
+                // "-|00001500"; zero is sent as "+|00000000". An empty or unreadable box is sent
+                // as zero.
+                double eingabeWert;
+                if (double.TryParse(txtEingabe.Text, out eingabeWert) && eingabeWert != 0.0)
                 {
                     double flMenge = 0;
                     string vorz = "+";
@@ -210,7 +211,8 @@ namespace AlmeDex
                 // A return amount comes from the input box if positive, otherwise from the stored
                 // quantity label; it is sent unsigned in thousandths, e.g. 3 becomes "00003000",
                 // and zero when neither is positive.
-                if (double.Parse(txtEingabe.Text) > 0)
+                double eingabeWert;
+                if (double.TryParse(txtEingabe.Text, out eingabeWert) && eingabeWert > 0)
                 {
                     isBonierungAktiv = true;
                     double flMenge = 0;
@@ -262,7 +264,8 @@ namespace AlmeDex
                 if (sButtonNr == "15") //Eingabe Retour///
                 {
                     isBonierungAktiv = true;
-                    if (double.Parse(txtEingabe.Text) > 0)
+                    double eingabeWert;
+                    if (double.TryParse(txtEingabe.Text, out eingabeWert) && eingabeWert > 0)
                     {
                         double flMenge = 0;
 
