@@ -15,7 +15,6 @@ namespace AlmeDex
 		/// </summary>
 		private void DisplaySparten(string karte, bool previous)
 		{
-			hashproSp = new Hashtable();
 			int xp = 0;
 			int yp = 0;
 			int h = 50;
@@ -43,6 +42,7 @@ namespace AlmeDex
 				}
 			}
 
+			hashproSp = new Hashtable();
 			int counter = 0;
 			int splitterHor = 7;
 			string firstSpkurz = string.Empty;
@@ -336,9 +336,14 @@ namespace AlmeDex
 				// finally even after an error.
 				SuspendLayout();
 				//Clear Panel
-				foreach (Control cd in pnArtikel.Controls)
+				for (int i = pnArtikel.Controls.Count - 1; i >= 0; i--)
 				{
+					Control cd = pnArtikel.Controls[i];
 					pnArtikel.Controls.Remove(cd);
+					Font oldFont = cd.Font;
+					cd.Dispose();
+					if (oldFont != null && oldFont != Control.DefaultFont)
+						oldFont.Dispose();
 				}
 				pnArtikel.Controls.Clear();
 
@@ -525,24 +530,27 @@ namespace AlmeDex
 					// A farbe of 0 marks a blank placeholder button. It gets no text and no click
 					// or mouse handlers, but it still takes a grid slot and a price position.
 					int f = int.Parse(r["farbe"].ToString());
-					if (f == 0)
+					if (f == 0 && isMaximum == false)
 						b.Text = string.Empty;
-					b.BackColor = GetColors(f).BackColor;
-					b.ForeColor = GetColors(f).ForeColor;
-					b.DefaultStyle.BackColor1 = GetColors(f).BackColor;
-					b.DefaultStyle.BackColor2 = GetColors(f).BackColor;
-					b.DefaultStyle.GlowColor = GetColors(f).BackColor;
+					if (isMaximum == false)
+					{
+						b.BackColor = GetColors(f).BackColor;
+						b.ForeColor = GetColors(f).ForeColor;
+					}
+					b.DefaultStyle.BackColor1 = b.BackColor;
+					b.DefaultStyle.BackColor2 = b.BackColor;
+					b.DefaultStyle.GlowColor = b.BackColor;
 					if (clsVariablen.isWeakProcessor)
 						b.DefaultStyle.HightLightOpacity1 = 0;
 					else
 						b.DefaultStyle.HightLightOpacity1 = 200;
 					b.DefaultStyle.HightLightOpacity2 = 0;
-					b.DefaultStyle.TextColor = GetColors(f).ForeColor;
+					b.DefaultStyle.TextColor = b.ForeColor;
 					b.DefaultStyle.Font = textfont;
 					// Hover uses the same style as the normal state, so the button does not change
 					// colour under the pointer.
 					b.MouseOverStyle = b.DefaultStyle;
-					if (f != 0)
+					if (f != 0 || isMaximum)
 					{
 						b.Click += new EventHandler(bArtikel_Click);
 						b.DoubleClick += new EventHandler(bArtikel_DoubleClick);
@@ -779,12 +787,15 @@ namespace AlmeDex
 					}
 
 					int f = int.Parse(r["farbe"].ToString());
-					if (f == 0)
+					if (f == 0 && isMaximum == false)
 						b.Text = string.Empty;
-					b.BackColor = GetColors(f).BackColor;
-					b.ForeColor = GetColors(f).ForeColor;
+					if (isMaximum == false)
+					{
+						b.BackColor = GetColors(f).BackColor;
+						b.ForeColor = GetColors(f).ForeColor;
+					}
 					b.Font = textfont;
-					if (f != 0)
+					if (f != 0 || isMaximum)
 					{
 						b.Click += new EventHandler(bArtikel_Click);
 						b.DoubleClick += new EventHandler(bArtikel_DoubleClick);
