@@ -359,7 +359,7 @@ namespace AlmeDex.Forms
             try
             {
                 DateTime d = DateTime.Parse(data);
-                return true;
+                return data.Contains(d.Year.ToString("0000"));
             }
             catch
             {
