@@ -97,12 +97,11 @@ namespace AlmeDex
                 Thread.Sleep(10);
             }
 
-            sw = new StreamWriter(myFile);
+            sw = new StreamWriter(myFile, false, System.Text.Encoding.GetEncoding(1252));
 
             try
             {
-                // Uses StreamWriter's default encoding (UTF-8), unlike the other overloads, which
-                // use code page 1252.
+                // Uses code page 1252, like the other overloads.
                 sw.WriteLine(text);
             }
             catch (IOException e)
@@ -110,6 +109,8 @@ namespace AlmeDex
                 WriteLog.WriteLogFile("IO-Excption: " + e.Message);
                 // On IOException this recurses with no limit. The inner call creates a new writer
                 // in the shared static sw while the outer finally then closes that same object.
+                sw.Close();
+                File.Delete(myFile);
                 WriteKasseFile(text, ws);
             }
             catch (Exception e)
@@ -201,6 +202,8 @@ namespace AlmeDex
             {
                 // Retries without logging or a limit; repeated IO errors recurse until the stack
                 // overflows.
+                sw.Close();
+                File.Delete(myFile);
                 WriteKasseFile(text, list, ws);
             }
             catch (Exception e)
