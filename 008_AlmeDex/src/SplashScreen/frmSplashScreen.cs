@@ -103,6 +103,8 @@ namespace AlmeDex.SplashScreen
                 else
                 {
                     Show();
+                    if (this.CloseSplashScreenFlag)
+                        this.BeginInvoke(new SplashShowCloseDelegate(CloseSplashScreen));
                     // Starts a message loop on the calling thread that returns only when the form
                     // closes.
                     Application.Run(this);
@@ -118,6 +120,8 @@ namespace AlmeDex.SplashScreen
         {
             try
             {
+                this.CloseSplashScreenFlag = true;
+                System.Threading.Thread.MemoryBarrier();
                 if (this.InvokeRequired)
                 {
                     this.BeginInvoke(new SplashShowCloseDelegate(CloseSplashScreen));
@@ -127,7 +131,8 @@ namespace AlmeDex.SplashScreen
                     // The flag must be set before Close, or the FormClosing handler cancels the
                     // close.
                     this.CloseSplashScreenFlag = true;
-                    Close();
+                    if (this.IsHandleCreated)
+                        Close();
                 }
             }
             catch (Exception ex)
