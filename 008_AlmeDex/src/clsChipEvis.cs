@@ -257,7 +257,7 @@ namespace AlmeDex
             errorStatus = 0;
             short bRc = 0;
             int count = 0;
-            // With the reader closed, true is returned, while every other path returns false.
+            // With the reader closed, true is returned, as after a failed read; a successful read returns false.
             if (!_EvisOpen)
                 return true;
             try
@@ -279,8 +279,11 @@ namespace AlmeDex
                             count++;
                             continue;
                         }
-                        else                            
-                            WriteErrorToLog(bRc);                            
+                        else
+                        {
+                            WriteErrorToLog(bRc);
+                            break;
+                        }
                     }
                     bRc = clsEvisDll.TXRX_Synchronisieren(_objEvis, ref par1);
 
@@ -302,12 +305,11 @@ namespace AlmeDex
             catch (Exception ex)
             {
                 WriteLog.WriteLogFile("ChipEvis Fehler: ReadVend " + ex.Message, _MKD.GetState());                
+                return true;
             }
 
-            // errorStatus is reset to 0 before returning, so callers do not see the last error
-            // code through ErrorStatus.
-            errorStatus = 0;
-            return false;
+            // errorStatus keeps the last error code, so callers see it through ErrorStatus.
+            return errorStatus != 0;
         }
 
 
