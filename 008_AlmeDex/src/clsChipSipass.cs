@@ -161,7 +161,7 @@ namespace AlmeDex
 
         }	// void tmPoll_Tick(object sender, EventArgs e)
         /// <summary>
-        /// Only a read of exactly 3 characters is handled. A 3-character status frame is STX, code,
+        /// A read of fewer than 3 characters is ignored. A 3-character status frame is STX, code,
         /// ETX. A card frame starts with STX and 0x60, and the rest is then read up to ETX.
         /// </summary>
         private void serialPort_DataReceived(object sender, SerialDataReceivedEventArgs e)
@@ -171,7 +171,7 @@ namespace AlmeDex
             char[] chArray = inStr.ToCharArray();
             try
             {
-                if (chArray.GetLength(0) == 3)
+                if (chArray.GetLength(0) >= 3)
                 {
                     if (chArray[0].ToString() == stx)
                     {
@@ -205,9 +205,9 @@ namespace AlmeDex
                             return;
                         // ReadTo blocks for at most ReadTimeout (200 ms). On timeout the exception
                         // is caught below and the frame is dropped.
-                        string strEmpfang = serialPort.ReadTo(eot);//BenutzerNummer auslesen
+                        string strEmpfang = inStr.Contains(eot) ? string.Empty : serialPort.ReadTo(eot);//BenutzerNummer auslesen
 
-                        string s_daten = inStr + strEmpfang;
+                        string s_daten = inStr.Contains(eot) ? inStr.Substring(0, inStr.IndexOf(eot)) : inStr + strEmpfang;
                         // The last character is the checksum. It is compared with the XOR of every
                         // character before it, STX included.
                         String inString = s_daten.Substring((s_daten.Length - 1));
