@@ -95,11 +95,11 @@ namespace AlmeDex
                 foreach (string f in formulalist)
                 {
                     // The name is the text before the first '=' and the value is the text after
-                    // the last '='. Example: "A=x" gives name "A" and value "x", while "A=x=y"
-                    // gives value "y". A line without '=' makes Substring throw, which the outer
+                    // the first '='. Example: "A=x" gives name "A" and value "x", while "A=x=y"
+                    // gives value "x=y". A line without '=' makes Substring throw, which the outer
                     // catch logs.
                     string formelname = f.Substring(0, f.IndexOf('='));
-                    string formelsting = f.Substring(f.LastIndexOf('=') + 1);
+                    string formelsting = f.Substring(f.IndexOf('=') + 1);
                     PESetFormula(jobnum, formelname, formelsting);
                 }
                 bool f1 = PEOutputToWindow(jobnum, title, left, top, width, height, style, hWnd);
@@ -120,7 +120,8 @@ namespace AlmeDex
 
         /// <summary>
         /// Keys are matched with Contains, not equality, so a line is handled by every key it
-        /// contains. Only title and SelectionFormula are reset here. The report name, geometry and
+        /// contains; geometry and style keys are looked for only before the first '='. Only title
+        /// and SelectionFormula are reset here. The report name, geometry and
         /// style keep earlier values when a key is absent. A non-numeric geometry value makes Parse
         /// throw.
         /// </summary>
@@ -158,27 +159,27 @@ namespace AlmeDex
                         SelectionFormula = inputline.Substring(inputline.IndexOf('=') + 1);
                     }
 
-                    if (inputline.Contains("Left"))
+                    if (KeyContains(inputline, "Left"))
                     {
                         left = Int16.Parse(inputline.Substring(inputline.LastIndexOf('=') + 1));
                     }
 
-                    if (inputline.Contains("Top"))
+                    if (KeyContains(inputline, "Top"))
                     {
                         top = Int16.Parse(inputline.Substring(inputline.LastIndexOf('=') + 1));
                     }
 
-                    if (inputline.Contains("Width"))
+                    if (KeyContains(inputline, "Width"))
                     {
                         width = Int16.Parse(inputline.Substring(inputline.LastIndexOf('=') + 1));
                     }
 
-                    if (inputline.Contains("Height"))
+                    if (KeyContains(inputline, "Height"))
                     {
                         height = Int16.Parse(inputline.Substring(inputline.LastIndexOf('=') + 1));
                     }
 
-                    if (inputline.Contains("Style"))
+                    if (KeyContains(inputline, "Style"))
                     {
                         style = Int32.Parse(inputline.Substring(inputline.LastIndexOf('=') + 1));
                     }
@@ -195,6 +196,12 @@ namespace AlmeDex
             {
                 return false;
             }
+        }
+
+        private static bool KeyContains(string inputline, string key)
+        {
+            int pos = inputline.IndexOf('=');
+            return pos >= 0 && inputline.Substring(0, pos).Contains(key);
         }
 
         /// <summary>
