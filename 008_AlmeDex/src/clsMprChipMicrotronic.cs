@@ -276,6 +276,11 @@ namespace AlmeDex
             bool bRetVal;
             string str;
 
+            nUsr = 0;
+            nVal = 0;
+            nCmp = 0;
+            nLst = 0;
+
             if ((nErr = mMpr.ReadBlock(0xC002, bTag, out bBKA, out bFuse)) == 0)
             {
                 // The user number is three bytes starting at offset 5 of the header block.
