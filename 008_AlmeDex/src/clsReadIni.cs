@@ -132,9 +132,8 @@ namespace AlmeDex
 
        
         /// <summary>
-        /// Every key test is a case-insensitive substring match, so one line can hit several
-        /// branches. For example, "COMPORT=1" also matches nothing else, but any line containing
-        /// "COM" (such as a value with "COM" in it) overwrites comport. The value is always the
+        /// Most key tests are case-insensitive substring matches, so one line can hit several
+        /// branches. The WS and COM keys must start the line instead. The value is always the
         /// text after the last '='.
         /// </summary>
         private void readParamValues(string input)
@@ -166,7 +165,7 @@ namespace AlmeDex
                     return;
                 }
                 if (swRead == 1
-                    && input.ToUpper().Contains("WS"))
+                    && input.ToUpper().StartsWith("WS"))
                 {
                     // Takes the three characters after the first two as the key, e.g. "WS001=3"
                     // gives key "001" and value 3. A line shorter than 5 characters throws, and
@@ -199,10 +198,9 @@ namespace AlmeDex
                 {
                     baud = input.Substring(input.LastIndexOf('=') + 1);
                 }
-                // Substring match: a line for PATH2 or other keys containing "COM" would also set
-                // comport, so the order of lines in the file decides the final value.
+                // The key must start the line, so values containing "COM" do not set comport.
                 if (swRead == 1
-                    && input.ToUpper().Contains("COM"))
+                    && input.TrimStart().ToUpper().StartsWith("COM"))
                 {
                     comport = input.Substring(input.LastIndexOf('=') + 1);
                 }
@@ -256,10 +254,11 @@ namespace AlmeDex
                     }
                 }
                 // This check runs after the key checks, so a line holding both '[' and a key has
-                // already been applied. Lines containing '[' end the [MASKE] section.
+                // already been applied. Lines containing '[' end the [MASKE] section; a
+                // [MICROTRONIC] header also starts that section.
                 if (swRead == 1 && input.ToUpper().Contains("["))
                 {
-                    swRead = 0;
+                    swRead = input.Trim() == "[MICROTRONIC]" ? 2 : 0;
                     return;
                 }
                 // Placed after the section-end check, so a header value containing '[' ends the
