@@ -79,7 +79,7 @@ namespace AlmeDex
                     return;
                 }
                 //Schau für einen Kommentar
-                if (swRead == 1 && input.ToUpper().Contains("REM"))
+                if (swRead == 1 && input.Trim().ToUpper().StartsWith("REM"))
                 {
                     //Hier passiert nichts
                     return;
