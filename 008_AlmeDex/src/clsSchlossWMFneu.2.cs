@@ -28,13 +28,13 @@ namespace AlmeDex
             string searchstring = string.Empty;
             if (Buffer.Contains(stx))
             {
-                searchstring = Buffer.Substring(Buffer.IndexOf(stx), 5);
+                searchstring = Buffer.Substring(Buffer.IndexOf(stx), Math.Min(5, Buffer.Length - Buffer.IndexOf(stx)));
             }
             char[] ch = Buffer.ToCharArray();
             // Without STX in the input, searchstring stays empty and the result is "0".
             if (searchstring.Length != 5)
             {
-                if (searchstring.Length == 1)
+                if (searchstring.Length > 0)
                     return "KE";
                 else
                     return "0";
