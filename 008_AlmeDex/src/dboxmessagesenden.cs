@@ -128,13 +128,15 @@ namespace AlmeDex
                 messagesLog = messagePath + "messages.log";
             }           
 
-            // Both writers are opened before the try, so a failure to open either file reaches the
-            // caller instead of being logged here. Only write errors are caught below.
-            StreamWriter sw = new StreamWriter(messagefile, true, Encoding.GetEncoding(1252));
-            StreamWriter swlog = new StreamWriter(messagesLog, true, Encoding.GetEncoding(1252));
+            // Both writers are opened inside the try, so a failure to open either file is logged
+            // here like a write error.
+            StreamWriter sw = null;
+            StreamWriter swlog = null;
 
             try
             {                
+                sw = new StreamWriter(messagefile, true, Encoding.GetEncoding(1252));
+                swlog = new StreamWriter(messagesLog, true, Encoding.GetEncoding(1252));
                 sw.WriteLine(text);
                 swlog.WriteLine(text);
             }
@@ -153,8 +155,8 @@ namespace AlmeDex
             }
 
             finally
-            { sw.Close();
-              swlog.Close();
+            { if (sw != null) sw.Close();
+              if (swlog != null) swlog.Close();
             }
         }
         
@@ -253,7 +255,7 @@ namespace AlmeDex
                 else
                 {
                     // Alle mit Haken versehene Einträge bekommen die Message
-                    if (lstBediener.CheckedItems.Count > 1)
+                    if (lstBediener.CheckedItems.Count > 0)
                     {
                         string msg = "Nachricht wurde gesendet! ";                        
                         foreach (object item2 in lstBediener.CheckedItems)                        
