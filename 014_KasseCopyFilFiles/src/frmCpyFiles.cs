@@ -42,8 +42,7 @@ namespace KasseCopyFilFiles
         /// <summary>
         /// A branch number above 0 sends its data to the remote path and pulls the Stamm data
         /// (article, supplier, guest) from it. At 0 (head office) both directions are reversed.
-        /// Application.Exit only posts a quit, so the constructor still reads the remaining ini
-        /// values after an ini error.
+        /// After an ini error the process ends at once, before the remaining ini values are read.
         /// </summary>
         public frmCpyFiles(int iFiliale)
             : this()
@@ -53,7 +52,7 @@ namespace KasseCopyFilFiles
             if (iniFile.Fehler == true)
             {
                 MessageBox.Show("Ein Fehler ist aufgetreten! Hotline kontaktieren! Programm wird beendet", "Error");
-                Application.Exit();
+                Environment.Exit(1);
             }
 
             if (iFiliale > 0)
@@ -685,8 +684,8 @@ namespace KasseCopyFilFiles
 
         /// <summary>
         /// Head office copy of article files. Each branch has a large file (…10.A0n) and a small
-        /// one (…30.A0n), blocked by wrar.chk. The control file follows based only on the size
-        /// check of the small file.
+        /// one (…30.A0n), blocked by wrar.chk. The control file follows based on the size check
+        /// of the small file, or of the large one if the small file is missing.
         /// </summary>
         private void CopyFilesArtikel()
         {
@@ -729,14 +728,14 @@ namespace KasseCopyFilFiles
                         dest = string.Empty;
 
                         source = sSourcePathStamm + "kaar0" + i + "30.A0" + i;
-                        // The length is read before File.Exists, so a missing small file throws
-                        // into the catch and ends the loop for the remaining branches.
-                        fInfo = new FileInfo(source);
-                        lSizeS = fInfo.Length;
-                        fInfo = null;
-
+                        // The length is read only when the small file exists, so a missing small
+                        // file is skipped.
                         if (File.Exists(source))
                         {
+                            fInfo = new FileInfo(source);
+                            lSizeS = fInfo.Length;
+                            fInfo = null;
+
                             dest = sDestPathStamm + "kaar0" + i + "30.A0" + i;
 
                             File.Copy(source, dest, true);
@@ -745,9 +744,9 @@ namespace KasseCopyFilFiles
                             if (lSizeD == lSizeS)
                                 File.Delete(source);
 
+                            lvFileInsert(source, dest, false);
+                            WriteLogFile(source, dest, lSizeS, lSizeD);
                         }
-                        lvFileInsert(source, dest, false);
-                        WriteLogFile(source, dest, lSizeS, lSizeD);
 
 
                         source = sFile;
@@ -769,8 +768,7 @@ namespace KasseCopyFilFiles
 
         }
         /// <summary>
-        /// Branch version of CopyFilesArtikel. Here the small file is copied without an existence
-        /// check, so a missing one throws and the control file stays.
+        /// Branch version of CopyFilesArtikel. A missing small file is skipped, as there.
         /// </summary>
         private void CopyFilesArtikelFil(int i)
         {
@@ -804,20 +802,23 @@ namespace KasseCopyFilFiles
 
                     //small file
                     source = sSourcePathStamm + "kaar0" + i + "30.A0" + i;
-                    fInfo = new FileInfo(source);
-                    lSizeS = fInfo.Length;
-                    fInfo = null;
+                    if (File.Exists(source))
+                    {
+                        fInfo = new FileInfo(source);
+                        lSizeS = fInfo.Length;
+                        fInfo = null;
 
-                    dest = sDestPathStamm + "kaar0" + i + "30.A0" + i;
+                        dest = sDestPathStamm + "kaar0" + i + "30.A0" + i;
 
-                    File.Copy(source, dest, true);
-                    fInfo = new FileInfo(dest);
-                    lSizeD = fInfo.Length;
-                    if (lSizeD == lSizeS)
-                        File.Delete(source);
+                        File.Copy(source, dest, true);
+                        fInfo = new FileInfo(dest);
+                        lSizeD = fInfo.Length;
+                        if (lSizeD == lSizeS)
+                            File.Delete(source);
 
-                    lvFileInsert(source, dest, false);
-                    WriteLogFile(source, dest, lSizeS, lSizeD);
+                        lvFileInsert(source, dest, false);
+                        WriteLogFile(source, dest, lSizeS, lSizeD);
+                    }
 
                     source = sFile;
                     dest = sDestPathStamm + "arex0" + i + ".chk";
