@@ -107,17 +107,22 @@ namespace BtrvAccessTipl
                 if (Directory.Exists(s_datapath))
 				{
 					// The table-plan records are opened only when variant.ddf exists in the
-					// directory. Without it every record field stays null, and later calls fail
-					// with a NullReferenceException.
+					// directory. Without it every record field stays null and ErrorCode is set
+					// to -1.
 					string s_variantppath = s_datapath + "\\variant.ddf";
+					if (!File.Exists(s_variantppath))
+					{
+						_errorCode = -1;
+						_errorStatusMeldung = "Open Btrieve " + s_variantppath + " nicht gefunden";
+					}
 					if (File.Exists(s_variantppath ))
 					{
 		                m_BtrvDatenbank = new BtLib.Ddf(s_datapath);
                         m_kagasql = m_BtrvDatenbank.GetRecord(kagasql);
-						// The return value of each Open() is stored in operation and then
-						// overwritten. A failed open is therefore not reported unless BtLib
-						// throws.
+						// The return value of each Open() is stored in operation, and a nonzero
+						// status is reported through ErrorCode and ErrorStatusMeldung.
 						operation = m_kagasql.Open();
+						MeldeOpenStatus(operation, kagasql);
 						// The index name is set after Open(). The other branch uses "PK_gasqlkurz"
 						// and GetGaesteGL uses "key0", so the name in effect depends on which
 						// branch ran.
@@ -127,15 +132,19 @@ namespace BtrvAccessTipl
 						m_tipl = m_BtrvDatenbank.GetRecord(katpsqltipl);
 						m_tipl.IndexNumber = (short)0;
 						operation = m_tipl.Open();
+						MeldeOpenStatus(operation, katpsqltipl);
                             m_tiraum = m_BtrvDatenbank.GetRecord(katpsqlraum);
                             m_tiraum.IndexNumber = (short)0;
                             operation = m_tiraum.Open();
+                            MeldeOpenStatus(operation, katpsqlraum);
                             m_tilabel = m_BtrvDatenbank.GetRecord(katpsqllabel);
                             m_tilabel.IndexNumber = (short)0;
                             operation = m_tilabel.Open();
+                            MeldeOpenStatus(operation, katpsqllabel);
                             m_tibitmap = m_BtrvDatenbank.GetRecord(katpsqlbitmap);
                             m_tibitmap.IndexNumber = (short)0;
                             operation = m_tibitmap.Open();
+                            MeldeOpenStatus(operation, katpsqlbitmap);
 
 					}
 
@@ -149,6 +158,7 @@ namespace BtrvAccessTipl
                     m_kagasql = m_BtrvDatenbank.GetRecord(kagasql);
 					// Öffnen Datenbank Gästekartei
 				 	operation = m_kagasql.Open();
+					MeldeOpenStatus(operation, kagasql);
 
 					m_kagasql.Index = "PK_gasqlkurz";
 	                m_kagasql.IndexNumber = (short)0;
@@ -165,13 +175,26 @@ namespace BtrvAccessTipl
         }
 
 		/// <summary>
-		/// Only the guest record is closed. The table-plan records opened in OpenGaesteKartei stay
-		/// open. This throws if OpenGaesteKartei never assigned m_kagasql.
+		/// The guest record and any table-plan records opened in OpenGaesteKartei are closed.
+		/// This throws if OpenGaesteKartei never assigned m_kagasql.
 		/// </summary>
 		public void CloseBtrieveDatabase()
 		{
 			m_kagasql.Close();
+			if (m_tipl != null) m_tipl.Close();
+			if (m_tiraum != null) m_tiraum.Close();
+			if (m_tilabel != null) m_tilabel.Close();
+			if (m_tibitmap != null) m_tibitmap.Close();
 			m_BtrvDatenbank = null;
+		}
+
+		private void MeldeOpenStatus(short status, string dateiname)
+		{
+			if (status != 0)
+			{
+				_errorCode = status;
+				_errorStatusMeldung = "Open Btrieve " + dateiname + " Datenbank " + status.ToString();
+			}
 		}
         /// <summary>
         /// Ermittelt die Tischplandaten
@@ -243,6 +266,8 @@ namespace BtrvAccessTipl
             {
                 string sError = ex.Message;
                 Int32 iError = ex.BtrieveStatus;
+                _errorCode = iError;
+                _errorStatusMeldung = sError + " " + iError.ToString();
 
 
                 return dtReturn;
@@ -303,6 +328,8 @@ namespace BtrvAccessTipl
             {
                 string sError = ex.Message;
                 Int32 iError = ex.BtrieveStatus;
+                _errorCode = iError;
+                _errorStatusMeldung = sError + " " + iError.ToString();
 
                 return dtReturn;
             }
@@ -359,6 +386,8 @@ namespace BtrvAccessTipl
             {
                 string sError = ex.Message;
                 Int32 iError = ex.BtrieveStatus;
+                _errorCode = iError;
+                _errorStatusMeldung = sError + " " + iError.ToString();
 
                 return dtReturn;
             }
@@ -370,6 +399,12 @@ namespace BtrvAccessTipl
         /// <param name="Raumnummer">Nummer des Raums</param>
         public DataTable[] GetTiplanData(int Raumnummer)
         {
+            if (m_tipl == null || m_tilabel == null || m_tibitmap == null)
+            {
+                _errorCode = -1;
+                _errorStatusMeldung = "Tischplandateien nicht geöffnet";
+                return null;
+            }
             try
             {
                 DataTable dtTipl    = this.GetTischplanDaten(Raumnummer);
