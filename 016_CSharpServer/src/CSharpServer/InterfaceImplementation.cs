@@ -215,7 +215,7 @@ namespace CSharpServer
 
       // The open window is reused only when one is loaded, the call is non-modal and the same
       // bedkurz asks again. Any other call closes the old window and builds a new one.
-      if(tischplanGeladen && showti==1 && sKellnerKurz==bedkurz)
+      if(tischplanGeladen && showti==1 && sKellnerKurz==bedkurz && tisch != null)
       {
           sKellnerKurz=bedkurz;
           tischplanGeladen=true;
