@@ -737,7 +737,6 @@ namespace DorraVo
                     if (con.State == ConnectionState.Closed)
                     {
                         con.Open();
-                        return;
                     }
                     PsqlCommand cmd = new PsqlCommand();
                     string dgl = "DELETE kakesql" + _wherebedingung;   //genau wie auf sql Server
@@ -854,7 +853,6 @@ namespace DorraVo
                 if (con.State == ConnectionState.Closed)
                 {
                     con.Open();
-                    return string.Empty;
                 }
                 PsqlCommand cmd = new PsqlCommand();
                 // The rows go into dtKake for paging. GetNext and GetPrev then walk this cached
@@ -895,7 +893,6 @@ namespace DorraVo
                 if (con.State == ConnectionState.Closed)
                 {
                     con.Open();
-                    return string.Empty;
                 }
                 PsqlCommand cmd = new PsqlCommand();
                 string order = " ORDER BY kesqldat, kesqlbetrieb, kesqlkurz, kesqllvart, kesqlzinr, kesqlarnr, kesqlmwebene";
