@@ -77,7 +77,7 @@ namespace KasseModulReadParamIni
             {
                 swRead = 2;
             }
-            else if (input.Trim().ToUpper().Contains("REM"))
+            else if (input.Trim().ToUpper().StartsWith("REM"))
             {
                 return;
             }

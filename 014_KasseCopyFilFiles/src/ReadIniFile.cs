@@ -84,9 +84,8 @@ namespace KasseCopyFilFiles {
             String[] time;
             int hours, min;
 
-            // Any line containing "REM" anywhere, in any case, is skipped, even when it is a
-            // value.
-            if (input.ToUpper().Contains("REM")) return;
+            // A line starting with "REM", in any case, is skipped.
+            if (input.Trim().ToUpper().StartsWith("REM")) return;
 
             // header vorhanden, Ausgabe des Headers verhindern
             if (input.Trim().ToUpper() == "[FILIALVERWALTUNG-EXE]" && swRead == 0) {
