@@ -13,9 +13,9 @@ public class DorraVoTests
     static readonly string server = "127.0.0.1" + (string.IsNullOrEmpty(Environment.GetEnvironmentVariable("TDSPORT")) ? "" : "," + Environment.GetEnvironmentVariable("TDSPORT"));
     readonly IManagedIFSqlInterface ifsql = new InterfaceIfSqlImplementation();
 
-    string Call(int operation, string type, string record, string condition, int errorCode = 0)
+    string Call(int operation, string type, string record, string condition, int errorCode = 0, int key = 0)
     {
-        string answer = ifsql.SqlHandler(operation, 0, type, record, condition);
+        string answer = ifsql.SqlHandler(operation, key, type, record, condition);
         Assert.Equal(errorCode, ifsql.GetErrorCode());
         return answer;
     }
@@ -55,9 +55,9 @@ public class DorraVoTests
             "kesqlarnr=" + a + "-" + (a + 1), "kesqldat=240105|kesqlarnr=" + a);
     }
 
-    static string Ga(string kurz, string motiv)
+    static string Ga(string kurz, string motiv, long tinrka = 1205)
     {
-        return kurz + "|Herr|Dr.|Huber|Hans|||Hauptstr. 1|||A|1010|Wien|0123||hans@x.at|K1||bem||00001234|01|0000000000001205|"
+        return kurz + "|Herr|Dr.|Huber|Hans|||Hauptstr. 1|||A|1010|Wien|0123||hans@x.at|K1||bem||00001234|01|" + tinrka.ToString("D16") + "|"
             + "+|000001250|4711|+|000005000|-|000000100|01|1|0000250|00010|1|0|001000|050000|1|M1|" + motiv + "||||||||M10|"
             + "01|00005|02|00010|00|00000|00|00000|00|00000|";
     }
@@ -69,6 +69,19 @@ public class DorraVoTests
         string a = "G" + n, b = "G" + (n + 1);
         Jobs("GA", Ga(a, "M2"), Ga(b, "M2"), Ga(a, "NEU"), r => r.Substring(0, 9),
             "gasqlkurz >= '" + a + "'|gasqlkurz <= '" + b + "'", "gasqlkurz = '" + a + "'");
+    }
+
+    // Key 3 is the guest's chain till and table (ke, tinrka): the guest asked for, not the one of the call before.
+    [Fact]
+    public void Guest_by_till_table()
+    {
+        int n = random.Next(1000000, 9999998);
+        string a = Ga("T" + n, "M2", n), b = Ga("T" + (n + 1), "M2", n + 1);
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, "GA", a, "");
+        Call(2, "GA", b, "");
+        Assert.Equal(a, Call(5, "GA", a, "", key: 3));
+        ifsql.CloseDatabase(0);
     }
 
     static string Lock(string key, int wsnr, string host)
@@ -97,8 +110,13 @@ public class DorraVoTests
     public void Suppliers()
     {
         int n = random.Next(100, 998);
-        Jobs("LI", Li(n, "Obsthof", "000001250"), Li(n + 1, "Bauer", "000000000"), Li(n, "Obsthof Neu", "000009999"), r => r,
-            "lisqlnr >= " + n + "|lisqlnr <= " + (n + 1), "lisqlnr = " + n);
+        string b = Li(n + 1, "Bauer", "000000000"), range = "lisqlnr >= " + n + "|lisqlnr <= " + (n + 1);
+        Jobs("LI", Li(n, "Obsthof", "000001250"), b, Li(n, "Obsthof Neu", "000009999"), r => r, range, "lisqlnr = " + n);
+        // The till goes on after CloseDatabase without opening it again: the range read and the delete still run.
+        Assert.Equal(b, Call(9, "LI", "", range));
+        ifsql.CloseDatabase(0);
+        Call(4, "LI", "", "lisqlnr = " + (n + 1));
+        Assert.Equal("", Call(5, "LI", b, "", 4));
     }
 
     // ke|table|sign|subtotal in hundredths|zei|name|wsnr|yyMMdd|hhmm|sperrereko|opened by|reart|dboxretr|
@@ -113,6 +131,22 @@ public class DorraVoTests
         long t = random.Next(100000, 999998);
         Jobs("KETI", Keti(t, "000002550", "KELLNER1"), Keti(t + 1, "000000100", "KELLNER2"), Keti(t, "000009999", "KELLNER9"),
             r => r.Substring(0, 20), "ketisqlke = '01'|ketisqltinr >= " + t + "|ketisqltinr <= " + (t + 1), "ketisqltinr = " + t);
+    }
+
+    // Op 10 reads the range from its last row: back (7) steps down, forward (6) up and then past the end.
+    [Fact]
+    public void Chain_till_tables_from_the_last()
+    {
+        long t = random.Next(1000000, 9999998);
+        string a = Keti(t, "000002550", "KELLNER1"), b = Keti(t + 1, "000000100", "KELLNER2");
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, "KETI", a, "");
+        Call(2, "KETI", b, "");
+        Assert.Equal(b, Call(10, "KETI", "", "ketisqlke = '01'|ketisqltinr >= " + t + "|ketisqltinr <= " + (t + 1)));
+        Assert.Equal(a, Call(7, "KETI", "", ""));
+        Assert.Equal(b, Call(6, "KETI", "", ""));
+        Assert.Equal("", Call(6, "KETI", "", "", 9));
+        ifsql.CloseDatabase(0);
     }
 
     [Fact]
