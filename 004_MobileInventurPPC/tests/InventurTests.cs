@@ -306,6 +306,44 @@ public class InventurTests
     }
 
     [Fact]
+    public void Stock_calculator_starts_a_fresh_entry_after_a_refusal_and_asks_for_the_remainder()
+    {
+        Run(m =>
+        {
+            LoggedIn(m);
+            Count(m, f =>
+            {
+                LookUp(f, "120");
+                OnDialog<Bestandsrechner>(b =>
+                {
+                    Tap(b, "textBoxLagerartikel");
+                    Keys(b, "1,5");
+                    Field<ComboBox>(b, "comboBoxME1").SelectedIndex = 0;
+                    Keys(b, "2");
+                    Field<ComboBox>(b, "comboBoxME2").SelectedIndex = 0;
+                    Func<string> message = OnMessage();
+                    Click(b, "btnOK");
+                    Assert.Equal("Teilmenge größer als Lagerartikel", message());
+                    Keys(b, "2,5");
+                    Assert.Equal("2,500", Text(b, "textBoxLagerartikel"));
+                    Click(b, "btnOK");
+                    Keys(b, "1");
+                    Click(b, "btnOK");
+                });
+                Click(f, "btnBestandsrechner");
+                Assert.Equal("0,400", Text(f, "textBoxArtBestand"));
+            });
+        });
+    }
+
+    [Fact]
+    public void Loads_a_warehouse_file_that_ends_with_a_blank_line()
+    {
+        File.AppendAllText(Dir + "invPocketPCLager.txt", "\r\n");
+        Run(m => Assert.Equal(new[] { "01 Hauptlager", "02 Kühlhaus", "03 Bar" }, Field<ComboBox>(m, "comboBoxLager").Items.Cast<string>()));
+    }
+
+    [Fact]
     public void Changes_the_code_from_the_menu()
     {
         Run(m =>
