@@ -93,6 +93,20 @@ public class CopyFilFilesTests
     }
 
     [Fact]
+    public void Head_office_moves_the_next_branchs_article_files_when_one_branch_has_no_small_file()
+    {
+        string[] set = { "kaar0110.A01", "arex01.chk", "kaar0210.A02", "kaar0230.A02", "arex02.chk" };
+        Put(zen, set);
+        Process p = Start(zen, "0");
+        try
+        {
+            Assert.True(Until(() => !File.Exists(Path.Combine(zen, "arex01.chk")) && !File.Exists(Path.Combine(zen, "arex02.chk"))));
+            AssertMoved(zen, fil, set);
+        }
+        finally { Stop(p); }
+    }
+
+    [Fact]
     public void A_second_copy_ends_at_once_and_the_first_keeps_running()
     {
         Process first = Start(fil, "1");
