@@ -54,6 +54,16 @@ public class BtrvAccessTiplTests : IDisposable
     }
 
     [Fact]
+    public void Open_without_variant_ddf_reports_it_and_GetTiplanData_gives_nothing()
+    {
+        File.Delete(Path.Combine(dir, "psql", "variant.ddf"));
+        var btrv = new BtrvAccessTipl.BtrvAccessTipl(Path.Combine(dir, "psql"));
+        btrv.OpenGaesteKartei();
+        Assert.Equal(-1, btrv.ErrorCode);
+        Assert.Null(btrv.GetTiplanData(1));
+    }
+
+    [Fact]
     public void GetGaesteGL_finds_a_guest_by_each_key_and_gives_4_when_none_fits()
     {
         var btrv = Open();
