@@ -167,6 +167,20 @@ namespace AlmeDex.Tests
         }
 
         [Fact]
+        public void KeyTenWithAnEmptyEntrySendsZero()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                DboxBonieren w = Open(b);
+                // Backspace clears the box's "0,000", selected as it is.
+                b.Keyboard(w, "\b");
+                Assert.Equal("", b.OnUi(() => Backend.Find(w, "txtEingabe").Text));
+                b.Press(w, "btnAr");
+                Assert.Equal(new[] { "PBTXTNR10", "+|00000000|" }, b.Answer());
+            }
+        }
+
+        [Fact]
         public void ScaleReadsAndIsConfirmed()
         {
             using (Backend b = new Backend().StartHere())
@@ -301,6 +315,27 @@ namespace AlmeDex.Tests
                 Backend.Wait(() => b.OnUi(() => Backend.Find(teilen, "lblSummen").Text == "Tisch 7,80      Neue Rechnung 2,80"));
                 b.Click(teilen, "btnOK");
                 Assert.Equal(new[] { "OK", "00001|0001" }, b.Answer());
+            }
+        }
+
+        [Fact]
+        public void SplitBillPagesDownToTheLastPage()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                Open(b);
+                b.Send(new[] { "REFRESH-SPLITT1" }.Concat(Enumerable.Range(1, 20).Select(i => i.ToString("D5") + "|+|0001|101|Cola " + i + "|280|N|+|5600")).ToArray());
+                b.Send("SHOW-DBOXRECHNUNGTEILEN");
+                frmRechnungTeilen teilen = b.Dialog<frmRechnungTeilen>();
+                ListView lst = (ListView)Backend.Find(teilen, "lstTisch");
+                Func<string> last = () => b.OnUi(() => (string)lst.Items[lst.Items.Count - 1].Tag);
+                Assert.Equal("00020", last());
+                b.Click(teilen, "btnAuf", "btnAuf");
+                Backend.Wait(() => last() == "00008");
+                b.Click(teilen, "btnAb");
+                Backend.Wait(() => last() == "00012");
+                b.Click(teilen, "btnAb");
+                Backend.Wait(() => last() == "00020");
             }
         }
 

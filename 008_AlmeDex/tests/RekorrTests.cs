@@ -61,6 +61,23 @@ namespace AlmeDex.Tests
         }
 
         [Fact]
+        public void HalfTypedYearIsRefused()
+        {
+            using (Backend b = new Backend().StartHere())
+            {
+                DBoxRekorr rekorr = OpenRekorr(b);
+                b.Click(rekorr, "btnZeitraum");
+                Assert.Equal(new[] { "DATUM" }, b.Answer(staysOpen: true));
+                b.Send("SHOWDBOXZDAT", "1|250315|250301|250315|Rechnungen vom - bis");
+                frmShowDboxZDat z = b.Dialog<frmShowDboxZDat>();
+                b.OnUi(() => Backend.Find(z, "mskDatum").Text = "15.03.25");
+                b.Click(z, "btnOK");
+                b.SystemMessageBox();
+                Assert.False(File.Exists(Path.Combine(b.Dir, "maske-code001.txt")));
+            }
+        }
+
+        [Fact]
         public void BillOfAGuestFromTheGuestFileIsRebooked()
         {
             using (Backend b = new Backend().StartHere())
