@@ -164,27 +164,26 @@ namespace AlmeDex
         private void WriteMessage(string kekurz, string kename)
         {
 
-            // Despite the names, tag holds the two-digit year, monat the month and jahr the day. A
-            // year ending in 24, month 3 and day 7 give the prefix "240307".
-            int tag = DateTime.Now.Year - 2000;
+            // A year ending in 24, month 3 and day 7 give the prefix "240307".
+            int jahr = DateTime.Now.Year - 2000;
             int monat = DateTime.Now.Month;
-            int jahr = DateTime.Now.Day;
+            int tag = DateTime.Now.Day;
             int stunde = DateTime.Now.Hour;
             int minute = DateTime.Now.Minute;
 
 
-            string teg = string.Format("{0:D2}", tag);
+            string jj = string.Format("{0:D2}", jahr);
             string mon = string.Format("{0:D2}", monat);
-            string ja = string.Format("{0:D2}", jahr);
+            string tt = string.Format("{0:D2}", tag);
             string std = string.Format("{0:D2}", stunde );
             string mi = string.Format("{0:D2}", minute );
 
             string message = string.Empty;
 
             if (txtMessage.Text == string.Empty)
-                message = teg + mon + ja + " " + std + " " + mi + " " +  kename + " " + "Küche: LEERE NACHRICHT";
+                message = jj + mon + tt + " " + std + " " + mi + " " +  kename + " " + "Küche: LEERE NACHRICHT";
             else
-                message = teg + mon + ja + " " + std + " " + mi + " " + kename + " " + txtMessage.Text;
+                message = jj + mon + tt + " " + std + " " + mi + " " + kename + " " + txtMessage.Text;
 
             
             WriteMessageToFile(message, kekurz);
