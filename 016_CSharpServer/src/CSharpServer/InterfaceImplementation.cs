@@ -668,31 +668,31 @@ namespace CSharpServer
       StreamWriter swErr = new StreamWriter("FileDelete.log");
       try
       {
-        string dir=search;
-        string filePattern =string.Empty;
+        string filePattern=search;
+        string dir =string.Empty;
         
         // search is split at its last backslash, so "C:\data\*.tmp" gives folder C:\data and
         // pattern *.tmp. Without a backslash the pattern applies to the current directory.
-        if (dir.IndexOf("\\")== -1)
+        if (filePattern.IndexOf("\\")== -1)
         {
-          filePattern = System.Environment.CurrentDirectory;
+          dir = System.Environment.CurrentDirectory;
         }
         else
         {
-          filePattern= dir.Substring(0,dir.LastIndexOf("\\"));
-          dir= dir.Substring(dir.LastIndexOf("\\")+1);
+          dir= filePattern.Substring(0,filePattern.LastIndexOf("\\"));
+          filePattern= filePattern.Substring(filePattern.LastIndexOf("\\")+1);
         }
 
         // Option 1 also deletes matches in each direct subfolder, one level deep. The folder
         // itself is always processed afterwards.
         if (option==1)
         {
-          if (Directory.Exists(filePattern))
+          if (Directory.Exists(dir))
           {
               
-             foreach(string  dp in Directory.GetDirectories(filePattern))
+             foreach(string  dp in Directory.GetDirectories(dir))
              { 
-              foreach(string  file in  Directory.GetFiles(dp,dir))
+              foreach(string  file in  Directory.GetFiles(dp,filePattern))
               {
                 try 
                 {
@@ -710,10 +710,10 @@ namespace CSharpServer
         }
         
 
-        if (Directory.Exists(filePattern))
+        if (Directory.Exists(dir))
         {
 
-            foreach(string  file in  Directory.GetFiles(filePattern,dir))
+            foreach(string  file in  Directory.GetFiles(dir,filePattern))
             {
               try 
               {
@@ -774,21 +774,21 @@ namespace CSharpServer
       StreamWriter fileSW = new StreamWriter("fileliste.txt");
       try
       {
-        string dir=search;
-        string filePattern =string.Empty;
+        string filePattern=search;
+        string dir =string.Empty;
         
-        if (dir.IndexOf("\\")== -1)
+        if (filePattern.IndexOf("\\")== -1)
         {
-          filePattern = System.Environment.CurrentDirectory;
+          dir = System.Environment.CurrentDirectory;
         }
         else
         {
-          filePattern= dir.Substring(0,dir.LastIndexOf("\\"));
-          dir= dir.Substring(dir.LastIndexOf("\\")+1);
+          dir= filePattern.Substring(0,filePattern.LastIndexOf("\\"));
+          filePattern= filePattern.Substring(filePattern.LastIndexOf("\\")+1);
         }
 
 
-        foreach(string fileEntry in Directory.GetFiles(filePattern,dir))
+        foreach(string fileEntry in Directory.GetFiles(dir,filePattern))
         {
            fileSW.WriteLine(Path.GetFileName(fileEntry));
          }
