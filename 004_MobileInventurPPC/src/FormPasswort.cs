@@ -14,7 +14,7 @@ namespace MobileInventurPPC
 		/// Target of every keypad press; set only when textBoxPasswort gains focus, so a digit or
 		/// "C" pressed before that focus event would dereference null.
 		/// </summary>
-		private System.Windows.Forms.TextBox norreRa;
+		private System.Windows.Forms.TextBox tBox;
 		public static string passwort_eingabe;
 
         private System.Windows.Forms.MainMenu mainMenu1;
@@ -49,7 +49,7 @@ namespace MobileInventurPPC
 
         private void textBoxPasswort_Enter(object sender, EventArgs e)
         {
-            norreRa = (TextBox)sender;
+            tBox = (TextBox)sender;
         }
 
         private void btnZiffer_Click(object sender, EventArgs e)
@@ -58,19 +58,19 @@ namespace MobileInventurPPC
             btn = (Button)sender;
             if (btn.Text == "C")
             {
-                norreRa.Text = string.Empty;
-                norreRa.Focus();
+                tBox.Text = string.Empty;
+                tBox.Focus();
             }
             else
             {
                 // Caps the entry at four characters; further digit presses are silently ignored
                 // rather than replacing the last digit.
-                if (norreRa.Text.Length < 4)
+                if (tBox.Text.Length < 4)
                 {
-                    // Focus is taken before appending so the GotFocus handler keeps norreRa
+                    // Focus is taken before appending so the GotFocus handler keeps tBox
                     // pointing at the box the digit lands in.
-                    norreRa.Focus();
-                    norreRa.Text = norreRa.Text + btn.Text;
+                    tBox.Focus();
+                    tBox.Text = tBox.Text + btn.Text;
                 }
             }
         }
