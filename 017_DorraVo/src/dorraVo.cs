@@ -84,7 +84,7 @@ namespace DorraVo {
             bsqlarnr     = false;
             bsqlmwebene  = false;
             bsqllvart  = false;
-            string privu = String.Empty;
+            string verknuepfung = String.Empty;
             try {
                 string[] item = clsHelpFunctions.SplittData(bedingung);
                 foreach (string einzelwert in item) {
@@ -97,44 +97,44 @@ namespace DorraVo {
                     if (fld == "kesqldat") {
                         bsqldat   = true;
                         bedkedat = clsHelpFunctions.GetDateFromString(s);
-                        sb.Append(privu + " [kesqldat] " + grklgleich + " @kesqldat ");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + " [kesqldat] " + grklgleich + " @kesqldat ");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqlbetrieb") {
                         bsqlbetrieb = true;
                         bedkebetrieb = short.Parse(s);
-                        sb.Append(privu + "[kesqlbetrieb] " + grklgleich + " @kesqlbetrieb");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqlbetrieb] " + grklgleich + " @kesqlbetrieb");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqlkurz") {
                         bsqlkurz   = true;
                         bedkekurz  = s;
-                        sb.Append(privu + "[kesqlkurz] " + grklgleich + " @kesqlkurz");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqlkurz] " + grklgleich + " @kesqlkurz");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqllvart") {
                         bsqllvart  = true;
                         bedkelvart = s;
-                        sb.Append(privu + "[kesqllvart] " + grklgleich + " @kesqllvart");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqllvart] " + grklgleich + " @kesqllvart");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqlzinr") {
                         bsqlzinr   = true;
                         bedkezinr  = short.Parse(s);
-                        sb.Append(privu + "[kesqlzinr] " + grklgleich + " @kesqlzinr");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqlzinr] " + grklgleich + " @kesqlzinr");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqlarnr") {
                         bsqlarnr   = true;
                         bedkearnr  = int.Parse(s);
-                        sb.Append(privu + "[kesqlarnr] " + grklgleich + " @kesqlarnr");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqlarnr] " + grklgleich + " @kesqlarnr");
+                        verknuepfung = " AND ";
                     }
                     if (fld == "kesqlmwebene") {
                         bsqlmwebene = true;
                         bedkemwebene = short.Parse(s);
-                        sb.Append(privu + "[kesqlmwebene] " + grklgleich + " @kesqlmwebene");
-                        privu = " AND ";
+                        sb.Append(verknuepfung + "[kesqlmwebene] " + grklgleich + " @kesqlmwebene");
+                        verknuepfung = " AND ";
                     }
                 }
             } catch { }
