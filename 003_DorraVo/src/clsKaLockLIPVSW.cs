@@ -145,8 +145,8 @@ namespace DorraVo
             
             StringBuilder newbed = new StringBuilder();
             string BedTrenner = string.Empty;
-            string Relaxon = "=";
-            string Relaxon2 = "=";
+            string op = "=";
+            string op2 = "=";
 
            
             try
@@ -173,19 +173,19 @@ namespace DorraVo
                         val1 = val1.Substring(0, val1.LastIndexOf("-"));
                         if (operand == 23)
                         {
-                            Relaxon = ">";
-                            Relaxon2 = "<=";
+                            op = ">";
+                            op2 = "<=";
                         }
                         else
                         {
-                            Relaxon = ">=";
-                            Relaxon2 = "<=";
+                            op = ">=";
+                            op2 = "<=";
                         }
                     }
                     else
                     {
-                        Relaxon = "=";
-                        Relaxon2 = "=";
+                        op = "=";
+                        op2 = "=";
                     }
 
                     if(val2.Contains("»"))
@@ -195,11 +195,11 @@ namespace DorraVo
                     {
                         bkey = true;
                         bedkey = val1;
-                        newbed.Append(BedTrenner + " locksqlkey " + Relaxon + " ? ");
+                        newbed.Append(BedTrenner + " locksqlkey " + op + " ? ");
                         if (!string.IsNullOrEmpty(val2))
                         {
                             bedkey2 = val2;
-                            newbed.Append("AND locksqlkey " + Relaxon2 + " ? ");
+                            newbed.Append("AND locksqlkey " + op2 + " ? ");
                             bkey2 = true;
                         }
                         BedTrenner = "AND ";
