@@ -111,11 +111,11 @@ Public Class clsSQLConnection
         Dim Verzeichnis As String
 
         Verzeichnis = GetAppDLLPath() & "\" & strDatei
-        Dim Fitxat As New clsDatei
+        Dim datei As New clsDatei
         'abfrage ob existent?
         If Parameintrag = False Then
 
-            dateigefunden = Fitxat.Datei_vorhanden(Verzeichnis)
+            dateigefunden = datei.Datei_vorhanden(Verzeichnis)
 
             If dateigefunden = True Then
                 ' Encoding.Default reads the file in the system ANSI code page.
