@@ -45,8 +45,8 @@ Partial Public Class frmTischplan
         Dim dlgMSG5 As frmMessagebox
         Dim dlgMSG6 As frmMessagebox
         Dim dlgMSGB3 As frmMessagebox
-        Dim iick As Integer
-        Dim iickl As Integer
+        Dim intRaumbuttons_nachZaehlen As Integer
+        Dim intRaumbuttons_zaehlen As Integer
 
         Dim dlgMSGZ1 As frmMessagebox
         Dim dlgMSGB1 As frmMessagebox
@@ -267,10 +267,10 @@ Partial Public Class frmTischplan
                         dlgMSG5.ShowDialog()
                         btnAbbrechen_Click(sender, e)
                         ' daten aktualisieren
-                        iickl = Raumbuttons_zaehlen()
+                        intRaumbuttons_zaehlen = Raumbuttons_zaehlen()
                         Raum_neuaufbauen()
-                        iick = Raumbuttons_zaehlen()
-                        If Not iickl = iick Then
+                        intRaumbuttons_nachZaehlen = Raumbuttons_zaehlen()
+                        If Not intRaumbuttons_zaehlen = intRaumbuttons_nachZaehlen Then
                             Zimmer_disablen()
                         End If
                         Exit Sub
