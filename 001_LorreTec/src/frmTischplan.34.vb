@@ -124,7 +124,7 @@ Partial Public Class frmTischplan
         Dim iZaehler As Integer = 0
         Dim iRaumNummer As Integer = 1
         Dim iZeilenanzahl As Integer = 1
-        Dim nothingland As Integer = 10
+        Dim obererRand As Integer = 10
         Dim RaumBez As String
         Dim x, y, RaumFarbe As Integer
         Dim SchriftGroesse As Single
@@ -166,18 +166,18 @@ Partial Public Class frmTischplan
             If iZeilenanzahl Mod 2 <> 0 Then
                 x = CType(ButtonW * FaktorAufloesungX, Integer)
                 If iZeilenanzahl = 1 Then
-                    y = CType(nothingland * FaktorAufloesungY, Integer) + 1
+                    y = CType(obererRand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(nothingland + 1, Integer)
+                    y = CType(obererRand + 1, Integer)
                 End If
 
             Else
                 RaumSpalte = CType(topDown - topDownRaum, Integer)
                 x = CType(ButtonW * FaktorAufloesungX, Integer) + CType(ButtonX * FaktorAufloesungX, Integer) + 1
                 If iZeilenanzahl = 2 Then
-                    y = CType(nothingland * FaktorAufloesungY, Integer) + 1
+                    y = CType(obererRand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(nothingland + 1, Integer)
+                    y = CType(obererRand + 1, Integer)
                 End If
             End If
 
@@ -213,7 +213,7 @@ Partial Public Class frmTischplan
             Me.Controls.Add(newButton)
 
             If iZeilenanzahl Mod 2 = 0 Then
-                nothingland = newButton.Top + newButton.Height
+                obererRand = newButton.Top + newButton.Height
             End If
             topDown += topDownRaum
             iZeilenanzahl += 1
