@@ -51,13 +51,13 @@ namespace AlmeDex
         /// </summary>
         private int CheckIfCodeIsNull(byte[] buffer)
         {
-            int iXor = 0;
+            int summe = 0;
             for (int i = 0; i < buffer.Length; i++)
             {
-                iXor += buffer[i];
+                summe += buffer[i];
                 
             }
-            return iXor;
+            return summe;
         }
         
         /// <summary>
