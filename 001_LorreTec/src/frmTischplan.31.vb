@@ -42,7 +42,7 @@ Partial Public Class frmTischplan
         Dim j_anz As Integer
 
 
-        Dim Talster As Button  'erster Tisch vom Button
+        Dim ersterTisch As Button  'erster Tisch vom Button
         Dim bto4 As OvalButton
         Dim bto1 As OvalButton
         Dim bto2 As OvalButton
@@ -69,7 +69,7 @@ Partial Public Class frmTischplan
             ' Only the stored tag is trimmed, so an obTag with leading or trailing spaces never
             ' matches.
             If Trim(CStr(cRow("ButtonTag"))) = obTag Then
-                Talster = New Button
+                ersterTisch = New Button
                 WinkelButton = CInt(cRow("Winkel"))
 
                 P = aktPanel()
@@ -184,14 +184,14 @@ Partial Public Class frmTischplan
                     colF = CInt(cRow("TischFarbe2"))
                     colSw = CInt(cRow("Schriftfarbe"))
 
-                    Talster.ForeColor = Color.FromArgb(colSw)
+                    ersterTisch.ForeColor = Color.FromArgb(colSw)
 
                     Sch_art = Trim(CStr(cRow("Schriftart")))
 
                     ' The font size follows the X factor only. Size 10 at factor 1.5 gives 15.
                     s_gr = CSng(CSng(cRow("Schriftgroesse")) * FaktorAufloesungX)
 
-                    Talster.Font = New System.Drawing.Font("" & Sch_art & "", CSng(s_gr), System.Drawing.FontStyle.Regular)
+                    ersterTisch.Font = New System.Drawing.Font("" & Sch_art & "", CSng(s_gr), System.Drawing.FontStyle.Regular)
 
                     Kom = CInt(cRow("Tischkomma"))
 
@@ -379,66 +379,66 @@ Partial Public Class frmTischplan
                         Next
                     Else
                         If MitButton = 1 Then
-                            Talster.SetBounds(ButtonX, ButtonY, S_W, S_H)
+                            ersterTisch.SetBounds(ButtonX, ButtonY, S_W, S_H)
 
                             If ButtonBelegung = False Then
-                                Talster.Text = bez
+                                ersterTisch.Text = bez
                             Else
                                 If ButtonBelegungName = "keindsvorhanden" Then
-                                    Talster.Text = "" & bez & "/XX " & intReihenfolge & " -"
+                                    ersterTisch.Text = "" & bez & "/XX " & intReihenfolge & " -"
                                 Else
                                     If Zimmernr_istStammgast(intReihenfolge) = False Then
-                                        Talster.Text = "" & bez & "/ZI " & intReihenfolge & " -" & Environment.NewLine & "" & ButtonBelegungName & ""
+                                        ersterTisch.Text = "" & bez & "/ZI " & intReihenfolge & " -" & Environment.NewLine & "" & ButtonBelegungName & ""
                                     Else
-                                        Talster.Text = "" & bez & "/SG " & intReihenfolge & " -" & Environment.NewLine & "" & ButtonBelegungName & ""
+                                        ersterTisch.Text = "" & bez & "/SG " & intReihenfolge & " -" & Environment.NewLine & "" & ButtonBelegungName & ""
                                     End If
                                 End If
                             End If
 
-                            Talster.Tag = CObj(taste)
-                            Talster.Name = taste
+                            ersterTisch.Tag = CObj(taste)
+                            ersterTisch.Name = taste
 
 
-                            Talster.ForeColor = Color.FromArgb(colSw)
-                            Talster.Font = New System.Drawing.Font("" & Sch_art & "", CSng(s_gr), System.Drawing.FontStyle.Regular)
+                            ersterTisch.ForeColor = Color.FromArgb(colSw)
+                            ersterTisch.Font = New System.Drawing.Font("" & Sch_art & "", CSng(s_gr), System.Drawing.FontStyle.Regular)
 
                             If BelegungInVergangenheit Then 'wenn Btn belegt dann Farbe nach vergleich in_Vergang eigene oder fremde Belegung
                                 If Belegung Then
                                     If in_Vergang Then
-                                        Talster.BackColor = Color.Magenta 'eigene Reservierung in Vergangenheit
-                                        Talster.ForeColor = Color.Black
+                                        ersterTisch.BackColor = Color.Magenta 'eigene Reservierung in Vergangenheit
+                                        ersterTisch.ForeColor = Color.Black
                                     Else
-                                        Talster.BackColor = Color.Red 'belegung in Vergangenheit 
-                                        Talster.ForeColor = Color.Black
+                                        ersterTisch.BackColor = Color.Red 'belegung in Vergangenheit 
+                                        ersterTisch.ForeColor = Color.Black
 
                                     End If
                                 Else
-                                    Talster.BackColor = Farbe_fremdbelegt
+                                    ersterTisch.BackColor = Farbe_fremdbelegt
                                     ' Fore and back colour are the same here, so the label of a
                                     ' table booked by another outlet cannot be read.
-                                    Talster.ForeColor = Farbe_fremdbelegt
+                                    ersterTisch.ForeColor = Farbe_fremdbelegt
 
                                 End If
                             Else
                                 ' A free rectangular table keeps the text colour colSw set above.
-                                Talster.BackColor = Color.FromArgb(colB)
+                                ersterTisch.BackColor = Color.FromArgb(colB)
                             End If
 
                            
 
                             If Kommata_Button Then
-                                Talster.Enabled = False
+                                ersterTisch.Enabled = False
                             Else
-                                Talster.Enabled = True
+                                ersterTisch.Enabled = True
                             End If
 
                             ' Only plain Buttons get the mouse handlers in this method. The oval
                             ' buttons are added without any.
-                            AddHandler Talster.MouseUp, New MouseEventHandler(AddressOf Me.Button_MouseUp)
-                            AddHandler Talster.MouseMove, New MouseEventHandler(AddressOf Me.Button_MouseMove)
-                            AddHandler Talster.MouseDown, New MouseEventHandler(AddressOf Me.Button_MouseDown)
+                            AddHandler ersterTisch.MouseUp, New MouseEventHandler(AddressOf Me.Button_MouseUp)
+                            AddHandler ersterTisch.MouseMove, New MouseEventHandler(AddressOf Me.Button_MouseMove)
+                            AddHandler ersterTisch.MouseDown, New MouseEventHandler(AddressOf Me.Button_MouseDown)
 
-                            P.Controls.Add(Talster)
+                            P.Controls.Add(ersterTisch)
 
                             'anhängen der Kommata Buttons
                             For j = 0 To Kom - 1
