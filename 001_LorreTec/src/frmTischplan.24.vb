@@ -203,11 +203,11 @@ Partial Public Class frmTischplan
 
                         'Wenn Tisch belegt, diesen Tisch gelb markieren
                         'Farben unterscheiden sich von Belegte und Bestellte Tische
-                        For Each dastmpZweig As String In alBelegte_Tische
-                            If CStr(tischID) = dastmpZweig Then
+                        For Each belegterTisch As String In alBelegte_Tische
+                            If CStr(tischID) = belegterTisch Then
                                 ' Exit For must follow Remove at once, because the ArrayList would
                                 ' throw on the next step of the loop after being changed.
-                                alBelegte_Tische.Remove(dastmpZweig)
+                                alBelegte_Tische.Remove(belegterTisch)
                                 Exit For
                             End If
                         Next
