@@ -374,7 +374,7 @@ Partial Public Class frmTischplan
         Dim Index As Integer
         Dim Arrayverlauf As Integer
         Dim i As Long
-        Dim TESTAnzahl3 As String
+        Dim textOhneLetzteStelle As String
         Dim summe As Integer
         ' Set after the second decimal place is typed. From then on every call returns here while
         ' it stays set.
@@ -468,8 +468,8 @@ Partial Public Class frmTischplan
                     Else 'dritte Nachkommastelle eingabe sperren
                         ' Second decimal digit replaces the last character: 123.40 and 5 give
                         ' 123.45. Input is then locked.
-                        TESTAnzahl3 = Mid(txtTischeingabe.Text, 1, summe - 1)
-                        txtTischeingabe.Text = "" & TESTAnzahl3 & "" & "" & Wert & ""
+                        textOhneLetzteStelle = Mid(txtTischeingabe.Text, 1, summe - 1)
+                        txtTischeingabe.Text = "" & textOhneLetzteStelle & "" & "" & Wert & ""
                         txtTischeingabe.SelectAll()
                         Nummerneingabe_sperren = True
                         Exit Sub
@@ -581,8 +581,8 @@ Partial Public Class frmTischplan
                         txtTischeingabe.SelectAll()
                         Exit Sub 'vorerst mit allen Nullen auffüllen
                     Else 'dritte Nachkommastelle eingabe sperren
-                        TESTAnzahl3 = Mid(txtTischeingabe.Text, 1, summe - 1)
-                        txtTischeingabe.Text = "" & TESTAnzahl3 & "" & "" & Wert & ""
+                        textOhneLetzteStelle = Mid(txtTischeingabe.Text, 1, summe - 1)
+                        txtTischeingabe.Text = "" & textOhneLetzteStelle & "" & "" & Wert & ""
                         txtTischeingabe.SelectAll()
                         Nummerneingabe_sperren = True
                         Exit Sub
