@@ -226,9 +226,9 @@ Partial Public Class frmTischplan
             Dim i As Integer = 0
 
             ' für die Dauer der Ziffern 0-9
-            For Knapp As Integer = 48 To 57
-                ' wenn gedrückter Knapp = ASCII wert der Ziffer
-                If AscW(e.KeyChar) = Knapp Then
+            For zeichenCode As Integer = 48 To 57
+                ' wenn gedrückter zeichenCode = ASCII wert der Ziffer
+                If AscW(e.KeyChar) = zeichenCode Then
                     ' For example, '7' (code 55) leaves the loop with i = 7. The separator runs
                     ' all ten passes and ends with i = 10.
                     Exit For
