@@ -34,7 +34,7 @@ Partial Public Class frmTischplan
         Dim bRotateButton As Boolean
         Dim startposx As Integer
         Dim startposy As Integer
-        Dim welchermakroangefangen As String = ""
+        Dim hauptTag As String = ""
         Dim bVernachlTisch As Boolean
         bVernachlTisch = False
         Dim bTischIstbelegt As Boolean
@@ -207,11 +207,11 @@ Partial Public Class frmTischplan
                 ' ButtonTag becomes the Tag and Name of the main button. Its sub-tables append
                 ' ",10", ",20" and so on, so Tischkomma 3 yields the suffixes ",10", ",20" and
                 ' ",30".
-                welchermakroangefangen = Trim(cRow("ButtonTag"))
+                hauptTag = Trim(cRow("ButtonTag"))
 
                 ' Muster => 
                 ' Anzahl der bisher zusammengelegten Tische errechnen
-                IntBelZusammen = Anzahlzusammengelegter_Tische(welchermakroangefangen)
+                IntBelZusammen = Anzahlzusammengelegter_Tische(hauptTag)
 
 
                 breite = CInt(cRow("SizeW")) * FaktorAufloesungX
@@ -241,7 +241,7 @@ Partial Public Class frmTischplan
 
                 ' Enabled ends up as the opposite of Button_enabled for this tag. A True result
                 ' disables the table and all its sub-tables.
-                If Button_enabled(welchermakroangefangen) = True Then
+                If Button_enabled(hauptTag) = True Then
                     sektion = False
                 Else
                     sektion = True
@@ -290,8 +290,8 @@ Partial Public Class frmTischplan
                                     End If
 
                                 End If
-                                newButtonrundRotMitRand.Tag = welchermakroangefangen
-                                newButtonrundRotMitRand.Name = welchermakroangefangen
+                                newButtonrundRotMitRand.Tag = hauptTag
+                                newButtonrundRotMitRand.Name = hauptTag
                                 newButtonrundRotMitRand.ForeColor = Color.Black
                                 newButtonrundRotMitRand.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                                 If sektion = False Then
@@ -316,8 +316,8 @@ Partial Public Class frmTischplan
                                         End If
                                     End If
                                 End If
-                                newButtonrundMitRand.Tag = welchermakroangefangen
-                                newButtonrundMitRand.Name = welchermakroangefangen
+                                newButtonrundMitRand.Tag = hauptTag
+                                newButtonrundMitRand.Name = hauptTag
                                 newButtonrundMitRand.ForeColor = Color.Black
                                 newButtonrundMitRand.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                                 If sektion = False Then
@@ -345,8 +345,8 @@ Partial Public Class frmTischplan
                                     End If
                                 End If
                             End If
-                            newButtonrundkommaTische.Tag = welchermakroangefangen
-                            newButtonrundkommaTische.Name = welchermakroangefangen
+                            newButtonrundkommaTische.Tag = hauptTag
+                            newButtonrundkommaTische.Name = hauptTag
                             newButtonrundkommaTische.ForeColor = Color.Black
                             newButtonrundkommaTische.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                             If sektion = False Then
@@ -378,8 +378,8 @@ Partial Public Class frmTischplan
                             End If
                         End If
 
-                        newButtonrund.Tag = welchermakroangefangen
-                        newButtonrund.Name = welchermakroangefangen
+                        newButtonrund.Tag = hauptTag
+                        newButtonrund.Name = hauptTag
                         newButtonrund.ForeColor = Color.FromArgb(farbeText)
                         newButtonrund.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                         If sektion = False Then
@@ -406,8 +406,8 @@ Partial Public Class frmTischplan
                         ' start at 162, 184 and 206.
                         newButtonrundkommaTische.SetBounds(startposx + utiefe + TischTeilungWidth * schleife + (schleife + 1) * 2, startposy, breite, utiefe)
                         newButtonrundkommaTische.text = "," & CStr(komma) & ""
-                        newButtonrundkommaTische.Tag = "" & welchermakroangefangen & "," & komma & ""
-                        newButtonrundkommaTische.Name = "" & welchermakroangefangen & "," & komma & ""
+                        newButtonrundkommaTische.Tag = "" & hauptTag & "," & komma & ""
+                        newButtonrundkommaTische.Name = "" & hauptTag & "," & komma & ""
                         newButtonrundkommaTische.ForeColor = Color.FromArgb(farbeText)
                         newButtonrundkommaTische.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                         If sektion = False Then
@@ -422,7 +422,7 @@ Partial Public Class frmTischplan
                         ' Runs after each sub-table is added, so each call sees the sub-tables
                         ' added so far. Oval branches pass True and the rectangular branch passes
                         ' False.
-                        Kommatische_verschieben(panelAktuell, welchermakroangefangen, True)
+                        Kommatische_verschieben(panelAktuell, hauptTag, True)
 
                     Next
 
@@ -444,8 +444,8 @@ Partial Public Class frmTischplan
                     End If
 
 
-                    newButton.Tag = welchermakroangefangen
-                    newButton.Name = welchermakroangefangen
+                    newButton.Tag = hauptTag
+                    newButton.Name = hauptTag
                     newButton.ForeColor = Color.FromArgb(farbeText)
                     newButton.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
 
@@ -494,8 +494,8 @@ Partial Public Class frmTischplan
 
 
                         newButtonKomma.Text = "," & CStr(komma) & ""
-                        newButtonKomma.Tag = "" & welchermakroangefangen & "," & komma & ""
-                        newButtonKomma.Name = "" & welchermakroangefangen & "," & komma & ""
+                        newButtonKomma.Tag = "" & hauptTag & "," & komma & ""
+                        newButtonKomma.Name = "" & hauptTag & "," & komma & ""
                         newButtonKomma.ForeColor = Color.FromArgb(farbeText)
                         newButtonKomma.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                         newButtonKomma.BackColor = Color.FromArgb(farbeTisch)
@@ -509,7 +509,7 @@ Partial Public Class frmTischplan
                         AddHandler newButtonKomma.MouseDown, AddressOf Button_MouseDown
                         newButtonKomma.Visible = False
                         panelAktuell.Controls.Add(newButtonKomma)
-                        Kommatische_verschieben(panelAktuell, welchermakroangefangen, False)
+                        Kommatische_verschieben(panelAktuell, hauptTag, False)
 
                     Next
 
@@ -530,13 +530,13 @@ Partial Public Class frmTischplan
                         ' angle 0 never registers.
                         If Buttonrotiert_eingetragen = False Then                           ' der tag nicht übereinstimmt
 
-                            Buttonrotiert_eintragen(Buttonrotiert_eingetragen, welchermakroangefangen)
+                            Buttonrotiert_eintragen(Buttonrotiert_eingetragen, hauptTag)
 
                             Buttonrotiert_eingetragen = True
 
                         Else
 
-                            Buttonrotiert_eintragen(Buttonrotiert_eingetragen, welchermakroangefangen)
+                            Buttonrotiert_eintragen(Buttonrotiert_eingetragen, hauptTag)
 
                         End If
 
@@ -581,8 +581,8 @@ Partial Public Class frmTischplan
 
                                 End If
 
-                                newButtonrundRot.Tag = welchermakroangefangen
-                                newButtonrundRot.Name = welchermakroangefangen
+                                newButtonrundRot.Tag = hauptTag
+                                newButtonrundRot.Name = hauptTag
                                 newButtonrundRot.ForeColor = Color.Black
                                 newButtonrundRot.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
 
@@ -618,8 +618,8 @@ Partial Public Class frmTischplan
                                         End If
                                     End If
                                 End If
-                                newButtonrund.Tag = welchermakroangefangen
-                                newButtonrund.Name = welchermakroangefangen
+                                newButtonrund.Tag = hauptTag
+                                newButtonrund.Name = hauptTag
                                 newButtonrund.ForeColor = Color.Black
                                 newButtonrund.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                                 If sektion = False Then
@@ -657,8 +657,8 @@ Partial Public Class frmTischplan
                                     End If
                                 End If
                             End If
-                            newButtonrundkommaTische.Tag = welchermakroangefangen
-                            newButtonrundkommaTische.Name = welchermakroangefangen
+                            newButtonrundkommaTische.Tag = hauptTag
+                            newButtonrundkommaTische.Name = hauptTag
                             newButtonrundkommaTische.ForeColor = Color.Black
                             newButtonrundkommaTische.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                             If sektion = False Then
@@ -701,8 +701,8 @@ Partial Public Class frmTischplan
                             End If
                         End If
 
-                        newButtonrund.Tag = welchermakroangefangen
-                        newButtonrund.Name = welchermakroangefangen
+                        newButtonrund.Tag = hauptTag
+                        newButtonrund.Name = hauptTag
                         newButtonrund.ForeColor = Color.FromArgb(farbeText)
                         newButtonrund.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                         If sektion = False Then
@@ -735,8 +735,8 @@ Partial Public Class frmTischplan
                                                                       Color.FromArgb(farbeTisch2), FarbAngle, breite, TischTeilungWidth, 0, 0)
                             newButtonrundkommaTische.SetBounds(startposx + utiefe + TischTeilungWidth * schleife + (schleife + 1) * 2, startposy, breite, utiefe)
                             newButtonrundkommaTische.text = "," & CStr(komma) & ""
-                            newButtonrundkommaTische.Tag = "" & welchermakroangefangen & "," & komma & ""
-                            newButtonrundkommaTische.Name = "" & welchermakroangefangen & "," & komma & ""
+                            newButtonrundkommaTische.Tag = "" & hauptTag & "," & komma & ""
+                            newButtonrundkommaTische.Name = "" & hauptTag & "," & komma & ""
                             newButtonrundkommaTische.ForeColor = Color.FromArgb(farbeText)
                             newButtonrundkommaTische.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                             If sektion = False Then
@@ -753,8 +753,8 @@ Partial Public Class frmTischplan
                                                         Color.FromArgb(farbeTisch2), FarbAngle, TischTeilungWidth, TischTeilungWidth, 0, 0)
                             newButtonrundkommaTische.SetBounds(startposx + utiefe + TischTeilungWidth * schleife + (schleife + 1) * 2, startposy, breite, utiefe)
                             newButtonrundkommaTische.text = "," & CStr(komma) & ""
-                            newButtonrundkommaTische.Tag = "" & welchermakroangefangen & "," & komma & ""
-                            newButtonrundkommaTische.Name = "" & welchermakroangefangen & "," & komma & ""
+                            newButtonrundkommaTische.Tag = "" & hauptTag & "," & komma & ""
+                            newButtonrundkommaTische.Name = "" & hauptTag & "," & komma & ""
                             newButtonrundkommaTische.ForeColor = Color.FromArgb(farbeText)
                             newButtonrundkommaTische.Font = New Font("" & schriftart & "", schriftsize, FontStyle.Regular)
                             If sektion = False Then
@@ -768,7 +768,7 @@ Partial Public Class frmTischplan
                         End If
 
                         ' Called after each sub-table, with True as in the round branch.
-                        Kommatische_verschieben(panelAktuell, welchermakroangefangen, True)
+                        Kommatische_verschieben(panelAktuell, hauptTag, True)
 
 
                     Next
