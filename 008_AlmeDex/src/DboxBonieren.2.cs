@@ -138,9 +138,9 @@ namespace AlmeDex
                 }
                 anz = rows.GetLength(0);
 
-                double ffull = 9;
-                double ffive = 10;
-                double ffive2 = 11;
+                double schrift9 = 9;
+                double schrift10 = 10;
+                double schrift11 = 11;
 
                 // Counts the "<<--" button that is added at the end of the second page.
                 if (nextsite == true)
@@ -153,28 +153,28 @@ namespace AlmeDex
                     h = 64;
                     w = 65;
                     y_max = 7;
-                    font = new Font("Sans Serif", (float)(int)(ffull * scaleFont), FontStyle.Regular);
+                    font = new Font("Sans Serif", (float)(int)(schrift9 * scaleFont), FontStyle.Regular);
                 }
                 if (anz > 36 && anz <= 49)
                 {
                     h = 82;
                     w = 75;
                     y_max = 6;
-                    font = new Font("Sans Serif", (float)(int)(ffive * scaleFont), FontStyle.Bold);
+                    font = new Font("Sans Serif", (float)(int)(schrift10 * scaleFont), FontStyle.Bold);
                 }
                 if (anz > 25 && anz <= 36)
                 {
                     h = 96;
                     w = 88;
                     y_max = 5;
-                    font = new Font("Sans Serif", (float)(int)(ffive2 * scaleFont), FontStyle.Bold);
+                    font = new Font("Sans Serif", (float)(int)(schrift11 * scaleFont), FontStyle.Bold);
                 }
                 if (anz > 49 && anz <= 56)
                 {
                     h = 71;
                     w = 75;
                     y_max = 6;
-                    font = new Font("Sans Serif", (float)(int)(ffive * scaleFont), FontStyle.Bold);
+                    font = new Font("Sans Serif", (float)(int)(schrift10 * scaleFont), FontStyle.Bold);
 
                 }
                 // The second page always uses the smallest grid, whatever its item count.
@@ -183,7 +183,7 @@ namespace AlmeDex
                     h = 64;
                     w = 65;
                     y_max = 7;
-                    font = new Font("Sans Serif", (float)(int)(ffull * scaleFont), FontStyle.Bold);
+                    font = new Font("Sans Serif", (float)(int)(schrift9 * scaleFont), FontStyle.Bold);
                 }
                 // In full-screen mode the sizes are scaled. For example, w 105 with scaleX 1.5
                 // becomes 157.
