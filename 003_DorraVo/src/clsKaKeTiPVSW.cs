@@ -183,8 +183,8 @@ namespace DorraVo
             //Hier ist die Bedingung vom Client zusammengestellt worden:-
             //Beispiel: Bedinung z.B. mit g=1 | name=pers (wenn noch Bedinung dann mit & dazu)
             //Mit operator dann aufsplittern
-            string ext1 = "=";
-            string ext2 = "=";
+            string op1 = "=";
+            string op2 = "=";
             try
             {
                 string[] arrhelpbed = clsHelpFunctions.SplittData(bedingung);
@@ -206,19 +206,19 @@ namespace DorraVo
                         val1 = val1.Substring(0, val1.LastIndexOf("-"));
                         if (operand == 23)
                         {
-                            ext1 = ">";
-                            ext2 = "<=";
+                            op1 = ">";
+                            op2 = "<=";
                         }
                         else
                         {
-                            ext1 = ">=";
-                            ext2 = "<=";
+                            op1 = ">=";
+                            op2 = "<=";
                         }
                     }
                     else
                     {
-                        ext1 = "=";
-                        ext2 = "=";
+                        op1 = "=";
+                        op2 = "=";
                     }
                     if (val2.Contains("»")) val2 = val2.Replace('»', 'Ü');
                     //Statement erstellen in der clsSQL verwendet wird
@@ -226,11 +226,11 @@ namespace DorraVo
                     {
                         bketike = true;
                         bedketike = val1;
-                        sbData.Append(verknuepfung + " ketisqlke " + ext1 + " ? ");
+                        sbData.Append(verknuepfung + " ketisqlke " + op1 + " ? ");
                         if (!String.IsNullOrEmpty(val2))
                         {
                             bedketike2 = val2;
-                            sbData.Append("AND ketisqlke " + ext2 + " ? ");
+                            sbData.Append("AND ketisqlke " + op2 + " ? ");
                             bketike2 = true;
                         }
                         verknuepfung = "AND ";
@@ -239,12 +239,12 @@ namespace DorraVo
                     {
                         bketitinr = true;
                         bedketinr = Int64.Parse(val1);
-                        sbData.Append(verknuepfung + "ketisqltinr " + ext1 + " ? ");
+                        sbData.Append(verknuepfung + "ketisqltinr " + op1 + " ? ");
                         verknuepfung = "AND ";
                         if (!String.IsNullOrEmpty(val2))
                         {
                             bedketinr2 = Int64.Parse(val2);
-                            sbData.Append("AND ketisqltinr " + ext2 + " ? ");
+                            sbData.Append("AND ketisqltinr " + op2 + " ? ");
                             bketitinr2 = true;
                         }
 
@@ -253,12 +253,12 @@ namespace DorraVo
                     {
                         bkename = true;
                         bedkename = val1.Trim();
-                        sbData.Append(verknuepfung + "ketisqlname " + ext1 + " ? ");
+                        sbData.Append(verknuepfung + "ketisqlname " + op1 + " ? ");
                         verknuepfung = "AND ";
                         if (!String.IsNullOrEmpty(val2))
                         {
                             bedkename2 = val2.Trim();
-                            sbData.Append("AND ketisqlname " + ext2 + " ? ");
+                            sbData.Append("AND ketisqlname " + op2 + " ? ");
                             bkename2 = true;
                         }
                     }
