@@ -26,9 +26,9 @@ namespace MobileInventurPPC{
         }
 
         private void btnZiffer_Click_1(object sender, System.EventArgs e){
-            Button abc = null;
-            abc = (Button)sender;
-            if (abc.Text == "C"){
+            Button btn = null;
+            btn = (Button)sender;
+            if (btn.Text == "C"){
                 tBox.Text = string.Empty;
                 tBox.Focus();
             }else{
@@ -36,7 +36,7 @@ namespace MobileInventurPPC{
                 // digits are ignored.
                 if (!(tBox.Text.Length >= 4)){
                     tBox.Focus();
-                    tBox.Text = tBox.Text + abc.Text;
+                    tBox.Text = tBox.Text + btn.Text;
                 }
             }
         }
