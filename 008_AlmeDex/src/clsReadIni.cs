@@ -170,17 +170,17 @@ namespace AlmeDex
                     // Takes the three characters after the first two as the key, e.g. "WS001=3"
                     // gives key "001" and value 3. A line shorter than 5 characters throws, and
                     // the error is logged.
-                    string dummy = input.Substring(2, 3);
+                    string wsKey = input.Substring(2, 3);
                     //Hier kann es aber passieren, dass die WS-Zahl mehrstellig ist
                     var val = input.Substring(input.LastIndexOf('=') + 1);
 
                     // Hashtable.Add throws on a duplicate key, so a repeated number or name stops
                     // this line. If the first Add succeeds and the second throws, the two tables
                     // no longer mirror each other, and arWS is not updated.
-                    hashOMWS.Add(int.Parse(val), dummy);
-                    hashWSOM.Add(dummy, int.Parse(val));
+                    hashOMWS.Add(int.Parse(val), wsKey);
+                    hashWSOM.Add(wsKey, int.Parse(val));
 
-                    arWS[counter] = dummy;
+                    arWS[counter] = wsKey;
                     counter++;
                 }
                 if (swRead == 1
