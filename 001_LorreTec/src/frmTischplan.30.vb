@@ -39,8 +39,8 @@ Partial Public Class frmTischplan
         bVernachlTisch = False
         Dim bTischIstbelegt As Boolean
         Dim zahlzuTisch As Double = 0
-        Dim strTischVon As Double = 0
-        Dim strTischBis As Double = 0
+        Dim tischVon As Double = 0
+        Dim tischBis As Double = 0
         bTischIstbelegt = False
 
         Dim strSuchAusdruck As String
@@ -123,15 +123,15 @@ Partial Public Class frmTischplan
                     ' still parses.
                     zahlzuTisch = Double.Parse(Tischzuordnung)
 
-                    strTischVon = Double.Parse(Trim(tischnummer))
+                    tischVon = Double.Parse(Trim(tischnummer))
                     ' An entry matches when it lies from the table number up to that number plus
                     ' 0.99. For table 12, any entry from 12 to 12.99 matches, and a label that is
                     ' equal as a string matches as well.
-                    strTischBis = strTischVon + 0.99
+                    tischBis = tischVon + 0.99
 
                     If Trim(tischnummer) = CStr(Tischzuordnung) Or _
-                                (zahlzuTisch >= strTischVon And zahlzuTisch <= strTischBis) Then
-                        If (zahlzuTisch >= strTischVon And zahlzuTisch <= strTischBis) Then
+                                (zahlzuTisch >= tischVon And zahlzuTisch <= tischBis) Then
+                        If (zahlzuTisch >= tischVon And zahlzuTisch <= tischBis) Then
                             bReihenfolgePrüfung = True
                         Else
                             bReihenfolgePrüfung = False
