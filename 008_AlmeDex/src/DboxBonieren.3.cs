@@ -103,12 +103,12 @@ namespace AlmeDex
                             // The article code is zero-padded to 13 digits, so 4711 becomes
                             // "0000000000004711"; a non-numeric or over-long entry throws here and
                             // lands in the catch below.
-                            string iMatchcode = string.Format("{0:D13}", long.Parse(txtEingabe.Text));
+                            string matchcode = string.Format("{0:D13}", long.Parse(txtEingabe.Text));
                             // This flag is set before the request is written so that further key
                             // presses are rejected until the till answers and the flag is cleared
                             // again.
                             isBonierungAktiv = true;
-                            WriteBonierungToCode(vorz, menge, iMatchcode, string.Empty);
+                            WriteBonierungToCode(vorz, menge, matchcode, string.Empty);
                             ResetMengenEingabe();
                         }
                     }
@@ -122,7 +122,7 @@ namespace AlmeDex
         }
         private void btnPushButton_Click(object sender, EventArgs e)
         {
-            bool iSchliessen = true;
+            bool schliessen = true;
             // The button number is the Tag formatted to two digits; an empty result means the
             // button has no usable Tag and the click is ignored below.
             string sButtonNr = GetOnlyNrButton(sender);
@@ -142,7 +142,7 @@ namespace AlmeDex
             vglDateTimeFlags = DateTime.Now;
             DisablePollingModeChipLeser();
 
-            // Buttons that open a follow-up entry keep the form open (iSchliessen false) and mark
+            // Buttons that open a follow-up entry keep the form open (schliessen false) and mark
             // a booking as pending; a second press while pending is ignored.
             if (sButtonNr == "22")
             {
@@ -152,13 +152,13 @@ namespace AlmeDex
                 }
                 isBonierungAktiv = true;
                 isSammelnAktiv = true;
-                iSchliessen = false;
+                schliessen = false;
             }
             if (sButtonNr == "19")
             {
                 if (isBonierungAktiv)
                     return;
-                iSchliessen = false;
+                schliessen = false;
                 isBonierungAktiv = true;
 
             }
@@ -188,7 +188,7 @@ namespace AlmeDex
                 {
                     KassePelrivexFilePCOM.WriteKasseFile("PBTXTNR" + sButtonNr, $"+|{string.Format("{0:D8}", 0)}", _MKD.WS);
                 }
-                iSchliessen = false;
+                schliessen = false;
             }
             else
                 if (sButtonNr == "11")//menge/////
@@ -207,7 +207,7 @@ namespace AlmeDex
             else
                 if (sButtonNr == "14") //--retour///
             {
-                iSchliessen = true;
+                schliessen = true;
                 // A return amount comes from the input box if positive, otherwise from the stored
                 // quantity label; it is sent unsigned in thousandths, e.g. 3 becomes "00003000",
                 // and zero when neither is positive.
@@ -247,9 +247,9 @@ namespace AlmeDex
                         KassePelrivexFilePCOM.WriteKasseFile("PBTXTNR" + sButtonNr, $"{string.Format("{0:D8}", 0)}", _MKD.WS);
                     }
                 }
-                // A return always closes the form, because iSchliessen is set to true at the start
+                // A return always closes the form, because schliessen is set to true at the start
                 // of this branch.
-                if (iSchliessen)
+                if (schliessen)
                 {
                     Close();
                 }
@@ -259,7 +259,7 @@ namespace AlmeDex
             {
                 if (sButtonNr == "13") //Errechne Rest///
                 {
-                    iSchliessen = true;
+                    schliessen = true;
                 }
                 if (sButtonNr == "15") //Eingabe Retour///
                 {
@@ -292,7 +292,7 @@ namespace AlmeDex
                     if (isBonierungAktiv)
                         return;
                     isBonierungAktiv = true;
-                    iSchliessen = false;
+                    schliessen = false;
                 }
                 if (sButtonNr == "24") //Preis und Artikel ändert ///Eintrag bauen
                 {
@@ -304,7 +304,7 @@ namespace AlmeDex
                         return;
                     }
 
-                    iSchliessen = false;
+                    schliessen = false;
                     isBonierungAktiv = true;
                     bPgm = true;
                     var b = (Button)sender;
@@ -312,7 +312,7 @@ namespace AlmeDex
                 }
                 if (sButtonNr == "27") //Mwst ändert
                 {
-                    iSchliessen = false;
+                    schliessen = false;
                     // The tax-rate button toggles between rate 1 and 2; red means rate 2 is active
                     // and the earlier colour is kept in vglButtonColor for the reset.
                     if (btnMwst.BackColor == Color.Red)
@@ -333,7 +333,7 @@ namespace AlmeDex
                     if (isBonierungAktiv)
                         return;
                     isBonierungAktiv = true;
-                    iSchliessen = false;
+                    schliessen = false;
                 }
                 if (sButtonNr == "29") //Chip Manuell
                 {
@@ -353,7 +353,7 @@ namespace AlmeDex
                     }
                     clsVariablen.bNoPollingKey = false;
                     txtEingabe.Focus();
-                    iSchliessen = false;
+                    schliessen = false;
                 }
                 else
                 {
@@ -363,14 +363,14 @@ namespace AlmeDex
                         // every other reader stays in this form and books the chip payment here.
                         if (_MKD.KasseDaten.Chipleser == "G")
                         {
-                            iSchliessen = true;
+                            schliessen = true;
                             btnZwBon.Enabled = true;
                         }
                         else
                         {
                             // wenn Chipsystem gesteuert wird, dann erstmal aus normaler Maske rausgehen
 
-                            iSchliessen = false;
+                            schliessen = false;
 
                             _MKD.KasseDaten.IsChipButtonBoniersystem = true;
                             tgChipleser.Enabled = false;
@@ -392,12 +392,12 @@ namespace AlmeDex
                             return;
                         isBonierungAktiv = true;
                         isMBAktiv = true;
-                        iSchliessen = false;
+                        schliessen = false;
                     }
                     txtEingabe.Focus();
                     // Closing stops the lock port and timer and sets isButtonAktiv so no further
                     // button is handled until the form is shown again.
-                    if (iSchliessen)
+                    if (schliessen)
                     {
                         if(_MKD.KasseDaten.SchlossAktiviert)
                         {
