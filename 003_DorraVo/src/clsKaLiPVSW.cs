@@ -26,7 +26,7 @@ namespace DorraVo
         private string liemail;
         private decimal liminbest;
         private bool lidrnetto;
-        private bool liimportpfeffer;
+        private bool liimportpfeiffer;
         private int _errorCode = 0;
         private string ASCDESC = " ASC";
 
@@ -114,10 +114,10 @@ namespace DorraVo
                     else lidrnetto = false;
                     if (int.TryParse(fields[13], out retval))
                     {
-                        if (retval == 1) liimportpfeffer = true;
-                        else liimportpfeffer = false;
+                        if (retval == 1) liimportpfeiffer = true;
+                        else liimportpfeiffer = false;
                     }
-                    else liimportpfeffer = false;
+                    else liimportpfeiffer = false;
                 }
             }
             catch (System.Exception ex)
@@ -406,7 +406,7 @@ namespace DorraVo
                     string minibest = string.Format("{0:F}", liminbest).Replace(',', '.');
                     m_kalisql["lisqlminbest"] = minibest;
                     if (lidrnetto) m_kalisql["lisqldrnetto"] = 1; else m_kalisql["lisqldrnetto"] = 0;
-                    if (liimportpfeffer) m_kalisql["lisqlimportpfeiffer"] = 1; else m_kalisql["lisqlimportpfeiffer"] = 0;
+                    if (liimportpfeiffer) m_kalisql["lisqlimportpfeiffer"] = 1; else m_kalisql["lisqlimportpfeiffer"] = 0;
                     retVal = m_kalisql.Write(BtLib.Operation.Insert);
                     m_kalisql.ClearData();
                     if (retVal == 5) _errorCode = retVal;
@@ -504,7 +504,7 @@ namespace DorraVo
                     string minibest = string.Format("{0:F}", liminbest).Replace(',', '.');
                     m_kalisql["lisqlminbest"] = minibest;
                     if (lidrnetto) m_kalisql["lisqldrnetto"] = 1; else m_kalisql["lisqldrnetto"] = 0;
-                    if (liimportpfeffer) m_kalisql["lisqlimportpfeiffer"] = 1; else m_kalisql["lisqlimportpfeiffer"] = 0;
+                    if (liimportpfeiffer) m_kalisql["lisqlimportpfeiffer"] = 1; else m_kalisql["lisqlimportpfeiffer"] = 0;
                     _errorCode = m_kalisql.Write(BtLib.Operation.Update);
                 }
                 else
