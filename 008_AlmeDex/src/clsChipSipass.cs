@@ -47,7 +47,7 @@ namespace AlmeDex
 
         // Member
         private const string stx = "\u0002";
-        private const string eot = "\u0003";
+        private const string etx = "\u0003";
         private const string ret = "\u0018";
         private const string vor = "\u0060";
         private const string err1 = "\u0071";
@@ -205,9 +205,9 @@ namespace AlmeDex
                             return;
                         // ReadTo blocks for at most ReadTimeout (200 ms). On timeout the exception
                         // is caught below and the frame is dropped.
-                        string strEmpfang = inStr.Contains(eot) ? string.Empty : serialPort.ReadTo(eot);//BenutzerNummer auslesen
+                        string strEmpfang = inStr.Contains(etx) ? string.Empty : serialPort.ReadTo(etx);//BenutzerNummer auslesen
 
-                        string s_daten = inStr.Contains(eot) ? inStr.Substring(0, inStr.IndexOf(eot)) : inStr + strEmpfang;
+                        string s_daten = inStr.Contains(etx) ? inStr.Substring(0, inStr.IndexOf(etx)) : inStr + strEmpfang;
                         // The last character is the checksum. It is compared with the XOR of every
                         // character before it, STX included.
                         String inString = s_daten.Substring((s_daten.Length - 1));

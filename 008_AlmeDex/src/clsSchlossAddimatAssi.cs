@@ -14,10 +14,10 @@ namespace AlmeDex
         #region Member
 
         const string stx = "\u0002";
-        const string eot = "\u0003";
+        const string etx = "\u0003";
 
         const byte bstx = 0x02; 
-        const byte beot = 0x03;
+        const byte betx = 0x03;
 
         
 
@@ -158,7 +158,7 @@ namespace AlmeDex
                         }
                     }
                     // The frame is only valid when ETX sits right after the six code bytes.
-                    if (buffer[6] == beot)
+                    if (buffer[6] == betx)
                     {
                         byte[] bCodeBuffer = new byte[(buffer.Length - 2)];
                         for (int i = 0; i < 6; i++)
