@@ -154,7 +154,7 @@ namespace SetupBootstrapCLI {
 
 				// Installs state ABSENT (2) with install level 0 removes each related product; the
 				// result code is ignored, so a failed removal does not stop the install.
-				lErr = (MSI_ERROR)MsiConfigureProduct(productCode, 0, (uint)MSI_INSTALLSTATE.ABSENT);
+				lErr = (MSI_ERROR)MsiConfigureProduct(productCode, (int)MSI_INSTALLLEVEL.DEFAULT, (uint)MSI_INSTALLSTATE.ABSENT);
 			}
 
 		}
