@@ -158,7 +158,7 @@ namespace SetupInterop
             foreach (var product in products)
             {
                 // Uninstall the product.
-                ret = (MSI_ERROR)MsiConfigureProduct(product, 0, (uint)MSI_INSTALLSTATE.ABSENT);
+                ret = (MSI_ERROR)MsiConfigureProduct(product, (int)MSI_INSTALLLEVEL.DEFAULT, (uint)MSI_INSTALLSTATE.ABSENT);
             }
         }
     }
