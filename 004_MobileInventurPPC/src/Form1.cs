@@ -495,7 +495,7 @@ namespace MobileInventurPPC
         /// </summary>
         private void EnterTaste(object sender, System.Windows.Forms.KeyEventArgs e)
         {
-            if (Convert.ToInt32(e.KeyCode) == (int)13) // 13 = Enter Taste
+            if (e.KeyCode == System.Windows.Forms.Keys.Enter)
             {
                 if (textBoxArtNr.Text == string.Empty)
                 {
