@@ -343,7 +343,7 @@ namespace MobileInventurPPC {
 
 			// Both amounts are first brought to a common base; 2 units at 125 and 50 units at 1
 			// give 50 / 250 = 0.2.
-			double teil = Math.Round((NochVorhanden / Lagerartikel),3);
+			double teil = Math.Round((NochVorhanden / Lagerartikel),nachkommaMax);
 			// A remainder above the stocked amount is rejected and both fields are cleared so the
 			// entry starts over.
 			if (teil > 1)  // Fehlermeldung!!

@@ -624,8 +624,8 @@ namespace MobileInventurPPC
                 if (ArtBereitsErfasst == false)
                 {
                     // aus Artikel/Lager - Bestand Komma entfernen     
-                    string Bestand = textBoxArtBestand.Text.PadLeft(10, '0');
-                    Bestand = Bestand.Remove(6, 1);
+                    string Bestand = textBoxArtBestand.Text.PadLeft(vorkommaMax + 1 + nachkommaMax, '0');
+                    Bestand = Bestand.Remove(vorkommaMax, 1);
                     // Formatieren in Datei schreiben
                     string s = textBoxArtNr.Text.PadLeft(5,'0') + "|" + lager_nr + "|" + Bestand + "|" +
                                 textBoxGramm.Text.PadLeft(5,'0') + "|" + textBoxAnzahlEinheiten.Text.PadLeft(2,'0');
