@@ -127,22 +127,22 @@ namespace BtrvAccessTipl
 						// and GetGaesteGL uses "key0", so the name in effect depends on which
 						// branch ran.
 						m_kagasql.Index = "Key0";
-	                    m_kagasql.IndexNumber = (short)0;
+	                    m_kagasql.IndexNumber = 0;
 						// tipl
 						m_tipl = m_BtrvDatenbank.GetRecord(katpsqltipl);
-						m_tipl.IndexNumber = (short)0;
+						m_tipl.IndexNumber = 0;
 						operation = m_tipl.Open();
 						MeldeOpenStatus(operation, katpsqltipl);
                             m_tiraum = m_BtrvDatenbank.GetRecord(katpsqlraum);
-                            m_tiraum.IndexNumber = (short)0;
+                            m_tiraum.IndexNumber = 0;
                             operation = m_tiraum.Open();
                             MeldeOpenStatus(operation, katpsqlraum);
                             m_tilabel = m_BtrvDatenbank.GetRecord(katpsqllabel);
-                            m_tilabel.IndexNumber = (short)0;
+                            m_tilabel.IndexNumber = 0;
                             operation = m_tilabel.Open();
                             MeldeOpenStatus(operation, katpsqllabel);
                             m_tibitmap = m_BtrvDatenbank.GetRecord(katpsqlbitmap);
-                            m_tibitmap.IndexNumber = (short)0;
+                            m_tibitmap.IndexNumber = 0;
                             operation = m_tibitmap.Open();
                             MeldeOpenStatus(operation, katpsqlbitmap);
 
@@ -161,7 +161,7 @@ namespace BtrvAccessTipl
 					MeldeOpenStatus(operation, kagasql);
 
 					m_kagasql.Index = "PK_gasqlkurz";
-	                m_kagasql.IndexNumber = (short)0;
+	                m_kagasql.IndexNumber = 0;
 				}
             }
             catch (BtLib.Exception ex)
