@@ -91,30 +91,30 @@ namespace KasseModulReadParamIni
                 // overwrites an earlier value.
                 if (swRead == 1 && input.ToUpper().Contains("PROGRAMMNAME="))
                 {
-                    programmname = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    programmname = input.Substring(((input.LastIndexOf('=') + 1)));
                     // Resetting to 0 after the program name lets a following [HOGATEX] header be
                     // recognised.
                     swRead = 0;
                 }
                 if (swRead == 2 && input.ToUpper().Contains("HPFAD="))
                 {
-                    hogaPfad = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    hogaPfad = input.Substring(((input.LastIndexOf('=') + 1)));
                 }
                 if (swRead == 2 && input.ToUpper().Contains("FCHARGE="))
                 {
-                    hogaFileCharge = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    hogaFileCharge = input.Substring(((input.LastIndexOf('=') + 1)));
                 }
                 if (swRead == 2 && input.ToUpper().Contains("FGUEST="))
                 {
-                    hogaFileGuest = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    hogaFileGuest = input.Substring(((input.LastIndexOf('=') + 1)));
                 }
                 if (swRead == 2 && input.ToUpper().Contains("FHOLE="))
                 {
-                    fileHoleLim = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    fileHoleLim = input.Substring(((input.LastIndexOf('=') + 1)));
                 }
                 if (swRead == 2 && input.ToUpper().Contains("KPFAD="))
                 {
-                    pfadKasse = input.Substring(((input.LastIndexOf((char)'=') + 1)));
+                    pfadKasse = input.Substring(((input.LastIndexOf('=') + 1)));
                 }
                 // WG=, WS=, WA=, PM=, CC= and TIP= are also found inside longer keys, for example
                 // "XWG=" sets hogawg too; unlike the path keys these split at the first '=', so a
