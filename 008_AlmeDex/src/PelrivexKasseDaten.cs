@@ -310,17 +310,17 @@ namespace AlmeDex
                 // flags are always read, so a flag field shorter than 3 characters aborts the
                 // parse.
                 cfnFahlen = dataSplit[0].ToCharArray();
-                if (cfnFahlen[0] == (char)'1')
+                if (cfnFahlen[0] == '1')
                     vollbild = true;
                 else
                     vollbild = false;
 
-                if (cfnFahlen[1] == (char)'1')
+                if (cfnFahlen[1] == '1')
                     tischnacheinerminuteverlassen = true;
                 else
                     tischnacheinerminuteverlassen = false;
 
-                if (cfnFahlen[2] == (char)'1')
+                if (cfnFahlen[2] == '1')
                     autoAbmelden = true;
                 else
                     autoAbmelden = false;
@@ -329,12 +329,12 @@ namespace AlmeDex
                 // throws here, after useHardColor has been set.
                 if (cfnFahlen.GetLength(0) > 3)
                 {
-                    if (cfnFahlen[3] == (char)'1')
+                    if (cfnFahlen[3] == '1')
                         useHardColor = true;
                     else
                         useHardColor = false;
 
-                    if (cfnFahlen[4] == (char)'1')
+                    if (cfnFahlen[4] == '1')
                     {
                         clsVariablen.isWeakProcessor = true;
                     }
@@ -345,14 +345,14 @@ namespace AlmeDex
                 // out of range. Flag 6 likewise needs a length of at least 7.
                 if (cfnFahlen.GetLength(0) > 4)
                 {
-                    if (cfnFahlen[5] == (char)'1')
+                    if (cfnFahlen[5] == '1')
                         isEkistVk = true;
                     else
                         isEkistVk = false;
                 }
                 if (cfnFahlen.GetLength(0) > 5)
                 {
-                    if (cfnFahlen[6] == (char)'1')
+                    if (cfnFahlen[6] == '1')
                         ChipPolling = true;
                     else
                         ChipPolling = false;
