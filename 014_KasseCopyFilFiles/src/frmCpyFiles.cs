@@ -212,7 +212,7 @@ namespace KasseCopyFilFiles
 
                     sFile = sSourcePathStamm + "gaex0" + i + ".chk";
 
-                    if (File.Exists(sFile.ToString()))
+                    if (File.Exists(sFile))
                     {
                         // "hoga0" + 2 + "10.A0" + 2 gives "hoga0210.A02".
                         string source = sSourcePathStamm + "hoga0" + i + "10.A0" + i;
@@ -264,7 +264,7 @@ namespace KasseCopyFilFiles
 
                 sFile = sSourcePathStamm + "gaex0" + i + ".chk";
 
-                if (File.Exists(sFile.ToString()))
+                if (File.Exists(sFile))
                 {
                     string source = sSourcePathStamm + "hoga0" + i + "10.A0" + i;
                     FileInfo fInfo = new FileInfo(source);
@@ -322,7 +322,7 @@ namespace KasseCopyFilFiles
 
                     sFile = sSourcePathStamm + "liex0" + i + ".chk";
 
-                    if (File.Exists(sFile.ToString()))
+                    if (File.Exists(sFile))
                     {
                         string source = sSourcePathStamm + "kali0" + i + "10.A0" + i;
                         FileInfo fInfo = new FileInfo(source);
@@ -372,7 +372,7 @@ namespace KasseCopyFilFiles
 
                 sFile = sSourcePathStamm + "liex0" + i + ".chk";
 
-                if (File.Exists(sFile.ToString()))
+                if (File.Exists(sFile))
                 {
                     string source = sSourcePathStamm + "kali0" + i + "10.A0" + i;
                     FileInfo fInfo = new FileInfo(source);
@@ -530,7 +530,7 @@ namespace KasseCopyFilFiles
                     // A set counts as new only while its chkx0 control file is at the source and
                     // not yet at the destination. A control file still at the destination means
                     // the other side has not collected the last set, so this set waits.
-                    if (File.Exists(source.ToString()) && File.Exists(dest) == false)
+                    if (File.Exists(source) && File.Exists(dest) == false)
                     {
                         // es ist eine neue Datei vorhanden
 
@@ -705,7 +705,7 @@ namespace KasseCopyFilFiles
 
                     sFile = sSourcePathStamm + "arex0" + i + ".chk";
 
-                    if (File.Exists(sFile.ToString()))
+                    if (File.Exists(sFile))
                     {
                         string source = sSourcePathStamm + "kaar0" + i + "10.A0" + i;
                         FileInfo fInfo = new FileInfo(source);
@@ -782,7 +782,7 @@ namespace KasseCopyFilFiles
 
                 sFile = sSourcePathStamm + "arex0" + i + ".chk";
 
-                if (File.Exists(sFile.ToString()))
+                if (File.Exists(sFile))
                 {
                     string source = sSourcePathStamm + "kaar0" + i + "10.A0" + i;
                     FileInfo fInfo = new FileInfo(source);
@@ -882,7 +882,7 @@ namespace KasseCopyFilFiles
                 if (File.Exists(dest))
                     return;
 
-                if (File.Exists(source.ToString()))
+                if (File.Exists(source))
                 {
                     string s = sSourcePath + "kawe0" + i + "10.U0" + i;
                     FileInfo fInfo = new FileInfo(s);
@@ -958,7 +958,7 @@ namespace KasseCopyFilFiles
                 if (File.Exists(dest))
                     return;
 
-                if (File.Exists(source.ToString()))
+                if (File.Exists(source))
                 {
                     string s = temp2 + "kawe0" + i + "10.U0" + i;
                     FileInfo fInfo = new FileInfo(s);
