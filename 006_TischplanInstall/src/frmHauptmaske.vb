@@ -564,7 +564,6 @@ Public Class frmHauptmaske
 
         Dim iPosProgrammFiles As Integer
         Dim ProgrammFiles As String = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
-        ProgrammFiles = ProgrammFiles.ToString()
         iPosProgrammFiles = ProgrammFiles.LastIndexOf("\")
         ProgrammFiles = ProgrammFiles.Substring(iPosProgrammFiles + 1)
 
@@ -639,7 +638,6 @@ Public Class frmHauptmaske
         ' Files", and a 32-bit process on 64-bit Windows gets "Program Files (x86)". The drive is
         ' always written as C:\ below.
         Dim ProgrammFiles As String = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
-        ProgrammFiles = ProgrammFiles.ToString()
         iPosProgrammFiles = ProgrammFiles.LastIndexOf("\")
         ProgrammFiles = ProgrammFiles.Substring(iPosProgrammFiles + 1)
         ' The folder name ends up inside T-SQL quotes, so any single quote is doubled.
