@@ -26,17 +26,7 @@ namespace CSharpServer
     {
       int IComparer<string>.Compare(string x,string y)
       {
-        string x1 = x;
-        string y1 = y;
-        int n;
-        n= string.Compare(x1, y1);
-        if (n !=0 )
-        {
-          return n;
-        }
-
-        return n;
-      
+        return string.Compare(x, y);
       }
 
 
@@ -49,11 +39,7 @@ namespace CSharpServer
   {
     public int Compare(string obj1,string obj2)
     {
-      int bl;
-      bl=String.Compare(obj1,obj2);
-
-      return bl ;
-
+      return String.Compare(obj1,obj2);
     }
 
   }
@@ -373,10 +359,7 @@ namespace CSharpServer
 
     public long ShowHauptmaske(long ShowIntro)
     {
-       
-      long retWert=0;
-
-      return retWert;
+      return 0;
     }
   
 
