@@ -10,18 +10,12 @@ using System.Data.SqlClient;
 
 namespace DorraVo {
     /// <summary>
-    /// Both branches return the same value; the result is the culture-sensitive String.Compare.
+    /// The result is the culture-sensitive String.Compare.
     /// </summary>
     public class IStringSort : IComparer<string> {
         #region IComparer<string> Member
         int IComparer<string>.Compare(string x, string y) {
-            string obj1 = x;
-            string obj2 = y;
-            int sort = String.Compare(obj1, obj2);
-            if (sort != 0)
-                return sort;
-            else
-                return sort;
+            return String.Compare(x, y);
         }
         #endregion
     }
@@ -29,8 +23,7 @@ namespace DorraVo {
     class compare : IComparer<string> {
         #region IComparer<string> Member
         public int Compare(string obj1, string obj2) {
-            int sort = String.Compare(obj1, obj2);
-            return sort;
+            return String.Compare(obj1, obj2);
         }
         #endregion
     }
