@@ -732,16 +732,7 @@ Public Class frmHauptmaske
     ''' more to reach the parent folder.
     ''' </summary>
     Private Function GetAppDLLPath() As String
-        Dim strDllPath As String
-
-        strDllPath = System.Reflection.Assembly.GetExecutingAssembly().Location
-
-        Dim tmp As FileInfo
-        tmp = New FileInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
-
-        Return tmp.DirectoryName
-
-
+        Return New FileInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).DirectoryName
     End Function
 
 #End Region
