@@ -400,10 +400,8 @@ namespace MobileInventurPPC
             // treated as an EAN code.
             if (textBoxArtNr.Text.Length <= 5)
             {
-                // Artikel Nr. in Text
-                string intSTR = textBoxArtNr.Text;
                 // falls ArtNr  führende Nullen fehlen ergänzen
-                string ArtNr = intSTR.PadLeft(5, '0');
+                string ArtNr = textBoxArtNr.Text.PadLeft(5, '0');
                 // Artikel suchen
                 foreach (string a in ArtikelListe)
                 {
@@ -504,10 +502,8 @@ namespace MobileInventurPPC
 
                 if (textBoxArtNr.Text.Length <= 5)
                 {
-                    // Artikel Nr. in Text
-                    string intSTR = textBoxArtNr.Text;
                     // falls ArtNr  führende Nullen fehlen ergänzen
-                    string ArtNr = intSTR.PadLeft(5, '0');
+                    string ArtNr = textBoxArtNr.Text.PadLeft(5, '0');
                     // Artikel suchen
                     foreach (string a in ArtikelListe)
                     {
