@@ -623,9 +623,7 @@ namespace AlmeDex {
 
         public string FArnr {
             get {
-                string s = string.Format("{0:F}", double.Parse(tiarnr));
-
-                return s;
+                return string.Format("{0:F}", double.Parse(tiarnr));
             }
         }
 
@@ -778,8 +776,7 @@ namespace AlmeDex {
 
         public string FArnr {
             get {
-                string s = string.Format("{0:F}", double.Parse(tiarnr));
-                return s;
+                return string.Format("{0:F}", double.Parse(tiarnr));
             }
         }
 

@@ -378,8 +378,7 @@ namespace AlmeDex
                     // The division runs in double, so the cents are kept: 12345 becomes 123.45,
                     // formatted "123.45". A non-numeric or missing
                     // sixth field throws and ends the whole load.
-                    double dummy = long.Parse(array[5]) / 100.0;
-                    dr[5] = string.Format("{0:F}", dummy);
+                    dr[5] = string.Format("{0:F}", long.Parse(array[5]) / 100.0);
                     dr[0] = array[0].Trim();
                     dr[1] = array[1].Trim();
                     dr[2] = array[2].Trim();

@@ -188,12 +188,7 @@ namespace AlmeDex
         /// </summary>
         public static string Conv(int isize)
         {
-            byte bytData;
-            string cdta;
-            bytData = (byte)isize;
-            cdta = Encoding.GetEncoding(850).GetString(new byte[] { bytData });
-
-            return cdta;
+            return Encoding.GetEncoding(850).GetString(new[] { (byte)isize });
         }
 
         /// <summary>

@@ -112,8 +112,7 @@ namespace AlmeDex
                         // The value must be "database;path". Without a ';', valPair[1] throws and
                         // the exception is swallowed silently, leaving _sqlDatenbank already set
                         // but _btrvDataPath unchanged.
-                        var dummy = input.Substring(input.LastIndexOf('=') + 1);
-                        string[] valPair = dummy.Split(';');
+                        string[] valPair = input.Substring(input.LastIndexOf('=') + 1).Split(';');
 
                         _sqlDatenbank = valPair[0].Trim();
                         _btrvDataPath = valPair[1].Trim();
@@ -132,8 +131,7 @@ namespace AlmeDex
                     }
                     if (swRead == 1 && input.ToUpper().Contains("SQLDATENBANKOFF="))
                     {
-                        var dummy = input.Substring(input.LastIndexOf('=') + 1);
-                        string[] valPair = dummy.Split(';');
+                        string[] valPair = input.Substring(input.LastIndexOf('=') + 1).Split(';');
 
                         _sqlDatenbank = valPair[0].Trim();
                         _btrvDataPath = valPair[1].Trim();

@@ -338,8 +338,7 @@ namespace AlmeDex.Forms
         {
             try
             {
-                DateTime d = DateTime.Parse(data);
-                return d;
+                return DateTime.Parse(data);
             }
             catch
             {
