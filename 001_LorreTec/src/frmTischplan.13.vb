@@ -211,9 +211,7 @@ Partial Public Class frmTischplan
         len2 = len2 - 7
         tz = CInt(tZusammen.Substring(7, len2))
 
-        Dim IDnummer As Integer = CInt("" & his & "" & tz & "")
-
-        Return IDnummer
+        Return CInt("" & his & "" & tz & "")
 
     End Function
 
