@@ -168,7 +168,7 @@ Partial Public Class frmTischplan
                 If iZeilenanzahl = 1 Then
                     y = CType(obererRand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(obererRand + 1, Integer)
+                    y = obererRand + 1
                 End If
 
             Else
@@ -177,7 +177,7 @@ Partial Public Class frmTischplan
                 If iZeilenanzahl = 2 Then
                     y = CType(obererRand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(obererRand + 1, Integer)
+                    y = obererRand + 1
                 End If
             End If
 
