@@ -40,7 +40,7 @@ namespace AlmeDex
             int iXor = 0;
             for (int i = 0; i < buffer.Length; i++)
             {
-                iXor ^= buffer[i].GetHashCode();
+                iXor ^= buffer[i];
             }
             return iXor;
 

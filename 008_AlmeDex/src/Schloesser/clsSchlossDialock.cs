@@ -17,15 +17,15 @@ namespace AlmeDex.Schloesser
 		}
 
         /// <summary>
-        /// XOR over all bytes. Byte.GetHashCode returns the byte value itself, so "12" gives 0x31 ^
-        /// 0x32 = 0x03. The result always fits in 0..255, like b[8].
+        /// XOR over all bytes, so "12" gives 0x31 ^ 0x32 = 0x03. The result always fits in 0..255,
+        /// like b[8].
         /// </summary>
         private int GetChecksum(byte[] buffer)
         {
             int checksum = 0;
             for (int i = 0; i < buffer.Length; i++)
             {
-                checksum = checksum ^ buffer[i].GetHashCode();
+                checksum = checksum ^ buffer[i];
             }
             return checksum;
         }
