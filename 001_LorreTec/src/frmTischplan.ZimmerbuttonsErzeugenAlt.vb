@@ -130,27 +130,27 @@ Partial Public Class frmTischplan
                 If anzahlZeilen < 50 Then
                     ' Fewer than 50 rooms remaining fill this panel completely, so the first and
                     ' last remaining room are taken as the range.
-                    For Each tmpZweig As Double In alZimmerliste
+                    For Each zimmerNr As Double In alZimmerliste
                         If anfang = False Then
-                            tischIDx = tmpZweig
+                            tischIDx = zimmerNr
                             anfang = True
                         End If
-                        tischIDy = tmpZweig
+                        tischIDy = zimmerNr
                     Next
                 Else
                     'Wenn es mehr als 50 Tische sind, dann starttischid als ersten letzten angelegten Tisch nehmen
                     'Nur mit den folgenden 49 Tischen  fortfahren
-                    For Each tmpZweig As Double In alZimmerliste
+                    For Each zimmerNr As Double In alZimmerliste
                         ' With 50 or more rooms left, the range covers only the first 49 rooms.
                         ' The rest go to the next panel.
                         If buchIdzuRaum = 49 Then
                             Exit For
                         End If
                         If anfang = False Then
-                            tischIDx = tmpZweig
+                            tischIDx = zimmerNr
                             anfang = True
                         End If
-                        tischIDy = tmpZweig
+                        tischIDy = zimmerNr
                         buchIdzuRaum = buchIdzuRaum + 1
                     Next
                 End If
