@@ -155,7 +155,7 @@ Partial Public Class frmTischplan
     End Sub
 
     Public Sub ButtonPosition_pruefen(ByVal bx As Integer, ByVal by As Integer, ByVal bw As Integer, ByVal bh As Integer, ByVal bname As String, ByVal sender As Object, ByVal ovalButton As Boolean, ByVal bText As String, ByVal Zizugeordnet As Boolean)
-        Dim intMessagebox As frmMessagebox = New frmMessagebox(clsTransTischplan.clsTrans.TransText(1522), clsTransTischplan.clsTrans.TransText(1058).Trim, 5, 2)
+        Dim frmMessage As frmMessagebox = New frmMessagebox(clsTransTischplan.clsTrans.TransText(1522), clsTransTischplan.clsTrans.TransText(1058).Trim, 5, 2)
         ' Reset on every call so the flag only reports the result of this drop.
         Tisch_nichtzusammengelegt = False
         Dim tpanel As Panel = aktPanel()
@@ -204,7 +204,7 @@ Partial Public Class frmTischplan
                                     Tischzusammen = True
                                     Tisch_nichtzusammengelegt = True
                                     Exit For
-                                ElseIf intMessagebox.ShowDialog = Windows.Forms.DialogResult.Yes Then
+                                ElseIf frmMessage.ShowDialog = Windows.Forms.DialogResult.Yes Then
                                     Tisch_nicht_oeffnen = True
                                     If ovalButton Then
                                         ' CType fails with InvalidCastException if ovalButton does
