@@ -149,7 +149,7 @@ namespace DorraVo
 
                 foreach (string s in steile)
                 {
-                    string sss = s.Substring(0, s.LastIndexOf("=")).Trim().ToLower();
+                    string feld = s.Substring(0, s.LastIndexOf("=")).Trim().ToLower();
                     f1 = s.Substring(s.LastIndexOf("=") + 1).Trim();
                     f2 = string.Empty;
 
@@ -177,7 +177,7 @@ namespace DorraVo
                     if (f2.Contains("»"))
                         f2 = f2.Replace("»", "Ü");
 
-                    if (sss.ToLower() == "locksqlkey")
+                    if (feld.ToLower() == "locksqlkey")
                     {
                         bkey = true;
                         bedkey = f1;
