@@ -81,7 +81,7 @@ namespace DorraVo
             //
             // Wobei der String mit dem Trennzeichen | aufgesplittet wird in die notwendigen Felder
 
-            Int16 iresdptr = 0;
+            Int16 ret16 = 0;
             Int64 iresdpni = 0;
             try
             {
@@ -95,27 +95,27 @@ namespace DorraVo
                     if (arrhelpdata[2].Trim() == "-")
                         ketisutisch *= new Decimal(-1);
 
-                    if (Int16.TryParse(arrhelpdata[4], out iresdptr))
+                    if (Int16.TryParse(arrhelpdata[4], out ret16))
                     {
-                        ketizei = iresdptr;
+                        ketizei = ret16;
                     } else ketizei = 0;
 
                     ketiname = arrhelpdata[5].Trim();
 
-                    if (Int16.TryParse(arrhelpdata[6], out iresdptr))
+                    if (Int16.TryParse(arrhelpdata[6], out ret16))
                     {
-                        ketiwsnr = iresdptr;
+                        ketiwsnr = ret16;
                     } else ketiwsnr = 0;
 
                     if (String.IsNullOrEmpty(arrhelpdata[7])) ketidatum = DateTime.Now;
                     else ketidatum = clsHelpFunctions.GetDateFromString(arrhelpdata[7]);
 
-                    if (Int16.TryParse(arrhelpdata[8], out iresdptr)) ketiuhrz = iresdptr;
+                    if (Int16.TryParse(arrhelpdata[8], out ret16)) ketiuhrz = ret16;
                     else ketiuhrz = 0;
 
-                    if (Int16.TryParse(arrhelpdata[9], out iresdptr))
+                    if (Int16.TryParse(arrhelpdata[9], out ret16))
                     {
-                        ketisperrereko = iresdptr;
+                        ketisperrereko = ret16;
                     } else ketisperrereko = 0;
 
                     ketieroeffvonke = arrhelpdata[10];
