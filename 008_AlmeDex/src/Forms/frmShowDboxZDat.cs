@@ -176,8 +176,8 @@ namespace AlmeDex.Forms
                         mskDatum.Focus();
                     }
                 }
-                string test = ((Button)sender).Text.Trim();
-                SendKeys.Send(test);
+                string ziffer = ((Button)sender).Text.Trim();
+                SendKeys.Send(ziffer);
 
             }
             catch (Exception)
