@@ -42,14 +42,14 @@ Partial Public Class frmTischplan
                         bname.Height = CInt(bHeight + (e.Y - MoveY))
                     Else
                         If bname.Height < bmindestHeight Then
-                            bname.Height = CInt(bmindestHeight)
+                            bname.Height = bmindestHeight
                         End If
                     End If
                     If CInt(CSng(e.X - MoveX)) > bmindestWidth - bWidth Then
                         bname.Width = CInt(bWidth + (e.X - MoveX))
                     Else
                         If bname.Width < bmindestWidth Then
-                            bname.Width = CInt(bmindestWidth)
+                            bname.Width = bmindestWidth
                         End If
                     End If
                 Else
@@ -57,14 +57,14 @@ Partial Public Class frmTischplan
                         bname.Height = CInt(bHeight + (e.Y - MoveY))
                     Else
                         If bname.Height < buttonMindestHeight Then
-                            bname.Height = CInt(buttonMindestHeight)
+                            bname.Height = buttonMindestHeight
                         End If
                     End If
                     If CInt(CSng(e.X - MoveX)) > buttonMindestWidth - bWidth Then
                         bname.Width = CInt(bWidth + (e.X - MoveX))
                     Else
                         If bname.Width < buttonMindestWidth Then
-                            bname.Width = CInt(buttonMindestWidth)
+                            bname.Width = buttonMindestWidth
                         End If
                     End If
                 End If
@@ -218,7 +218,7 @@ Partial Public Class frmTischplan
                     Dim intposbindestrich As Integer = bname.Text.IndexOf("-")
                     If intposslash + 2 >= intposbindestrich Then
                     Else
-                        RaumS = CStr(bname.Text.Substring(intposslash + 1, intposbindestrich - intposslash - 2))
+                        RaumS = bname.Text.Substring(intposslash + 1, intposbindestrich - intposslash - 2)
                     End If
                 Else
                     RaumS = Trim(bname.Text)

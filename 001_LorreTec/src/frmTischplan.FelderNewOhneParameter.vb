@@ -254,7 +254,7 @@ Partial Public Class frmTischplan
                             raumNB = CInt(stPfad)
                             bRet = Raumnummer_vorhanden(raumNB)
                             If bRet = True Then
-                                alAusgewaehlteTische.Add(CInt(raumNB))
+                                alAusgewaehlteTische.Add(raumNB)
                                 Raumnummern_eingeschraenkt = True
                             End If
                         End If
@@ -268,7 +268,7 @@ Partial Public Class frmTischplan
                             raumNB = CInt(stPfad.Substring(iPos))
                             bRet = Raumnummer_vorhanden(raumNB)
                             If bRet = True Then
-                                alAusgewaehlteTische.Add(CInt(raumNB))
+                                alAusgewaehlteTische.Add(raumNB)
                                 Raumnummern_eingeschraenkt = True
                             End If
                         End If

@@ -43,15 +43,15 @@ Partial Public Class frmTischplan
                     ' which already holds scaled positions.
                     y = CType(Abstand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(Abstand + 1, Integer)
+                    y = Abstand + 1
                 End If
             Else
-                RaumSpalte = CType(topDown - topDownRaum, Integer)
+                RaumSpalte = topDown - topDownRaum
                 x = CType(ButtonW * FaktorAufloesungX, Integer) + CType(ButtonH * FaktorAufloesungX, Integer) + 1
                 If iZeilenanzahl = 2 Then
                     y = CType(Abstand * FaktorAufloesungY, Integer) + 1
                 Else
-                    y = CType(Abstand + 1, Integer)
+                    y = Abstand + 1
                 End If
             End If
             ButtonX = CType(ButtonH * FaktorAufloesungX, Integer)
@@ -172,7 +172,7 @@ Partial Public Class frmTischplan
                 End If
 
             Else
-                RaumSpalte = CType(topDown - topDownRaum, Integer)
+                RaumSpalte = topDown - topDownRaum
                 x = CType(ButtonW * FaktorAufloesungX, Integer) + CType(ButtonX * FaktorAufloesungX, Integer) + 1
                 If iZeilenanzahl = 2 Then
                     y = CType(obererRand * FaktorAufloesungY, Integer) + 1
@@ -260,11 +260,11 @@ Partial Public Class frmTischplan
                     x = CType(ButtonW * FaktorAufloesungX, Integer)
                     ' Every row here uses Abstand + 1, so the first pair sits at 11 whatever
                     ' FaktorAufloesungY is.
-                    y = CType(Abstand + 1, Integer)
+                    y = Abstand + 1
                 Else
-                    RaumSpalte = CType(topDown - topDownRaum, Integer)
+                    RaumSpalte = topDown - topDownRaum
                     x = CType(ButtonW * FaktorAufloesungX, Integer) + CType(ButtonX * FaktorAufloesungX, Integer) + 1
-                    y = CType(Abstand + 1, Integer)
+                    y = Abstand + 1
                 End If
                 ButtonBreite = CType(ButtonX * FaktorAufloesungX, Integer)
                 ButtonY = CType(buttonHeightRaum * FaktorAufloesungY, Integer)
@@ -314,7 +314,7 @@ Partial Public Class frmTischplan
                     ' and 290.
                     y = CType(topDown * FaktorAufloesungY, Integer)
                 Else
-                    RaumSpalte = CType(topDown - topDownRaum, Integer)
+                    RaumSpalte = topDown - topDownRaum
                     x = CType(ButtonW * FaktorAufloesungX, Integer) + CType(ButtonX * FaktorAufloesungX, Integer) + 1
                     y = CType(RaumSpalte * FaktorAufloesungY, Integer)
                 End If

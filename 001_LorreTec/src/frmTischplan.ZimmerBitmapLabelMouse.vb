@@ -77,7 +77,7 @@ Partial Public Class frmTischplan
                     End If
 
                 Else
-                    If Microsoft.VisualBasic.Mid(CStr(txtTischeingabe.Text), 1, 2) = "0." Then
+                    If Microsoft.VisualBasic.Mid(txtTischeingabe.Text, 1, 2) = "0." Then
                         ' Any entry beginning "0." other than exactly "0.00" (for example "0.5")
                         ' removes the room's table link and shows 1509. The form stays open with
                         ' the field reset to "0.00". Exactly "0.00" just passes the room as its
@@ -214,7 +214,7 @@ Partial Public Class frmTischplan
                     End If
 
                 Else
-                    If Microsoft.VisualBasic.Mid(CStr(txtTischeingabe.Text), 1, 2) = "0," Then
+                    If Microsoft.VisualBasic.Mid(txtTischeingabe.Text, 1, 2) = "0," Then
                         If txtTischeingabe.Text <> "0,00" Then
                             If Tischnummerzuordnung_Zimmer(CLng(gedrueckt)) Then
                                 TischZimmerzugehoerigkeitZ_loeschen(CLng(gedrueckt))
@@ -451,8 +451,8 @@ Partial Public Class frmTischplan
             ' picture drawn above the other plan items while it is dragged.
             If pbVerschieben Then
                 Dim PicBild As PictureBox = DirectCast(sender, PictureBox)
-                BXAnfang = CInt(PicBild.Left)
-                BYAnfang = CInt(PicBild.Top)
+                BXAnfang = PicBild.Left
+                BYAnfang = PicBild.Top
                 PicBild.BringToFront()
                 Picture_verschieben = True
                 MoveX = e.X
@@ -465,8 +465,8 @@ Partial Public Class frmTischplan
                 Dim PicBild As PictureBox = DirectCast(sender, PictureBox)
                 MoveX = e.X
                 MoveY = e.Y
-                bWidth = CInt(PicBild.Width)
-                bHeight = CInt(PicBild.Height)
+                bWidth = PicBild.Width
+                bHeight = PicBild.Height
             End If
 
         Catch ex As Exception
@@ -623,8 +623,8 @@ Partial Public Class frmTischplan
             ' handlers.
             If lblVerschieben Then
                 Dim lblName As Label = DirectCast(sender, Label)
-                BXAnfang = CInt(lblName.Left)
-                BYAnfang = CInt(lblName.Top)
+                BXAnfang = lblName.Left
+                BYAnfang = lblName.Top
                 lblName.BringToFront()
                 Label_verschieben = True
                 MoveX = e.X
