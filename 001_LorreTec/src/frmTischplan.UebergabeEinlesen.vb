@@ -157,8 +157,7 @@ Partial Public Class frmTischplan
             ' index for Raumnummer_GALRETOR.
             Return aktuelleZimmerbuttonnummer
         Else
-            Dim index As Integer = Raumnummer_Indexausgeben(Raumnummer_GALRETOR)
-            Return index
+            Return Raumnummer_Indexausgeben(Raumnummer_GALRETOR)
         End If
 
     End Function
