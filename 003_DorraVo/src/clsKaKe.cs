@@ -389,10 +389,8 @@ namespace DorraVo
                 // Column 10 is the row id; UpdateDaten uses it to target the record last read.
                 _Aktuellekeid = r.GetInt64(10);
 
-                var ret_val = kesqldat_tmp + d + kesqlbetrieb_tmp + d + kesqlkurz_tmp + d + kesqllvart_tmp + d +
+                return kesqldat_tmp + d + kesqlbetrieb_tmp + d + kesqlkurz_tmp + d + kesqllvart_tmp + d +
                 kesqlzinr_tmp + d + kesqlarnr_tmp + d + kesqlmwebene_tmp + d + kevorzmenge_tmp + d + kemenge_tmparr + d + kevorzumsatz_tmp + d + keumsatz_tmparr + d + kesqlbukz_tmp + d;
-
-                return ret_val;
             }
             catch (Exception e)
             {
@@ -432,10 +430,8 @@ namespace DorraVo
 
                 _Aktuellekeid = Int64.Parse(r[10].ToString());
                 
-                var ret_val = kesqldat_tmp + d + kesqlbetrieb_tmp + d + kesqlkurz_tmp + d + kesqllvart_tmp + d +
+                return kesqldat_tmp + d + kesqlbetrieb_tmp + d + kesqlkurz_tmp + d + kesqllvart_tmp + d +
                 kesqlzinr_tmp + d + kesqlarnr_tmp + d + kesqlmwebene_tmp + d + kevorzmenge_tmp + d + kemenge_tmparr + d + kevorzumsatz_tmp + d + keumsatz_tmparr + d + kesqlbukz_tmp + d;
-
-                return ret_val;
             }
             catch (Exception e)
             {

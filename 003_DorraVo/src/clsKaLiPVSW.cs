@@ -255,10 +255,8 @@ namespace DorraVo
                 int minib = (int)Math.Abs(Math.Round(d1 * 100, 0));
                 minbest = string.Format("{0:D9}", minib);
                 int drnetto = r.GetInt32(12);
-                string retval = string.Empty;
                 string importform = r.GetInt32(13).ToString();
-                retval = nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", ziel1) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
-                return retval;
+                return nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", ziel1) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
             }
             catch (System.Exception ex)
             {
@@ -291,9 +289,7 @@ namespace DorraVo
                 minbest = string.Format("{0:D9}", minib);
                 int drnetto = int.Parse(r["lisqldrnetto"].ToString());
                 string importform = int.Parse(r["lisqlimportpfeiffer"].ToString()).ToString();
-                string retval = string.Empty;
-                retval = nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", tempziel) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
-                return retval;
+                return nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", tempziel) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
             }
             catch (System.Exception ex)
             {
@@ -326,9 +322,7 @@ namespace DorraVo
                 minbest = string.Format("{0:D9}", minib);
                 int drnetto = int.Parse(r[12].ToString());
                 string importform = int.Parse(r[13].ToString()).ToString();
-                string retval = string.Empty;
-                retval = nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", tempziel) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
-                return retval;
+                return nr + trenner + name + trenner + name2 + trenner + str + trenner + ort + trenner + tel + trenner + bem + trenner + string.Format("{0:D3}", tempziel) + trenner + kunr + trenner + fax + trenner + email + trenner + minbest + trenner + string.Format("{0:D1}", drnetto) + trenner + importform + trenner;
             }
             catch (System.Exception ex)
             {

@@ -221,14 +221,12 @@ namespace DorraVo
         {
             try
             {
-                string retVal;
                 string Trenner = "|";
                 string r0 = r.GetString(0);
                 string r1 = r.GetString(1);
                 string r2 = r.GetString(2);
                 string r3 = r.GetString(3);
-                retVal = r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
-                return retVal;
+                return r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
             }
             catch (Exception ex)
             {
@@ -241,16 +239,13 @@ namespace DorraVo
         {
             try
             {
-                string retVal;
                 string Trenner = "|";
                 string r0 = r["locksqlkey"].ToString();
                 string r1 = r["locksqlwsnr"].ToString();
                 string r2 = r["locksqlwsname"].ToString();
                 string r3 = r["locksqlhostname"].ToString();
 
-                retVal = r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
-
-                return retVal;
+                return r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
             }
             catch(Exception ex)
             {
@@ -263,14 +258,12 @@ namespace DorraVo
         {
             try
             {
-                string retVal;
                 string Trenner = "|";
                 string r0 = r[0].ToString();
                 string r1 = r[1].ToString();
                 string r2 = r[2].ToString();
                 string r3 = r[3].ToString();
-                retVal = r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
-                return retVal;
+                return r0 + Trenner + r1 + Trenner + r2+ Trenner + r3 + Trenner;
             }
             catch (Exception ex)
             {
