@@ -433,7 +433,7 @@ namespace AlmeDex
 
                     if (i3Enter == 0 && i2Enter == 0)
                     {
-                        btnStorePGMArtikel.Text = cPrAnz.ToString().Trim() + Environment.NewLine +
+                        btnStorePGMArtikel.Text = cPrAnz.Trim() + Environment.NewLine +
                             cPreis;
                     }
                     else
@@ -442,11 +442,11 @@ namespace AlmeDex
                         {
 
                             if (i3Enter > cPrAnz.Length)
-                                btnStorePGMArtikel.Text = cPrAnz.ToString().Trim() + Environment.NewLine +
+                                btnStorePGMArtikel.Text = cPrAnz.Trim() + Environment.NewLine +
                                  cPreis;
                             else
-                                btnStorePGMArtikel.Text = cPrAnz.ToString().Substring(0, i3Enter - 1).Trim() + Environment.NewLine +
-                                cPrAnz.ToString().Substring(i3Enter - 1).Trim() + Environment.NewLine +
+                                btnStorePGMArtikel.Text = cPrAnz.Substring(0, i3Enter - 1).Trim() + Environment.NewLine +
+                                cPrAnz.Substring(i3Enter - 1).Trim() + Environment.NewLine +
                                   cPreis;
 
                         }
@@ -455,9 +455,9 @@ namespace AlmeDex
                             // With breaks at 4 and 8, "ABCDEFGHIJ" is shown as "ABC", "DEFG" and
                             // "HIJ" on separate lines, then the price.
                             int iSubErg = i2Enter - i3Enter;
-                            string cTeil1 = cPrAnz.ToString().Substring(0, i3Enter - 1);
-                            string cTeil2 = cPrAnz.ToString().Substring(i3Enter - 1, iSubErg);
-                            string cTeil3 = cPrAnz.ToString().Substring(i2Enter - 1);
+                            string cTeil1 = cPrAnz.Substring(0, i3Enter - 1);
+                            string cTeil2 = cPrAnz.Substring(i3Enter - 1, iSubErg);
+                            string cTeil3 = cPrAnz.Substring(i2Enter - 1);
 
                             btnStorePGMArtikel.Text = cTeil1.Trim() + Environment.NewLine +
                                 cTeil2.Trim() + Environment.NewLine +

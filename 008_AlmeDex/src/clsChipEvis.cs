@@ -84,7 +84,7 @@ namespace AlmeDex
                 // _value holds cents; dividing by 100 and formatting with two decimals gives the
                 // euro text, for example 1250 -> "12.50".
                 double doValue = System.Math.Round((double)(_value) / 100, 2);
-                return string.Format("{0:F2}", (double)doValue);
+                return string.Format("{0:F2}", doValue);
             }
         }
         public double DblValue

@@ -540,7 +540,7 @@ namespace AlmeDex
             string str = data;
 
             string[] split = str.Split(new char[] {'|'} );
-            char[] grundfunktionen = split[0].ToString().ToCharArray();
+            char[] grundfunktionen = split[0].ToCharArray();
             // The flags are applied only when field 0 has exactly 18 characters. Any other length
             // leaves all flags false. Flags are only ever set to true here, never reset to false.
             if (grundfunktionen.Length == 18)
@@ -605,7 +605,7 @@ namespace AlmeDex
                 if(string.IsNullOrEmpty(split[2].Trim()))
                     vorgabetischnummer =(decimal) (0);
                 else
-                    vorgabetischnummer = (decimal)(long.Parse(split[2].ToString()) / 100);
+                    vorgabetischnummer = (decimal)(long.Parse(split[2]) / 100);
 
 
                 if (string.IsNullOrEmpty(split[1].Trim()))
@@ -615,16 +615,16 @@ namespace AlmeDex
 
                 // Both short names come from the same field 3 and are not trimmed, unlike the name
                 // in field 4.
-                bedienerkurzbez = split[3].ToString();
+                bedienerkurzbez = split[3];
 
-                bedienerkurzbez2 = split[3].ToString();
+                bedienerkurzbez2 = split[3];
 
-                bedienername = split[4].ToString().Trim();
+                bedienername = split[4].Trim();
 
-                erlaubteRaumnummern = split[5].ToString().Trim();
+                erlaubteRaumnummern = split[5].Trim();
 
                 Bonsteuerung = 0;
-                text1 = split[6].ToString().Trim();
+                text1 = split[6].Trim();
 
                 pfadangabe = clsVariablen.GetPathOfKasse(true);
 
