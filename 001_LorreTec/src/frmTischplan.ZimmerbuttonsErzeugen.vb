@@ -567,7 +567,7 @@ Partial Public Class frmTischplan
                                 TischBtn.BackColor = Color.OrangeRed
                             Else
                                 TischBtn.ForeColor = Color.Black
-                                TischBtn.BackColor = Color.FromArgb(255, SWP_HIDEWINDOW, SWP_HIDEWINDOW)
+                                TischBtn.BackColor = Color.FromArgb(255, &H80, &H80)
                             End If
 
                         Else
@@ -698,7 +698,7 @@ Partial Public Class frmTischplan
                                 TischBtn.BackColor = Color.OrangeRed
                             Else
                                 TischBtn.ForeColor = Color.Black
-                                TischBtn.BackColor = Color.FromArgb(255, SWP_HIDEWINDOW, SWP_HIDEWINDOW)
+                                TischBtn.BackColor = Color.FromArgb(255, &H80, &H80)
                             End If
 
                         Else
