@@ -205,9 +205,9 @@ namespace AlmeDex
                             return;
                         // ReadTo blocks for at most ReadTimeout (200 ms). On timeout the exception
                         // is caught below and the frame is dropped.
-                        string strEmpfang = inStr.Contains(etx) ? string.Empty : serialPort.ReadTo(etx);//BenutzerNummer auslesen
-
-                        string s_daten = inStr.Contains(etx) ? inStr.Substring(0, inStr.IndexOf(etx)) : inStr + strEmpfang;
+                        // A frame that arrived whole is cut at its ETX; otherwise the rest is read.
+                        int ende = inStr.IndexOf(etx);
+                        string s_daten = ende >= 0 ? inStr.Substring(0, ende) : inStr + serialPort.ReadTo(etx);//BenutzerNummer auslesen
                         // The last character is the checksum. It is compared with the XOR of every
                         // character before it, STX included.
                         String inString = s_daten.Substring((s_daten.Length - 1));

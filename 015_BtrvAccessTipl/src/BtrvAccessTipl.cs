@@ -110,11 +110,6 @@ namespace BtrvAccessTipl
 					// directory. Without it every record field stays null and ErrorCode is set
 					// to -1.
 					string s_variantppath = s_datapath + "\\variant.ddf";
-					if (!File.Exists(s_variantppath))
-					{
-						_errorCode = -1;
-						_errorStatusMeldung = "Open Btrieve " + s_variantppath + " nicht gefunden";
-					}
 					if (File.Exists(s_variantppath ))
 					{
 		                m_BtrvDatenbank = new BtLib.Ddf(s_datapath);
@@ -146,6 +141,11 @@ namespace BtrvAccessTipl
                             operation = m_tibitmap.Open();
                             MeldeOpenStatus(operation, katpsqlbitmap);
 
+					}
+					else
+					{
+						_errorCode = -1;
+						_errorStatusMeldung = "Open Btrieve " + s_variantppath + " nicht gefunden";
 					}
 
 				}
