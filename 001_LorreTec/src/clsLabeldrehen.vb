@@ -18,6 +18,7 @@ Public Class clsLabeldrehen
         End Get
         Set(ByVal value As String)
             lblText = value
+            Invalidate()
         End Set
     End Property
 
