@@ -27,6 +27,7 @@ Public Class clsPropertyRaum
         Me.raumanderStelle = randerStelle
         Me.OriginalPosition = randerStelle
         Me.HoechsteRaumnumer = hoechsteRaumnr
+        Me.windowFont.Dispose()
         Me.windowFont = New Font("" & rSchriftart & "", rSchriftgroesse, FontStyle.Regular)
     End Sub
 
