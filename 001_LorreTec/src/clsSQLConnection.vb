@@ -74,6 +74,8 @@ Public Class clsSQLConnection
                 mbox.ShowDialog()
                 DB_nichtvorhanden = True
                 Exit Sub
+            Finally
+                If connSQL IsNot Nothing Then connSQL.Close()
             End Try
         End While
     End Sub
@@ -91,11 +93,13 @@ Public Class clsSQLConnection
             ' are not caught here and reach the caller.
             DB_nichtvorhanden = True
 
-            connSQL.Open()
+            Try
+                connSQL.Open()
 
-            sDA.Fill(sDataset, SQLTable)
-
-            connSQL.Close()
+                sDA.Fill(sDataset, SQLTable)
+            Finally
+                connSQL.Close()
+            End Try
 
             sDataTable = sDataset.Tables(SQLTable)
             suc = False
@@ -120,37 +124,40 @@ Public Class clsSQLConnection
             If dateigefunden = True Then
                 ' Encoding.Default reads the file in the system ANSI code page.
                 Dim f As New StreamReader(New FileStream(Verzeichnis, FileMode.Open), System.Text.Encoding.Default)
-                f.BaseStream.Seek(0, SeekOrigin.Begin)
+                Try
+                    f.BaseStream.Seek(0, SeekOrigin.Begin)
 
-                Do While f.Peek() > -1
-                    'alles auslesen!
-                    strText = f.ReadLine()
-                    If Wert = "S" Then
-                        ' The first matching line wins because the loop exits on it.
-                        If strText.StartsWith("SQLSERVER") Then
-                            ' Skips the 9-letter key plus one separator character, e.g.
-                            ' "SQLSERVER=abc" gives "abc". A line holding only the key throws,
-                            ' since index 10 lies past its end.
-                            ausgelesener_Text = strText.Substring(10, strText.Length - 10)
-                            Exit Do
-                        End If
+                    Do While f.Peek() > -1
+                        'alles auslesen!
+                        strText = f.ReadLine()
+                        If Wert = "S" Then
+                            ' The first matching line wins because the loop exits on it.
+                            If strText.StartsWith("SQLSERVER") Then
+                                ' Skips the 9-letter key plus one separator character, e.g.
+                                ' "SQLSERVER=abc" gives "abc". A line holding only the key throws,
+                                ' since index 10 lies past its end.
+                                ausgelesener_Text = strText.Substring(10, strText.Length - 10)
+                                Exit Do
+                            End If
 
-                    ElseIf Wert = "U" Then
-                        If strText.StartsWith("SQLUSER") Then
-                            ' The 7-letter key plus one separator character.
-                            ausgelesener_Text = strText.Substring(8, strText.Length - 8)
-                            Exit Do
-                        End If
+                        ElseIf Wert = "U" Then
+                            If strText.StartsWith("SQLUSER") Then
+                                ' The 7-letter key plus one separator character.
+                                ausgelesener_Text = strText.Substring(8, strText.Length - 8)
+                                Exit Do
+                            End If
 
-                    ElseIf Wert = "P" Then
-                        If strText.StartsWith("SQLPW") Then
-                            ' The 5-letter key plus one separator character.
-                            ausgelesener_Text = strText.Substring(6, strText.Length - 6)
-                            Exit Do
+                        ElseIf Wert = "P" Then
+                            If strText.StartsWith("SQLPW") Then
+                                ' The 5-letter key plus one separator character.
+                                ausgelesener_Text = strText.Substring(6, strText.Length - 6)
+                                Exit Do
+                            End If
                         End If
-                    End If
-                Loop
-                f.Close()
+                    Loop
+                Finally
+                    f.Close()
+                End Try
                 ' If no line carries the key, this returns Nothing rather than "".
                 Return ausgelesener_Text
             Else
