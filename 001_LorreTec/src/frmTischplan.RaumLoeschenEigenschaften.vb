@@ -30,6 +30,8 @@ Partial Public Class frmTischplan
 
         Dim sqlCmd1 As New SqlCommand("DELETE FROM TischZusammengelegt WHERE ID = @p1", connButtonTP)
 
+        Dim transaktionBestaetigt As Boolean = False
+
         Try
             ' sqlCmd1 wird der Transaktion zugeordnet
             sqlCmd1.Transaction = transaktion
@@ -85,6 +87,7 @@ Partial Public Class frmTischplan
 
             ' Both deletes are committed together; an exception before this point rolls back both.
             transaktion.Commit()
+            transaktionBestaetigt = True
             connButtonTP.Close()
 
             'wenn unsichtbare Zimmer da sind, dann löschen und Buttons regenerieren
@@ -131,7 +134,7 @@ Partial Public Class frmTischplan
 
         Catch ex As Exception
             'Transaktion zurückrollen
-            transaktion.Rollback()
+            If Not transaktionBestaetigt Then transaktion.Rollback()
             ' Verbindung schließen
             connButtonTP.Close()
             ' Nachricht
