@@ -105,7 +105,7 @@ Partial Public Class frmTischplan
             If txtTischeingabe.Text <> "0.00" Then
                 ' An entry starting with "0." such as "0.5" leaves the function without passing a
                 ' number; "0.00", and an empty box which is turned into "0.00", do the same.
-                If txtTischeingabe.Text.Substring(0, 2) = "0." Then
+                If txtTischeingabe.Text.StartsWith("0.", StringComparison.Ordinal) Then
                     Exit Function
                 End If
                 ' The text converts implicitly to Double, so "12.5" is passed on as 12.5.
@@ -115,7 +115,7 @@ Partial Public Class frmTischplan
         Else
             If txtTischeingabe.Text = "" Then txtTischeingabe.Text = "0,00"
             If txtTischeingabe.Text <> "0,00" Then
-                If txtTischeingabe.Text.Substring(0, 2) = "0," Then
+                If txtTischeingabe.Text.StartsWith("0,", StringComparison.Ordinal) Then
                     Exit Function
                 End If
                 Dim tnummer As Double = Trim(txtTischeingabe.Text)
@@ -187,6 +187,7 @@ Partial Public Class frmTischplan
                                 ' below; every later refusal sets both join flags and ends the
                                 ' search. The confirmation dialog appears only when none applies.
                                 If Loeschen Then
+                                    frmMessage.Dispose()
                                     Exit Sub
                                 ElseIf Zizugeordnet Then
                                     Tischzusammen = True
@@ -239,6 +240,7 @@ Partial Public Class frmTischplan
                 End If
             End If
         Next
+        frmMessage.Dispose()
 
         If Neuaufbauen Then
             Neuaufbauen = False
