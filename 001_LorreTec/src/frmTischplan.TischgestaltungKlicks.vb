@@ -212,7 +212,6 @@ Partial Public Class frmTischplan
         txtLaenge.Enabled = False
         txtHoehe.Enabled = False
         Kommatisch_sichtbar = False
-        Komma_Tischname = ""
         Winkel = False
         txtWinkel.Text = ""
         txtWinkel.Enabled = False
@@ -548,7 +547,7 @@ Partial Public Class frmTischplan
             ButtonDataset_erstellen(Aktueller_Raum, 1)
             Buttons_enablen(False)
             ' Zimmerzuordnung_bleibt stops cmdAbbrechen_Click below from clearing
-            ' Zimmerzuordnungaufheben. It is cleared again at the end of the successful path.
+            ' Zimmerzuordnungaufheben. It is cleared again when this handler ends.
             If Zimmerzuordnungaufheben = True Then
                 Zimmerzuordnung_bleibt = True
             End If
@@ -617,6 +616,8 @@ Partial Public Class frmTischplan
                 Tischnummer_uebergeben("Fehler")
                 Me.Close()
             End If
+        Finally
+            Zimmerzuordnung_bleibt = False
         End Try
     End Sub
 
