@@ -176,6 +176,7 @@ Partial Public Class frmTischplan
 
             ErsteNachkommastelle = False
             ZweiteNachkommastelle = False
+            Kommabereitsgedrueckt = False
             Nummerneingabe_sperren = False
             btnTEKomma.Enabled = True
 
