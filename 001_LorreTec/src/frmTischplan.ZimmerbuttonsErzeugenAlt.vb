@@ -73,17 +73,17 @@ Partial Public Class frmTischplan
 
             'Wie viele Panels müssen erstellt werden ?
             aktPanelanzahl_Buttons = CSng(anzahlZeilen / 49)
-            ' The panel count is found by looking for a comma in the text of the quotient, so this
-            ' relies on a culture that uses the comma as decimal separator. For example, 50 rooms
+            ' The panel count is found by looking for the current culture's decimal separator in
+            ' the text of the quotient (a comma in the examples here). For example, 50 rooms
             ' give 50/49 ≈ "1,0204", which is 1 + 1 = 2 panels, while 98 rooms give exactly "2",
             ' which is 2 panels.
             tmpname = CStr(aktPanelanzahl_Buttons)
-            If tmpname.IndexOf(",") = -1 Then
+            If tmpname.IndexOf(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) = -1 Then
                 'es wird genau für 49 Tische ein Pannel gebraucht
                 anzahlPanels = CInt(tmpname)
             Else
                 'es wird für mehr als 49 Tische ein Pannel gebraucht
-                anzahlPanels = CInt(tmpname.Substring(0, tmpname.IndexOf(",")))
+                anzahlPanels = CInt(tmpname.Substring(0, tmpname.IndexOf(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)))
                 'Jetzt für die restlichen Tische +1 auf AnzahlPanel gesamt
                 anzahlPanels = anzahlPanels + 1
 
