@@ -275,7 +275,7 @@ Partial Public Class frmTischplan
                 ' regular-guest panels are dropped. Otherwise nothing but the occupied area is
                 ' placed.
                 If Zimmer_im_Reservation_grafisch_aufgebaut = True Then
-                    If Raumanzahl + AnzahlangelegterZimmer - AnzZimmer_ohne_ID > 14 Then
+                    If Raumanzahl_gerade + AnzahlangelegterZimmer - AnzZimmer_ohne_ID > 14 Then
                         If AnzahlZimmer_gesamt = 0 Then
                             belegteTische_Raumanlegen(BelegterTisch, (belegteRaumLinie * FaktorAufloesungY), False)
                         ElseIf AnzahlZimmer_gesamt Mod 2 <> 0 Then
