@@ -588,7 +588,8 @@ Partial Public Class frmTischplan
 
     Private Sub Panel_loeschen()
 
-        For Each aktcontrol As Control In Me.Controls
+        For i As Int32 = Me.Controls.Count - 1 To 0 Step -1
+            Dim aktcontrol As Control = Me.Controls(i)
             If IsNothing(aktcontrol) Then
                 Continue For
             End If
