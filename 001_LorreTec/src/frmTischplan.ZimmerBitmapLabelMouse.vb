@@ -109,7 +109,14 @@ Partial Public Class frmTischplan
                         If Zimmernr_istStammgast(CLng(gedrueckt)) = False Then
                             ' CDbl reads the entry with the current culture, and CStr turns it
                             ' back into a plain number, so " 012 " is looked up as "12". Text that
-                            ' is not a number makes CDbl throw an InvalidCastException.
+                            ' is not a number is refused and the form stays open.
+                            If Not Microsoft.VisualBasic.IsNumeric(Microsoft.VisualBasic.Trim(txtTischeingabe.Text)) Then
+                                cmdAbbrechen_Click(sender, e)
+                                button.BackColor = origBackColor
+                                button.ForeColor = origForecolor
+                                txtTischeingabe.Focus()
+                                Exit Sub
+                            End If
                             zimmernr = CDbl(Microsoft.VisualBasic.Trim(txtTischeingabe.Text))
                             ' A table number that already exists as a guest or as a room may only
                             ' be used for that same room. For any other room a message is shown
@@ -238,6 +245,13 @@ Partial Public Class frmTischplan
                         End If
                     Else
                         If Zimmernr_istStammgast(CLng(gedrueckt)) = False Then
+                            If Not Microsoft.VisualBasic.IsNumeric(Microsoft.VisualBasic.Trim(txtTischeingabe.Text)) Then
+                                cmdAbbrechen_Click(sender, e)
+                                button.BackColor = origBackColor
+                                button.ForeColor = origForecolor
+                                txtTischeingabe.Focus()
+                                Exit Sub
+                            End If
                             zimmernr = CDbl(Microsoft.VisualBasic.Trim(txtTischeingabe.Text))
                             If Tischnummer_alsGastvorhanden(Microsoft.VisualBasic.Trim(CStr(zimmernr))) = True Then
                                 If zimmernr = gedrueckt Then
