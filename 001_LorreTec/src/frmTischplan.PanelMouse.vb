@@ -124,6 +124,8 @@ Partial Public Class frmTischplan
         Try
             Dim Panel1 As Panel = aktPanel()
 
+            If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+
             If AusserhalbdesBereichs = True Then Exit Sub
 
             If Raumbutton_weiss() = False Then
