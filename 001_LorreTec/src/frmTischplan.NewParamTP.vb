@@ -255,6 +255,7 @@ Partial Public Class frmTischplan
                     If alAusgewaehlteTische.Count <> 0 Then
                         alAusgewaehlteTische.Sort()
                         Raumnummer = alAusgewaehlteTische(0)
+                        Raumnummer = Raumindex_Nummerausgeben(Raumnummer)
                     Else
                         Raumnummer = 1
                         Raumnummer = Raumindex_Nummerausgeben(Raumnummer)
