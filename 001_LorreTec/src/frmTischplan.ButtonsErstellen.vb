@@ -95,6 +95,7 @@ Partial Public Class frmTischplan
             bTischIstbelegt = False
             bReihenfolgePrüfung = False
             lngZimmernr = 0
+            bIstStammgast = False
 
 
             g = CInt(cRow("Winkel"))
@@ -141,9 +142,9 @@ Partial Public Class frmTischplan
                         If aktueller_Bediener <> "10" Then
                             bTischIstbelegt = True
                             If bReihenfolgePrüfung = True Then
-                                ' CInt rounds a fractional entry to the nearest whole number, with
-                                ' halves going to the even neighbour, before it is passed on.
-                                bCheckButtonMitRot = Tischrot_violett(CInt(Tischzuordnung), bReihenfolgePrüfung)
+                                ' A fractional entry is cut down to its whole table number before
+                                ' it is passed on.
+                                bCheckButtonMitRot = Tischrot_violett(CInt(Fix(zahlzuTisch)), bReihenfolgePrüfung)
                             Else
                                 bCheckButtonMitRot = Tischrot_violett(CInt(Tischzuordnung))
                             End If
