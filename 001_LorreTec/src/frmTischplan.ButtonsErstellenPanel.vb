@@ -90,11 +90,10 @@ Partial Public Class frmTischplan
                 For Each belegteTische In alBelegte_Tische
                     ' Both parses use the current culture, so whether an entry such as "12,5"
                     ' reads as 12.5 depends on its decimal separator. Double.Parse throws if the
-                    ' entry or the trimmed label is not a number, including an empty label. So
-                    ' every visible row needs a numeric Bezeichnung as long as any occupied entry
-                    ' is left to compare.
+                    ' entry is not a number. A label that is empty or not a number gives NaN, so
+                    ' the range test never matches it and only the text comparison can.
                     values = Double.Parse(belegteTische)
-                    MaxValue = Double.Parse(Trim(Tischnr))
+                    If Not Double.TryParse(Trim(Tischnr), MaxValue) Then MaxValue = Double.NaN
                     MinValue = MaxValue + 0.99
 
                     ' MaxValue holds the lower bound and MinValue the upper one, despite the
