@@ -104,13 +104,12 @@ Partial Public Class frmTischplan
 
                     For Each kachel In alBelegte_Tische
 
-                        ' Both the occupied entry and this row's Bezeichnung must parse as a
-                        ' number under the current culture. A non-numeric or empty value makes
-                        ' Double.Parse throw and stops the whole plan build, so Bezeichnung must
-                        ' be numeric whenever alBelegte_Tische has entries. This runs before the
+                        ' Both the occupied entry and this row's Bezeichnung are parsed as
+                        ' numbers under the current culture. A non-numeric or empty value never
+                        ' matches by range, only by identical text. This runs before the
                         ' "0" check further down.
-                        dblTischzahl_danebenbelegung = Double.Parse(kachel)
-                        dblTischzahl_alteButtonbelegung = Double.Parse(Trim(strTischBez))
+                        If Not Double.TryParse(kachel, dblTischzahl_danebenbelegung) Then dblTischzahl_danebenbelegung = Double.NaN
+                        If Not Double.TryParse(Trim(strTischBez), dblTischzahl_alteButtonbelegung) Then dblTischzahl_alteButtonbelegung = Double.NaN
                         ' This is the upper bound of the match window. Table 12 matches occupied
                         ' entries from 12 to 12.99, so an occupied sub-table such as 12.3 also
                         ' marks its parent 12 as occupied, while 13 does not.
