@@ -153,6 +153,8 @@ Partial Public Class frmTischplan
         'alle Räume löschen
         For Each ctl As Control In alButtonliste
             Me.Controls.Remove(ctl)
+            RemoveHandler ctl.MouseDown, AddressOf Raum_MouseDown
+            ctl.Dispose()
         Next
 
         'löschen end
