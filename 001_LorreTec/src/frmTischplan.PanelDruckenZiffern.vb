@@ -261,6 +261,7 @@ Partial Public Class frmTischplan
     ''' </summary>
     Public Sub PrintForm() 'function Tischplandruck
         Dim gfx As Graphics = Me.CreateGraphics()
+        If formImage IsNot Nothing Then formImage.Dispose()
         formImage = New Bitmap(Me.Width, Me.Height, gfx)
         Dim memoryGraphics As Graphics = Graphics.FromImage(formImage)
 
