@@ -28,7 +28,7 @@ Partial Public Class frmTischplan
             If txtTischeingabe.Text <> "0.00" Then
                 ' Any other input starting with "0." is rejected by clearing the entry. The form
                 ' then stays open.
-                If txtTischeingabe.Text.Substring(0, 2) = "0." Then
+                If txtTischeingabe.Text.StartsWith("0.", StringComparison.Ordinal) Then
                     btnTEloeschen_Click(Nothing, Nothing)
                     Exit Sub
                 End If
@@ -101,7 +101,7 @@ Partial Public Class frmTischplan
                 txtTischeingabe.Text = "0,00"
             End If
             If txtTischeingabe.Text <> "0,00" Then
-                If txtTischeingabe.Text.Substring(0, 2) = "0," Then
+                If txtTischeingabe.Text.StartsWith("0,", StringComparison.Ordinal) Then
                     btnTEloeschen_Click(Nothing, Nothing)
                     Exit Sub
                 End If
