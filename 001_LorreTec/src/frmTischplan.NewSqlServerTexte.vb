@@ -300,6 +300,7 @@ Partial Public Class frmTischplan
                     If Not alAusgewaehlteTische.Count = 0 Then '
                         alAusgewaehlteTische.Sort()
                         Raumnummer = alAusgewaehlteTische.Item(0)
+                        Raumnummer = Raumindex_Nummerausgeben(Raumnummer) 'Index Wert wird gesucht
                     Else
 
                         Raumnummer = 1
