@@ -320,9 +320,9 @@ Partial Public Class frmTischplan
                     ' entry just read: "3/12/5" becomes "3/12".
                     erlaubteRaumnummern = erlaubteRaumnummern.Substring(0, i)
                     j = j + 1
-                    ' After 20 passes the loop stops, so with more than 20 slashes the leftmost
+                    ' After 21 passes the loop stops, so with more than 20 slashes the leftmost
                     ' entries are never read.
-                    If j > 20 Then
+                    If j > 21 Then
                         Exit While
                     End If
                 End While
