@@ -45,8 +45,11 @@ Partial Public Class frmTischplan
             ' Update sends every pending change in dtRaumAuslesen, not just this insert.
             raumDa.Update(dtRaumAuslesen)
         Catch aException As Exception
+            dtRaumAuslesen.Rows.Remove(datrow)
+            connButtonTP.Close()
             Dim frmMessage As New frmMessagebox(clsTrans.TransText(1520), clsTrans.TransText(1058).Trim, 2, 1) 'SQL 
             frmMessage.ShowDialog()
+            Exit Sub
         End Try
         connButtonTP.Close()
 
@@ -376,13 +379,18 @@ Partial Public Class frmTischplan
 
 
             ' Sends every pending change in the table, not only the reordered rows.
+            raumDa.AcceptChangesDuringUpdate = False
             raumDa.Update(dtRaumAuslesen)
             transaktion.Commit()
+            dtRaumAuslesen.AcceptChanges()
+            raumDa.AcceptChangesDuringUpdate = True
             connButtonTP.Close()
         Catch aException As Exception
-            ' After a rollback the DataTable still holds the shifted indexes. The method leaves
+            ' After a rollback the pending changes in the DataTable are discarded. The method leaves
             ' before the plan is redrawn.
             transaktion.Rollback()
+            dtRaumAuslesen.RejectChanges()
+            raumDa.AcceptChangesDuringUpdate = True
             connButtonTP.Close()
             Dim frmMessage As New frmMessagebox(clsTrans.TransText(1520) & aException.Message & "!", clsTrans.TransText(1058).Trim, 2, 1) 'SQL 
             frmMessage.ShowDialog()
