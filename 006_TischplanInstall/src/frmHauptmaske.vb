@@ -66,9 +66,13 @@ Public Class frmHauptmaske
     End Sub
 
     Private Sub rdoServer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoServer.Click
-        ' Clicking the server option always reselects MSDE, even where it is hidden, and this runs
-        ' rdoMsde_CheckedChanged.
-        Me.rdoMsde.Checked = True
+        ' Clicking the server option reselects MSDE, or Express where MSDE is hidden, and this runs
+        ' the matching CheckedChanged handler.
+        If Environment.OSVersion.Version.Major >= 6 Then
+            Me.rdoExpr.Checked = True
+        Else
+            Me.rdoMsde.Checked = True
+        End If
         Me.pnlAuswahl.Visible = True
     End Sub
 
@@ -110,9 +114,8 @@ Public Class frmHauptmaske
         End If
 
         ' On OK, only rscript.sql is rewritten and the existing restore_tischplan.bat is run.
-        ' ParamTP.ini and the batch are not regenerated, and the form stays open. On Cancel, the
-        ' full server setup below runs with the restore option still selected and ends in the
-        ' final Else.
+        ' ParamTP.ini and the batch are not regenerated, and the form stays open. On Cancel,
+        ' nothing further is done and the form stays open.
         If Me.rdRestoreDB.Checked = True Then
             Dim result As DialogResult
             result = MessageBox.Show("Restore Tischplan für SQL-Express ausführen", "Meldung", MessageBoxButtons.OKCancel)
@@ -130,6 +133,8 @@ Public Class frmHauptmaske
                 SQLExprRestorePath = Me.GetAppDLLPath.Substring(0, Me.GetAppDLLPath.LastIndexOfAny("\/"))
 
                 Me.RestoreTischplan_ausfuehren(SQLExprRestorePath)
+                Exit Sub
+            Else
                 Exit Sub
             End If
         End If
@@ -685,9 +690,8 @@ Public Class frmHauptmaske
                 fileStream.Close()
                 'datei ansprechen und Zeilen schreiben()
                 Dim sw As New StreamWriter(New FileStream(hPath, FileMode.Open), System.Text.Encoding.Default)
-                ' In this branch only rdoExpr selects the MSSQL.1 folder, so the MSDE upgrade
-                ' reaches the final MSSQL path.
-                If rdoExpr.Checked = True Then 'SQL Expr
+                ' As above, rdoExpr and the MSDE upgrade select the MSSQL.1 folder.
+                If rdoExpr.Checked = True Or rdbUpdateMSDE.Checked = True Then 'SQL Expr
                     sw.WriteLine("RESTORE DATABASE Tischplan FROM DISK='C:\Tischplan.bak'" & _
                     " WITH MOVE 'Tischplan_Data' TO 'C:\" + ProgrammFiles + "\Microsoft SQL SERVER\MSSQL.1\MSSQL\Data\Tischplan_Data.Mdf', MOVE 'Tischplan_Log' TO 'C:\" + ProgrammFiles + "\Microsoft SQL Server\MSSQL.1\MSSQL\DATA\Tischplan_Log.Ldf', REPLACE")
                 Else
