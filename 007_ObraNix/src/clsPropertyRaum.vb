@@ -109,7 +109,7 @@ Public Class clsPropertyRaum
 
             If IsNumeric(Value) Then
                 If frmTischplanPVSW.Tischplan.Kultur_Schweiz = True Then
-                    If Value < CStr(1) Then
+                    If CDbl(Value) < 1 Then
                         Dim frmM As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
                         raumanderStelle = OriginalPosition
