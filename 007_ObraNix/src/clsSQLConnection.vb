@@ -59,7 +59,12 @@ Public Class clsSQLConnection
 
             Try
 
-                connSQL = New System.Data.SqlClient.SqlConnection(strConn)
+                Dim sBuilder As New System.Data.SqlClient.SqlConnectionStringBuilder
+                sBuilder.DataSource = Server_name
+                sBuilder.InitialCatalog = database_name
+                sBuilder.UserID = User_name
+                sBuilder.Password = Pass_wort
+                connSQL = New System.Data.SqlClient.SqlConnection(sBuilder.ConnectionString)
                 Dim sCMD As New System.Data.SqlClient.SqlCommand(strSQL, connSQL)
                 sDA = New System.Data.SqlClient.SqlDataAdapter(sCMD)
                 sDataset = New DataSet
