@@ -105,6 +105,7 @@ Public Class clsPropertyButton
                     If Value.ToString.IndexOf(",") <> -1 Or Value.ToString.IndexOf(".") <> -1 Then
                         Dim msgBZahlgKomma As New frmMessagebox("Bitte nur ganzzahlige Nummern eingeben!", "Tischplan", 4, 1)
                         msgBZahlgKomma.ShowDialog()
+                        msgBZahlgKomma.Dispose()
                         bWidth = OriginalTischbreite
                         Exit Property
                     End If
