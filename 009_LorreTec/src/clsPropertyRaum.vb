@@ -120,6 +120,7 @@ Public Class clsPropertyRaum
                     If Value < CStr(1) Then
                         Dim msgPosition_nicht_kleiner_1 As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         msgPosition_nicht_kleiner_1.ShowDialog()
+                        msgPosition_nicht_kleiner_1.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     End If
@@ -128,17 +129,19 @@ Public Class clsPropertyRaum
 
                         ' Example: with HoechsteRaumnumer = 5, "5" is stored, while "6" shows "Es
                         ' sind nur 5 Räume angelegt" and reverts.
-                        If CType(Value, Integer) <= HoechsteRaumnumer Then
+                        If CDbl(Value) <= HoechsteRaumnumer Then
                             raumanderStelle = Value
                         Else
                             Dim msgPosition_nicht_exist As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)
                             msgPosition_nicht_exist.ShowDialog()
+                            msgPosition_nicht_exist.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
                     Else
                         ' Positions must be whole numbers, so any decimal entry is refused.
                         Dim msgPosition_ganze_zahl As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", 4, 1)
                         msgPosition_ganze_zahl.ShowDialog()
+                        msgPosition_ganze_zahl.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 Else
@@ -146,21 +149,24 @@ Public Class clsPropertyRaum
                     If Value < CStr(1) Then
                         Dim msgPosition_nicht_kleiner_1 As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         msgPosition_nicht_kleiner_1.ShowDialog()
+                        msgPosition_nicht_kleiner_1.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     End If
                     ' Überprüfen ob die Position existiert
                     If Value.IndexOf(",", 0) = -1 Then
-                        If CType(Value, Integer) <= HoechsteRaumnumer Then
+                        If CDbl(Value) <= HoechsteRaumnumer Then
                             raumanderStelle = Value
                         Else
                             Dim msgPosition_nicht_exist As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)
                             msgPosition_nicht_exist.ShowDialog()
+                            msgPosition_nicht_exist.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
                     Else
                         Dim msgPosition_ganze_zahl As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", 4, 1)
                         msgPosition_ganze_zahl.ShowDialog()
+                        msgPosition_ganze_zahl.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 End If
@@ -170,6 +176,7 @@ Public Class clsPropertyRaum
                 ' Non-numeric input reverts to the original position.
                 Dim msgTextEing2 As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                 msgTextEing2.ShowDialog()
+                msgTextEing2.Dispose()
                 raumanderStelle = OriginalPosition
             End If
 
