@@ -579,7 +579,7 @@ Partial Public Class frmTischplan
       End If
       If txtTischeingabe.Text <> "0.00" Then
         ' Entries below 1, such as "0.50", are not accepted and reset the keypad.
-        If txtTischeingabe.Text.Substring(0, 2) = "0." Then
+        If txtTischeingabe.Text.StartsWith("0.", StringComparison.Ordinal) Then
           btnTEloeschen_Click(sender, e)
           Exit Sub
         End If
@@ -637,7 +637,7 @@ Partial Public Class frmTischplan
         txtTischeingabe.Text = "0,00"
       End If
       If txtTischeingabe.Text <> "0,00" Then
-        If txtTischeingabe.Text.Substring(0, 2) = "0," Then
+        If txtTischeingabe.Text.StartsWith("0,", StringComparison.Ordinal) Then
           btnTEloeschen_Click(sender, e)
           Exit Sub
         End If

@@ -20,7 +20,7 @@ Partial Public Class frmTischplan
 
                 ' An entry below one, such as "0.5", is cleared without passing anything on, and
                 ' the form stays open.
-                If txtTischeingabe.Text.Substring(0, 2) = "0." Then
+                If txtTischeingabe.Text.StartsWith("0.", StringComparison.Ordinal) Then
                     btnTEloeschen_Click(sender, e)
                     Exit Sub
                 End If
@@ -96,7 +96,7 @@ Partial Public Class frmTischplan
             ' This branch mirrors the Swiss one, using the comma as the decimal separator.
             If txtTischeingabe.Text <> "0,00" Then
 
-                If txtTischeingabe.Text.Substring(0, 2) = "0," Then
+                If txtTischeingabe.Text.StartsWith("0,", StringComparison.Ordinal) Then
                     btnTEloeschen_Click(sender, e)
                     Exit Sub
                 End If
