@@ -118,13 +118,13 @@ Partial Public Class frmTischplan
 
                 For Each Tischzuordnung In alBelegte_Tische
 
-                    ' Every occupancy entry and every visible table label must parse as a number
-                    ' under the current culture, or Double.Parse throws and the plan is not built.
-                    ' The label is parsed here, before "0" is blanked further down, so a "0" label
-                    ' still parses.
+                    ' Every occupancy entry must parse as a number under the current culture, or
+                    ' Double.Parse throws and the plan is not built. A table label that is empty or
+                    ' not a number gives NaN, so only the text comparison can match it. The label is
+                    ' parsed here, before "0" is blanked further down, so a "0" label still parses.
                     zahlzuTisch = Double.Parse(Tischzuordnung)
 
-                    tischVon = Double.Parse(Trim(tischnummer))
+                    If Not Double.TryParse(Trim(tischnummer), tischVon) Then tischVon = Double.NaN
                     ' An entry matches when it lies from the table number up to that number plus
                     ' 0.99. For table 12, any entry from 12 to 12.99 matches, and a label that is
                     ' equal as a string matches as well.

@@ -87,11 +87,12 @@ Partial Public Class frmTischplan
                     'prüft, ob ausgewählter Tisch einer belegten Reihe angehört
                     For Each iVergleichStr In alBelegte_Tische
 
-                        ' Double.Parse reads both strings with the current culture and throws on
-                        ' anything that is not a number, including an empty label. This runs
-                        ' before a stored "0" label is blanked further down.
+                        ' Both strings are read with the current culture. Double.Parse throws if the
+                        ' entry is not a number; a label that is empty or not a number gives NaN, so
+                        ' only the text comparison can match it. This runs before a stored "0" label
+                        ' is blanked further down.
                         st_re_dbl = Double.Parse(iVergleichStr)
-                        st_li_dbl = Double.Parse(Trim(bez))
+                        If Not Double.TryParse(Trim(bez), st_li_dbl) Then st_li_dbl = Double.NaN
                         st_be_dbl = st_li_dbl + 0.99
 
                         ' And binds tighter than Or, so this matches either the exact label or any
@@ -116,9 +117,8 @@ Partial Public Class frmTischplan
                                 BelegungInVergangenheit = True
 
                                 If istBelegungInFreigabe Then
-                                    ' CInt turns the entry string into a whole number, rounding
-                                    ' any fraction and reading it with the current culture.
-                                    Belegung = Tischrot_violett(CInt(iVergleichStr), istBelegungInFreigabe)
+                                    ' A fractional entry is cut down to its whole table number.
+                                    Belegung = Tischrot_violett(CInt(Fix(st_re_dbl)), istBelegungInFreigabe)
                                 Else
                                     Belegung = Tischrot_violett(CInt(iVergleichStr))
                                 End If

@@ -114,7 +114,7 @@ Partial Public Class frmTischplan
 
                             If Rotierte_Sitzgruppe = True Then
                                 'Tisch soll blinken, wenn die Farbe lila ist
-                                blink = Tischrot_violett(belegteTische, Rotierte_Sitzgruppe)
+                                blink = Tischrot_violett(CInt(Fix(values)), Rotierte_Sitzgruppe)
                             Else
                                 'Tisch soll blinken, wenn die Farbe lila ist
                                 blink = Tischrot_violett(CDbl(belegteTische))

@@ -135,7 +135,7 @@ Partial Public Class frmTischplan
                                 'Zimmer-Reservierungen einen hellvioletten
 
                                 If booZimmerBelegt = True Then
-                                    boTischRot_Violett = Tischrot_violett(kachel, booZimmerBelegt)
+                                    boTischRot_Violett = Tischrot_violett(CInt(Fix(dblTischzahl_danebenbelegung)), booZimmerBelegt)
                                 Else
                                     boTischRot_Violett = Tischrot_violett(CDbl(kachel))
                                 End If

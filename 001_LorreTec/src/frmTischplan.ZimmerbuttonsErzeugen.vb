@@ -550,7 +550,7 @@ Partial Public Class frmTischplan
                                 If teilweise_in_resi = True Then
                                     ' Tischrot_violett's result chooses between the two occupied
                                     ' colours applied below.
-                                    Reservat_is_violett = Tischrot_violett(bTisch, teilweise_in_resi)
+                                    Reservat_is_violett = Tischrot_violett(CInt(Fix(TischWert)), teilweise_in_resi)
                                 Else
                                     Reservat_is_violett = Tischrot_violett(CDbl(bTisch))
                                 End If
@@ -682,7 +682,7 @@ Partial Public Class frmTischplan
                                 End If
                                 Belegtertisch_liegt_in_Reservat = True
                                 If vollstaendig_in_resi = True Then
-                                    Reservat_is_violett = Tischrot_violett(bTisch, vollstaendig_in_resi)
+                                    Reservat_is_violett = Tischrot_violett(CInt(Fix(TischWert)), vollstaendig_in_resi)
                                 Else
                                     Reservat_is_violett = Tischrot_violett(CDbl(bTisch))
                                 End If
