@@ -56,6 +56,7 @@ Imports System.ComponentModel
         Me.bOriginalTischnummer = pTischnr
         Me.bOriginalTischbreite = Trim(pWidth)
         Me.bOriginalTischhoehe = Trim(pHeight)
+        Me.windowFont.Dispose()
         Me.windowFont = New Font("" & fSchriftart & "", fSchriftgroesse, FontStyle.Regular)
         Me.AlleTischnummern = opAlleTischNummern
     End Sub

@@ -26,6 +26,7 @@ Imports System.ComponentModel
         Me.ForeColor = Color.FromArgb(fColor)
 
         Me.bTag = opTag
+        Me.windowFont.Dispose()
         Me.windowFont = New Font("" & fSchriftart & "", fSchriftgroesse, FontStyle.Regular)
     End Sub
 

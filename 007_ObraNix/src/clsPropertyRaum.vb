@@ -24,6 +24,7 @@ Public Class clsPropertyRaum
         raumanderStelle = randerStelle
         OriginalPosition = randerStelle
         HoechsteRaumnumer = hoechsteRaumnr
+        windowFont.Dispose()
         windowFont = New Font("" & rSchriftart & "", rSchriftgroesse, FontStyle.Regular)
 
     End Sub

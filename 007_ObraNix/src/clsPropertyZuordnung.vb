@@ -13,6 +13,7 @@ Public Class clsPropertyZuordnung
         bColor2 = Color.FromArgb(pColor2)
         ForeColor = Color.FromArgb(fColor)
         bTag = opTag
+        windowFont.Dispose()
         windowFont = New Font("" & fSchriftart & "", fSchriftgroesse, FontStyle.Regular)
     End Sub
 
