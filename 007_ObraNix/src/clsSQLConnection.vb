@@ -94,6 +94,8 @@ Public Class clsSQLConnection
                 DB_nichtvorhanden = True
                 Return
 
+            Finally
+                If connSQL IsNot Nothing Then connSQL.Close()
             End Try
 
         End While
@@ -135,32 +137,35 @@ Public Class clsSQLConnection
         End If
         If clsDatei.Datei_vorhanden(TexteintragFilePath) = True Then
             Dim sr As New System.IO.StreamReader(New System.IO.FileStream(TexteintragFilePath, System.IO.FileMode.Open), System.Text.Encoding.Default)
-            sr.BaseStream.Seek(0, System.IO.SeekOrigin.Begin)
-            While sr.Peek > -1
-                Textinhalt1 = sr.ReadLine
-                If Wert = "S" Then
-                    If Textinhalt1.StartsWith("SQLSERVER") Then
-                        endwert = Textinhalt1.Substring(10)
-                        Exit While
+            Try
+                sr.BaseStream.Seek(0, System.IO.SeekOrigin.Begin)
+                While sr.Peek > -1
+                    Textinhalt1 = sr.ReadLine
+                    If Wert = "S" Then
+                        If Textinhalt1.StartsWith("SQLSERVER") Then
+                            endwert = Textinhalt1.Substring(10)
+                            Exit While
+                        End If
+                    ElseIf Wert = "U" Then
+                        If Textinhalt1.StartsWith("SQLUSER") Then
+                            endwert = Textinhalt1.Substring(8)
+                            Exit While
+                        End If
+                    ElseIf Wert = "P" Then
+                        If Textinhalt1.StartsWith("SQLPW") Then
+                            endwert = Textinhalt1.Substring(6)
+                            Exit While
+                        End If
+                    ElseIf Wert = "D" Then
+                        If Textinhalt1.StartsWith("SQLDATENBANK") Then
+                            endwert = Textinhalt1.Substring(13)
+                            Exit While
+                        End If
                     End If
-                ElseIf Wert = "U" Then
-                    If Textinhalt1.StartsWith("SQLUSER") Then
-                        endwert = Textinhalt1.Substring(8)
-                        Exit While
-                    End If
-                ElseIf Wert = "P" Then
-                    If Textinhalt1.StartsWith("SQLPW") Then
-                        endwert = Textinhalt1.Substring(6)
-                        Exit While
-                    End If
-                ElseIf Wert = "D" Then
-                    If Textinhalt1.StartsWith("SQLDATENBANK") Then
-                        endwert = Textinhalt1.Substring(13)
-                        Exit While
-                    End If
-                End If
-            End While
-            sr.Close()
+                End While
+            Finally
+                sr.Close()
+            End Try
             Return endwert
         Else
             endwert = ""
