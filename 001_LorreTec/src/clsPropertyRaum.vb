@@ -87,9 +87,7 @@ Public Class clsPropertyRaum
             If frmTischplan.Tischplan.Kultur_Schweiz = True Then NeuePosition = NeuePosition.Replace(",", ".")
             If IsNumeric(NeuePosition) = True Then
                 If frmTischplan.Tischplan.Kultur_Schweiz = True Then
-                    ' This compares text with "1", so entries such as "-2" sort lower and are
-                    ' refused.
-                    If NeuePosition < CStr(1) Then
+                    If CDbl(NeuePosition) < 1 Then
                         Dim fm As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         fm.ShowDialog()
                         raumanderStelle = OriginalPosition
@@ -97,7 +95,7 @@ Public Class clsPropertyRaum
                     ElseIf (NeuePosition.IndexOf(".", 0) = -1) Then
                         ' The valid range is 1 to HoechsteRaumnumer inclusive. With 4 rooms, "4"
                         ' passes and "5" shows "Es sind nur 4 Räume angelegt".
-                        If CInt(NeuePosition) <= HoechsteRaumnumer Then
+                        If CDbl(NeuePosition) <= HoechsteRaumnumer Then
                             raumanderStelle = NeuePosition
                         Else
                             Dim m As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)
@@ -114,13 +112,13 @@ Public Class clsPropertyRaum
                 Else
                     ' Other regions normalise a point to a comma before the same checks.
                     NeuePosition = NeuePosition.Replace(".", ",")
-                    If NeuePosition < CStr(1) Then
+                    If CDbl(NeuePosition) < 1 Then
                         Dim fm As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         fm.ShowDialog()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     ElseIf (NeuePosition.IndexOf(",", 0) = -1) Then
-                        If CInt(NeuePosition) <= HoechsteRaumnumer Then
+                        If CDbl(NeuePosition) <= HoechsteRaumnumer Then
                             raumanderStelle = NeuePosition
                         Else
                             Dim m As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)

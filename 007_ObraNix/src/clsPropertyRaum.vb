@@ -118,7 +118,7 @@ Public Class clsPropertyRaum
                     End If
 
                     If Value.IndexOf(".", 0) = -1 Then
-                        If CInt(Value) <= HoechsteRaumnumer Then
+                        If CDbl(Value) <= HoechsteRaumnumer Then
                             raumanderStelle = Value
                         Else
                             Dim frmM As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
@@ -133,7 +133,7 @@ Public Class clsPropertyRaum
                     End If
                 Else
                     Value = Value.Replace(".", ",")
-                    If Value < CStr(1) Then
+                    If CDbl(Value) < 1 Then
                         Dim frmM As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
                         raumanderStelle = OriginalPosition
@@ -141,7 +141,7 @@ Public Class clsPropertyRaum
                     End If
 
                     If Value.IndexOf(",", 0) = -1 Then
-                        If CInt(Value) <= HoechsteRaumnumer Then
+                        If CDbl(Value) <= HoechsteRaumnumer Then
                             raumanderStelle = Value
                         Else
                             Dim frmM As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)

@@ -117,7 +117,7 @@ Public Class clsPropertyRaum
 
             If IsNumeric(Value) Then
                 If frmTischplan.Tischplan.Kultur_Schweiz Then
-                    If Value < CStr(1) Then
+                    If CDbl(Value) < 1 Then
                         Dim msgPosition_nicht_kleiner_1 As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         msgPosition_nicht_kleiner_1.ShowDialog()
                         msgPosition_nicht_kleiner_1.Dispose()
@@ -146,7 +146,7 @@ Public Class clsPropertyRaum
                     End If
                 Else
                     Value = Value.Replace(".", ",")
-                    If Value < CStr(1) Then
+                    If CDbl(Value) < 1 Then
                         Dim msgPosition_nicht_kleiner_1 As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         msgPosition_nicht_kleiner_1.ShowDialog()
                         msgPosition_nicht_kleiner_1.Dispose()
