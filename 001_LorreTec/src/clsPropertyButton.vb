@@ -73,11 +73,13 @@ Imports System.ComponentModel
                     If (NeueBreite.ToString.IndexOf(",") <> -1) Or (NeueBreite.ToString.IndexOf(".") <> -1) Then
                         Dim fm As New frmMessagebox("Bitte nur ganzzahlige Nummern eingeben!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         bWidth = OriginalTischbreite
                         Exit Property
                     ElseIf NeueBreite.ToString.Length > 3 Then
                         Dim fm As New frmMessagebox("Maximal 3-stellige Zahlen erlaubt!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         bWidth = OriginalTischbreite
                         Exit Property
                     End If
@@ -94,6 +96,7 @@ Imports System.ComponentModel
                 Else
                     Dim fm As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     fm.ShowDialog()
+                    fm.Dispose()
                     bWidth = OriginalTischbreite
                     Exit Property
                 End If
@@ -113,11 +116,13 @@ Imports System.ComponentModel
                     If (NeueHoehe.ToString.IndexOf(",") <> -1) Or (NeueHoehe.ToString.IndexOf(".") <> -1) Then
                         Dim fm As New frmMessagebox("Bitte nur ganzzahlige Nummern eingeben!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         bHeight = OriginalTischhoehe
                         Exit Property
                     ElseIf NeueHoehe.ToString.Length > 3 Then
                         Dim fm As New frmMessagebox("Maximal 3-stellige Zahlen erlaubt!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         bHeight = OriginalTischhoehe
                         Exit Property
                     End If
@@ -134,6 +139,7 @@ Imports System.ComponentModel
                 Else
                     Dim fm As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     fm.ShowDialog()
+                    fm.Dispose()
                     bHeight = OriginalTischhoehe
                     Exit Property
                 End If
@@ -193,6 +199,7 @@ Imports System.ComponentModel
             If NeueTischnr.Length > 7 Then
                 Dim fm As New frmMessagebox("Bitte maximal 7-stellige Tischnummern eingeben!", "Tischplan", 4, 1)
                 fm.ShowDialog()
+                fm.Dispose()
                 bTischnummer = OriginalTischnummer
             Else
                 Dim akTischnummer As String
@@ -209,6 +216,7 @@ Imports System.ComponentModel
                         If NeueTischnr < CStr(1) Then
                             Dim fm As New frmMessagebox("Tischnummer darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                             fm.ShowDialog()
+                            fm.Dispose()
                             bTischnummer = OriginalTischnummer
                             Exit Property
                         End If
@@ -221,6 +229,7 @@ Imports System.ComponentModel
                             If (MitKomma = False) Then
                                 Dim fm As New frmMessagebox("Bitte nur ganzzahlige Tischnummern eingeben!", "Tischplan", 4, 1)
                                 fm.ShowDialog()
+                                fm.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -240,6 +249,7 @@ Imports System.ComponentModel
                             If (str_Laenge - bTischnummer.IndexOf(".", 0)) > 3 Then
                                 Dim fm As New frmMessagebox("Tischnummer darf maximal 2 Nachkommastellen haben!", "Tischplan", 4, 1)
                                 fm.ShowDialog()
+                                fm.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             ElseIf (str_Laenge - bTischnummer.IndexOf(".", 0)) = 2 Then
@@ -254,6 +264,7 @@ Imports System.ComponentModel
                         If NeueTischnr < CStr(1) Then
                             Dim fm As New frmMessagebox("Tischnummer darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                             fm.ShowDialog()
+                            fm.Dispose()
                             bTischnummer = OriginalTischnummer
                             Exit Property
                         End If
@@ -263,6 +274,7 @@ Imports System.ComponentModel
                             If (MitKomma = False) Then
                                 Dim fm As New frmMessagebox("Bitte nur ganzzahlige Tischnummern eingeben!", "Tischplan", 4, 1)
                                 fm.ShowDialog()
+                                fm.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -278,6 +290,7 @@ Imports System.ComponentModel
                             If (str_Laenge - bTischnummer.IndexOf(",", 0)) > 3 Then
                                 Dim fm As New frmMessagebox("Tischnummer darf maximal 2 Nachkommastellen haben!", "Tischplan", 4, 1)
                                 fm.ShowDialog()
+                                fm.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             ElseIf (str_Laenge - bTischnummer.IndexOf(",", 0)) = 2 Then
@@ -288,6 +301,7 @@ Imports System.ComponentModel
                 Else
                     Dim fm As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     fm.ShowDialog()
+                    fm.Dispose()
                     bTischnummer = OriginalTischnummer
                     Exit Property
                 End If
@@ -306,6 +320,7 @@ Imports System.ComponentModel
                             If bTischnummer <> OriginalTischnummer Then
                                 Dim m As New frmMessagebox("Diese Tischnummer existiert bereits!", "Tischplan", 4, 1)
                                 m.ShowDialog()
+                                m.Dispose()
                                 bTischnummer = OriginalTischnummer
                             End If
                         End If

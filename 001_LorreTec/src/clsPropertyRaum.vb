@@ -90,6 +90,7 @@ Public Class clsPropertyRaum
                     If CDbl(NeuePosition) < 1 Then
                         Dim fm As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     ElseIf (NeuePosition.IndexOf(".", 0) = -1) Then
@@ -100,6 +101,7 @@ Public Class clsPropertyRaum
                         Else
                             Dim m As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)
                             m.ShowDialog()
+                            m.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
                     Else
@@ -107,6 +109,7 @@ Public Class clsPropertyRaum
                         ' message.
                         Dim fm As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 Else
@@ -115,6 +118,7 @@ Public Class clsPropertyRaum
                     If CDbl(NeuePosition) < 1 Then
                         Dim fm As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     ElseIf (NeuePosition.IndexOf(",", 0) = -1) Then
@@ -123,17 +127,20 @@ Public Class clsPropertyRaum
                         Else
                             Dim m As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", 4, 1)
                             m.ShowDialog()
+                            m.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
                     Else
                         Dim fm As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", 4, 1)
                         fm.ShowDialog()
+                        fm.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 End If
             Else
                 Dim fm As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                 fm.ShowDialog()
+                fm.Dispose()
                 raumanderStelle = OriginalPosition
             End If
         End Set

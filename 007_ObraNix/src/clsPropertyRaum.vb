@@ -113,6 +113,7 @@ Public Class clsPropertyRaum
                     If CDbl(Value) < 1 Then
                         Dim frmM As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
+                        frmM.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     End If
@@ -123,12 +124,14 @@ Public Class clsPropertyRaum
                         Else
                             Dim frmM As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                             frmM.ShowDialog()
+                            frmM.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
 
                     Else
                         Dim frmM As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
+                        frmM.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 Else
@@ -136,6 +139,7 @@ Public Class clsPropertyRaum
                     If CDbl(Value) < 1 Then
                         Dim frmM As New frmMessagebox("Raumposition darf nicht kleiner als 1 sein!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
+                        frmM.Dispose()
                         raumanderStelle = OriginalPosition
                         Exit Property
                     End If
@@ -146,18 +150,21 @@ Public Class clsPropertyRaum
                         Else
                             Dim frmM As New frmMessagebox("Es sind nur " & HoechsteRaumnumer & " Räume angelegt", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                             frmM.ShowDialog()
+                            frmM.Dispose()
                             raumanderStelle = OriginalPosition
                         End If
 
                     Else
                         Dim frmM As New frmMessagebox("Bitte keine Kommazahlen verwenden!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                         frmM.ShowDialog()
+                        frmM.Dispose()
                         raumanderStelle = OriginalPosition
                     End If
                 End If
             Else
                 Dim frmM As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", frmMessagebox.MessageType.Information, frmMessagebox.MessageButtons.OK)
                 frmM.ShowDialog()
+                frmM.Dispose()
                 raumanderStelle = OriginalPosition
             End If
 

@@ -114,6 +114,7 @@ Public Class clsPropertyButton
                     If Value.ToString.Length > 3 Then
                         Dim msgBundefinierteBreite As New frmMessagebox("Maximal 3-stellige Zahlen erlaubt!", "Tischplan", 4, 1)
                         msgBundefinierteBreite.ShowDialog()
+                        msgBundefinierteBreite.Dispose()
                         bWidth = OriginalTischbreite
                         Exit Property
                     End If
@@ -131,6 +132,7 @@ Public Class clsPropertyButton
                 Else
                     Dim msgBTextEing As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     msgBTextEing.ShowDialog()
+                    msgBTextEing.Dispose()
                     bWidth = OriginalTischbreite
                     Exit Property
                 End If
@@ -156,6 +158,7 @@ Public Class clsPropertyButton
                     If Value.ToString.IndexOf(",") <> -1 Or Value.ToString.IndexOf(".") <> -1 Then
                         Dim msgHZahlgKomma As New frmMessagebox("Bitte nur ganzzahlige Nummern eingeben!", "Tischplan", 4, 1)
                         msgHZahlgKomma.ShowDialog()
+                        msgHZahlgKomma.Dispose()
                         bHeight = OriginalTischhoehe
                         Exit Property
                     End If
@@ -163,6 +166,7 @@ Public Class clsPropertyButton
                     If Value.ToString.Length > 3 Then
                         Dim msgHundefinierteBreite As New frmMessagebox("Maximal 3-stellige Zahlen erlaubt!", "Tischplan", 4, 1)
                         msgHundefinierteBreite.ShowDialog()
+                        msgHundefinierteBreite.Dispose()
                         bHeight = OriginalTischhoehe
                         Exit Property
                     End If
@@ -177,6 +181,7 @@ Public Class clsPropertyButton
                 Else
                     Dim msgHTextEing As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     msgHTextEing.ShowDialog()
+                    msgHTextEing.Dispose()
                     bHeight = OriginalTischhoehe
                     Exit Property
                 End If
@@ -260,6 +265,7 @@ Public Class clsPropertyButton
             If Value.Length > 7 Then
                 Dim msgLangeTischnummer As New frmMessagebox("Bitte maximal 7-stellige Tischnummern eingeben!", "Tischplan", 4, 1)
                 msgLangeTischnummer.ShowDialog()
+                msgLangeTischnummer.Dispose()
                 bTischnummer = OriginalTischnummer
             Else
                 ' The Swiss setting stores a dot as separator, while the other branch turns a dot
@@ -273,6 +279,7 @@ Public Class clsPropertyButton
                         If Value < CStr(1) Then
                             Dim msgTischnr_kleiner As New frmMessagebox("Tischnummer darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                             msgTischnr_kleiner.ShowDialog()
+                            msgTischnr_kleiner.Dispose()
                             bTischnummer = OriginalTischnummer
                             Exit Property
                         End If
@@ -284,6 +291,7 @@ Public Class clsPropertyButton
                             If Not MitKomma Then
                                 Dim msgNurGanzeNummer3 As New frmMessagebox("Bitte nur ganzzahlige Tischnummern eingeben!", "Tischplan", 4, 1)
                                 msgNurGanzeNummer3.ShowDialog()
+                                msgNurGanzeNummer3.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -304,6 +312,7 @@ Public Class clsPropertyButton
                             If NachkommaStellen - bTischnummer.IndexOf(".", 0) > 3 Then
                                 Dim msgTischnr_Nachkommastellen As New frmMessagebox("Tischnummer darf maximal 2 Nachkommastellen haben!", "Tischplan", 4, 1)
                                 msgTischnr_Nachkommastellen.ShowDialog()
+                                msgTischnr_Nachkommastellen.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -317,6 +326,7 @@ Public Class clsPropertyButton
                         If Value < CStr(1) Then
                             Dim msgTischnr_kleiner As New frmMessagebox("Tischnummer darf nicht kleiner als 1 sein!", "Tischplan", 4, 1)
                             msgTischnr_kleiner.ShowDialog()
+                            msgTischnr_kleiner.Dispose()
                             bTischnummer = OriginalTischnummer
                             Exit Property
                         End If
@@ -326,6 +336,7 @@ Public Class clsPropertyButton
                             If Not MitKomma Then
                                 Dim msgNurGanzeNummer4 As New frmMessagebox("Bitte nur ganzzahlige Tischnummern eingeben!", "Tischplan", 4, 1)
                                 msgNurGanzeNummer4.ShowDialog()
+                                msgNurGanzeNummer4.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -341,6 +352,7 @@ Public Class clsPropertyButton
                             If NachkommaStellen - bTischnummer.IndexOf(",", 0) > 3 Then
                                 Dim msgTischnr_Nachkommastellen As New frmMessagebox("Tischnummer darf maximal 2 Nachkommastellen haben!", "Tischplan", 4, 1)
                                 msgTischnr_Nachkommastellen.ShowDialog()
+                                msgTischnr_Nachkommastellen.Dispose()
                                 bTischnummer = OriginalTischnummer
                                 Exit Property
                             End If
@@ -365,6 +377,7 @@ Public Class clsPropertyButton
                             Else
                                 Dim msgTischnrexist As New frmMessagebox("Diese Tischnummer existiert bereits!", "Tischplan", 4, 1)
                                 msgTischnrexist.ShowDialog()
+                                msgTischnrexist.Dispose()
                                 bTischnummer = OriginalTischnummer
                             End If
                         End If
@@ -374,6 +387,7 @@ Public Class clsPropertyButton
                     ' string left after zero stripping.
                     Dim msgTextEing1 As New frmMessagebox("Es ist ein Eingabefehler aufgetreten - bitte überprüfen sie den entsprechenden Wert!", "Tischplan", 4, 1)
                     msgTextEing1.ShowDialog()
+                    msgTextEing1.Dispose()
                     bTischnummer = OriginalTischnummer
                     Exit Property
                 End If
