@@ -30,6 +30,7 @@ Public Class TexteBilder
         Klick(p, "rdoBitmapeinstellung")
         Antworten.Enqueue(Sub(f)
                               Alle(f).OfType(Of ComboBox)().First(Function(c) c.Text = "").Text = "Leer.bmp"
+                              Warten(1) ' Mono's dialog hangs when closed while it still draws the picture's thumbnail
                               CType(Alle(f).First(Function(c) c.Text = "Open"), Button).PerformClick()
                           End Sub)
         Klick(p, "btnBitmapanlegen")
