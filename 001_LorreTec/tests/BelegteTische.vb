@@ -1,4 +1,5 @@
-' Job 4: the occupied tables: the paged view (49 a page), its refresh when the count changes, pseudo tables.
+' Job 4: the occupied tables: the paged view (49 a page), its refresh when the count changes, pseudo tables, an
+' occupied table beside one without a label.
 Public Class BelegteTische
 
     Private Shared Function Seite(p As Form) As String
@@ -38,6 +39,14 @@ Public Class BelegteTische
         Tippen(liste, 5, liste.ItemHeight + 5)
         Assert.Equal(9900L, p.Tischnummer_GALRETOR_uebergeben())
         Assert.True(p.IsDisposed)
+        Schliessen(p)
+    End Sub
+
+    <Fact>
+    Public Sub Belegt_neben_einem_Tisch_ohne_Bezeichnung()
+        Anlegen(Tisch(0, "", 220, 20), "INSERT INTO BelegteTische VALUES (1100, '01', '01', '')")
+        Dim p = Oeffnen()
+        Assert.Equal(Drawing.Color.Red, TischButton(p, "11").BackColor)
         Schliessen(p)
     End Sub
 

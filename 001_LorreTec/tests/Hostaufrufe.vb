@@ -1,4 +1,4 @@
-' Job 7: what the host calls on the open plan: Verstecken, Tischnummer_einstellen (shown at Shown),
+' Job 7: what the host calls on the open plan: Verstecken, Tischnummer_einstellen (shown at Shown, taken with OK),
 ' SetBonsteuerungText, the Abbrechen calls and Close_Tischplan.
 Public Class Hostaufrufe
 
@@ -17,6 +17,19 @@ Public Class Hostaufrufe
         Assert.False(p.Visible)
         p.Show()
         Assert.True(p.Visible)
+        p.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub Einstellige_Vorgabe_mit_OK_gewaehlt()
+        Anlegen()
+        Dim p As New frmTischplan("Martina", "01", "01", True, True, True, False, True, 1, False, False, False, False, "", Kasse,
+            False, False, True, False, False, "", "", "", 1, False, False, 0, 0, 0, True, False, Server, "sa", "sa")
+        p.Tischnummer_einstellen("5", True)
+        p.Show()
+        Application.DoEvents()
+        Klick(p, "btnTENOK")
+        Assert.Equal(500L, p.Tischnummer_GALRETOR_uebergeben())
         p.Dispose()
     End Sub
 

@@ -1,5 +1,5 @@
 ' Job 5: hotel rooms and regular guests: a room assigned to a table and taken off again, the automatic
-' assignment at the start, the guest info.
+' assignment at the start, the guest info, the room buttons rebuilt.
 Public Class Zimmer
 
     <Fact>
@@ -35,6 +35,17 @@ Public Class Zimmer
                           End Sub)
         Tippen(K(p, "Zimmer 101"))
         Assert.Equal("Huber: Vegetarier", info)
+        Schliessen(p)
+    End Sub
+
+    <Fact>
+    Public Sub Zimmerknopf_nach_dem_Neuaufbau_einmal_da()
+        Anlegen("INSERT INTO EingecheckteZimmer VALUES (101, 'Huber', 'Anna', 0, '')")
+        Dim p = Oeffnen(kellnerschloss:=True, zimmerGrafisch:=True)
+        Sql("INSERT INTO BelegteTische VALUES (1100, '01', '01', '')")
+        p.timerBelegteTische.Enabled = True ' a changed count of occupied tables rebuilds the rooms
+        Warten(1.5)
+        Assert.Single(p.Controls.Cast(Of Control)().Where(Function(c) c.Name = "zimZ1"))
         Schliessen(p)
     End Sub
 

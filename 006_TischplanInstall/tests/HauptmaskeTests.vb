@@ -12,6 +12,8 @@ Public Class HauptmaskeTests
     Private ReadOnly formulare As New List(Of Form)
     Private ReadOnly meldungen As New List(Of String)
     Private WithEvents Uhr As New Timer With {.Interval = 50}
+    ''' <summary>Set by a test: the next message box is answered with Cancel.</summary>
+    Private abbrechen As Boolean
 
     Public Sub New()
         Environment.CurrentDirectory = Kasse
@@ -21,13 +23,15 @@ Public Class HauptmaskeTests
         Uhr.Start()
     End Sub
 
-    ''' <summary>Answers each message box as a user does, with its Ja or OK button, and notes title and text.</summary>
+    ''' <summary>Answers each message box as a user does, with its Ja or OK button (or Cancel), and notes title and text.</summary>
     Private Sub Uhr_Tick(sender As Object, e As EventArgs) Handles Uhr.Tick
         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
             If formulare.Contains(f) Then Continue For
             formulare.Add(f)
             meldungen.Add(f.Text & ": " & String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text)))
-            f.Controls.OfType(Of Button)().First(Function(b) b.Visible AndAlso {"Ja", "Ok", "OK"}.Contains(b.Text)).PerformClick()
+            Dim antworten = If(abbrechen, {"Cancel"}, {"Ja", "Ok", "OK"})
+            abbrechen = False
+            f.Controls.OfType(Of Button)().First(Function(b) b.Visible AndAlso antworten.Contains(b.Text)).PerformClick()
         Next
     End Sub
 
@@ -48,10 +52,12 @@ Public Class HauptmaskeTests
         Return maske
     End Function
 
-    ' Server alone selects the hidden MSDE; the other editions are clicked after it.
+    ' Server alone selects Express, as MSDE is hidden on this system (major version 6 and above); the other
+    ' editions are clicked after it.
     <Theory>
     <InlineData("rdoExpr", "\KASSE", "\MSSQL.1\MSSQL\Data\")>
-    <InlineData("rdoServer", "\KASSE", "\MSSQL$KASSE\Data\")>
+    <InlineData("rdoServer", "\KASSE", "\MSSQL.1\MSSQL\Data\")>
+    <InlineData("rdbUpdateMSDE", "\KASSE", "\MSSQL.1\MSSQL\Data\")>
     <InlineData("rdoSQL", "", "\Microsoft SQL SERVER\MSSQL\Data\")>
     Public Sub Server_install_writes_ParamTP_ini_and_rscript_sql_of_the_chosen_edition(edition As String, instanz As String, ordner As String)
         Dim maske = Ausfuehren("rdoServer", edition)
@@ -95,6 +101,17 @@ Public Class HauptmaskeTests
                      "\Tischplan_Data.Mdf', MOVE 'Tischplan_Log' TO '" & ordner & "\Tischplan_Log.Ldf', REPLACE",
                      File.ReadAllText(Path.Combine(Kasse, "rscript.sql")).TrimEnd())
         Assert.Contains("Tischplan.dll: restore_tischplan.bat fehlt im Kassenverzeichnis!", meldungen)
+        Assert.False(File.Exists(Path.Combine(Kasse, "ParamTP.ini")))
+        Assert.False(maske.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub Restore_cancelled_writes_nothing_and_keeps_the_dialog_open()
+        abbrechen = True
+
+        Dim maske = Ausfuehren("rdoServer", "rdRestoreDB")
+
+        Assert.False(File.Exists(Path.Combine(Kasse, "rscript.sql")))
         Assert.False(File.Exists(Path.Combine(Kasse, "ParamTP.ini")))
         Assert.False(maske.IsDisposed)
     End Sub

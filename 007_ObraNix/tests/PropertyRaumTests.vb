@@ -6,6 +6,7 @@ Public Class PropertyRaumTests
     <InlineData(False, "03", "3", Nothing)>
     <InlineData(False, "-2", "2", "kleiner als 1")>
     <InlineData(False, "7", "2", "nur 5 Räume")>
+    <InlineData(False, "99999999999", "2", "nur 5 Räume")>
     <InlineData(False, "2,5", "2", "Kommazahlen")>
     <InlineData(True, "2,5", "2", "Kommazahlen")>
     Public Sub Position_takes_whole_room_numbers_from_1_to_the_highest(schweiz As Boolean, eingabe As String, position As String, meldung As String)
