@@ -363,9 +363,9 @@ Partial Public Class frmTischplan
         End If
         ButtonDataset_erstellen(CInt(bTnr * 100), 10)
 
-        ' The loop stops at the first list entry equal to the row's waiter, or as soon as the
-        ' result turns True. Example with Uebungskellner True, list {A, B} and waiter B: entry A
-        ' gives False and the loop goes on, then B gives True.
+        ' The loop stops at the first list entry equal to the row's waiter. Example with
+        ' Uebungskellner True, list {A, B} and waiter B: entry A gives False and the loop goes on,
+        ' then B gives True. With Uebungskellner False, the same waiter B gives False.
         For b = 0 To count - 1
 
             bUebungskellner = Trim(CStr(alUebungskellner(b)))
@@ -383,9 +383,6 @@ Partial Public Class frmTischplan
                     CheckTisch_Uebungskellner = False
                 Else
                     CheckTisch_Uebungskellner = True
-                End If
-                If CheckTisch_Uebungskellner Then
-                    Exit For
                 End If
             End If
         Next
