@@ -88,8 +88,8 @@ namespace DorraVo {
             try {
                 string[] item = clsHelpFunctions.SplittData(bedingung);
                 foreach (string einzelwert in item) {
-                    // The text is split at the last "=". An item without "=" throws here, which
-                    // ends the loop; the clauses built so far are still kept by the finally block.
+                    // The text is split at the last "=". An item without "=" throws here, and the
+                    // error is passed on, so no operation runs on the clauses built so far.
                     string fld = einzelwert.Substring(0, einzelwert.LastIndexOf("="));
                     fld = fld.Trim();
                     string s = einzelwert.Substring(einzelwert.LastIndexOf("=") + 1);
@@ -137,7 +137,7 @@ namespace DorraVo {
                         verknuepfung = " AND ";
                     }
                 }
-            } catch { }
+            } catch { throw; }
             finally {
                 // Assigned in finally so that _wherebedingung always reflects this call, even
                 // after a parse error.
