@@ -225,10 +225,10 @@ namespace DorraVo {
                 con.Open();
             } else {
                 SqlCommand szSqlCommand = new SqlCommand();
-                string szCommandString = "UPDATE [kakesql] [kesqlmenge] = @kesqlmenge," +
+                string szCommandString = "UPDATE [kakesql] SET [kesqlmenge] = @kesqlmenge," +
                 "[kesqlumsatz] = @kesqlumsatz," +
                 "[kesqlbukz] = @kesqlbukz" +
-                " " + _wherebedingung;
+                " WHERE " + _wherebedingung;
 
                 SetCommandParametersBedinung(szSqlCommand);
 
@@ -363,8 +363,8 @@ namespace DorraVo {
 
         /// <summary>
         /// SplittDaten runs for every operation, including reads. ret_val starts as the input
-        /// record, so inserts, deletes, unlisted operations and exceptions all return daten
-        /// unchanged.
+        /// record, so inserts, updates, deletes, unlisted operations and exceptions all return
+        /// daten unchanged.
         /// </summary>
         public string ExecuteSqlKe(SqlConnection con, int operand, int key, string daten, string bedingung) {
             string ret_val = daten;
@@ -377,6 +377,10 @@ namespace DorraVo {
                     case clsOpernand.SqlDelete:// 0x04:
                         SplittBedingung(bedingung, "=");
                         DeleteDaten(con);
+                        break;
+                    case clsOpernand.SqlUpdate:// 0x03:
+                        SplittBedingung(bedingung, "=");
+                        UpdateDaten(con);
                         break;
                     case clsOpernand.SqlGetGrGl://0x09:
                         SplittBedingung(bedingung, ">=");
