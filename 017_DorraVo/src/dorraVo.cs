@@ -340,8 +340,10 @@ namespace DorraVo {
         }
 
         private string GetNext() {
-            // The counter moves even when it passes the end. After running past the last row,
-            // stepping back needs as many calls as were made past it.
+            // The counter moves even when it passes the end; GetPrev steps back from one past the
+            // last row. From before the first row it steps to the first.
+            if (counter < 0)
+                counter = -1;
             counter++;
             if (counter < dtKake.Rows.Count)
                 return SetRetvalDatensatz(dtKake.Rows[counter]);
@@ -350,7 +352,9 @@ namespace DorraVo {
 
         private string GetPrev() {
             // Returns an empty string once the counter drops below zero. The counter keeps
-            // decreasing on further calls.
+            // decreasing on further calls; GetNext steps forward from one before the first row.
+            if (counter > dtKake.Rows.Count)
+                counter = dtKake.Rows.Count;
             counter--;
             if (dtKake.Rows.Count > 0) {
                 if (counter < 0) {
@@ -391,10 +395,10 @@ namespace DorraVo {
                         ret_val = GetGl(con);
                         break;
                     case clsOpernand.SqlGetNext:// 0x06:
-                        ret_val = GetGrGl(con);
+                        ret_val = GetNext();
                         break;
                     case clsOpernand.SqlGetPrev:// 0x07:
-                        ret_val = GetNext();
+                        ret_val = GetPrev();
                         break;
                 }
             } catch (Exception) {
