@@ -1,5 +1,9 @@
 using System;
+using System.Collections.Generic;
+using System.Globalization;
 using System.Text;
+using System.Text.RegularExpressions;
+using Pervasive.Data.SqlClient;
 
 namespace DorraVo
 {
@@ -94,6 +98,46 @@ namespace DorraVo
         public static string[] SplittData(string data)
         {
             return data.Split('|');
+        }
+
+        // A WHERE of terms "column op literal" joined by AND: the column a plain name, op one of
+        // =, <>, <, <=, >, >=, LIKE, the literal a quoted string or a number.
+        static readonly Regex SqlWhere = new Regex(@"^\s*WHERE(?:\s+(?<c>[A-Za-z_][A-Za-z0-9_]*)\s*(?<o><>|<=|>=|=|<|>|LIKE\b)\s*"
+            + @"(?<v>'.*?'|[-+]?[0-9]+(?:\.[0-9]+)?)(?:\s+AND(?=\s)|\s*$))+$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+
+        /// <summary>The same WHERE with "column op ?" for each term; the literals go into werte in their
+        /// order (a string without its quotes, '' read as one quote; a number as long or decimal) for
+        /// AddSqlWhereParameters. A WHERE of another form throws, so that none of it runs.</summary>
+        public static string SqlWhereParameters(string where, List<object> werte)
+        {
+            werte.Clear();
+            Match m = SqlWhere.Match(where);
+            if (!m.Success) throw new ArgumentException("Bedingung ungültig: " + where);
+            List<object> neu = new List<object>();
+            StringBuilder sb = new StringBuilder(" WHERE ");
+            for (int i = 0; i < m.Groups["c"].Captures.Count; i++)
+            {
+                string v = m.Groups["v"].Captures[i].Value;
+                long l;
+                if (v.StartsWith("'")) neu.Add(v.Substring(1, v.Length - 2).Replace("''", "'"));
+                else if (long.TryParse(v, NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, out l)) neu.Add(l);
+                else neu.Add(decimal.Parse(v, NumberStyles.AllowLeadingSign | NumberStyles.AllowDecimalPoint, CultureInfo.InvariantCulture));
+                sb.Append((i > 0 ? " AND " : "") + m.Groups["c"].Captures[i].Value + " " + m.Groups["o"].Captures[i].Value + " ?");
+            }
+            werte.AddRange(neu);
+            return sb.ToString();
+        }
+
+        /// <summary>Adds the literals of SqlWhereParameters to the command and empties werte: a number as it is,
+        /// a string as char, which compares with a char column as the literal did (blanks at the end not counting).</summary>
+        public static void AddSqlWhereParameters(PsqlCommand cmd, List<object> werte)
+        {
+            foreach (object w in werte)
+            {
+                if (w is string) cmd.Parameters.Add(":bedingung", PsqlDbType.Char).Value = w;
+                else cmd.Parameters.Add(new PsqlParameter(":bedingung", w));
+            }
+            werte.Clear();
         }
 
         public static string FormatDouble2(double d)

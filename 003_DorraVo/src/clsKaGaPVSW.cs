@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using Pervasive.Data.SqlClient;
@@ -100,6 +101,7 @@ namespace DorraVo
         }
 
         private string _wherebedingung;
+        private List<object> bedwerte = new List<object>();
         // ADO NET Objekte
 
         private DataTable dtGa;
@@ -338,7 +340,7 @@ namespace DorraVo
             finally
             {
                 if (sbBedingung.Length > 0)
-                    _wherebedingung = sbBedingung.ToString().Substring(0, sbBedingung.ToString().LastIndexOf(" AND "));
+                    _wherebedingung = clsHelpFunctions.SqlWhereParameters(sbBedingung.ToString().Substring(0, sbBedingung.ToString().LastIndexOf(" AND ")), bedwerte);
                 else
                     _wherebedingung = string.Empty;
                 bkey = false;
@@ -795,6 +797,7 @@ namespace DorraVo
                 cmd.Parameters.Add(":locksqlkey", PsqlDbType.Char, 20).Value = bedkey;
             if (bkey2)
                 cmd.Parameters.Add(":locksqlkey", PsqlDbType.Char, 20).Value = bedkey2;
+            clsHelpFunctions.AddSqlWhereParameters(cmd, bedwerte);
         }
         private void OpenBtrieveDatabase()
         {

@@ -5,6 +5,7 @@ using Pervasive.Data.SqlClient;
 using System.Windows.Forms;
 using System.Text;
 using System.Data;
+using System.Collections.Generic;
 using BtLib;
 using System.IO;
 
@@ -53,6 +54,7 @@ namespace DorraVo
         private bool bkename2 = false;
         private string bedkename2;
         private string _wherebedingung;
+        private List<object> bedwerte = new List<object>();
         private bool _isBtrieve = false;
         private DataTable dtKake;
         private PsqlDataAdapter daKaketi;
@@ -165,7 +167,7 @@ namespace DorraVo
             }
             finally
             {
-                if (sbData.Length > 0) _wherebedingung = sbData.ToString().Substring(0, sbData.ToString().LastIndexOf(" AND "));
+                if (sbData.Length > 0) _wherebedingung = clsHelpFunctions.SqlWhereParameters(sbData.ToString().Substring(0, sbData.ToString().LastIndexOf(" AND ")), bedwerte);
                 else _wherebedingung = string.Empty;
                 bketike = false;
                 bketitinr = false;
@@ -381,6 +383,7 @@ namespace DorraVo
             if (bketitinr2) cmd.Parameters.Add(":ketisqltinr", PsqlDbType.Integer).Value = bedketinr2;
             if (bkename) cmd.Parameters.Add(":ketisqlname", PsqlDbType.PvarChar, 6).Value = bedkename;
             if (bkename2) cmd.Parameters.Add(":ketisqlname", PsqlDbType.PvarChar, 6).Value = bedkename2;
+            clsHelpFunctions.AddSqlWhereParameters(cmd, bedwerte);
             bketike = false;
             bketitinr = false;
             bkename = false;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Text;
 using Pervasive.Data.SqlClient;
@@ -32,6 +33,7 @@ namespace DorraVo
 
         private string _errorStatusMeldung;
         private string _wherebedingung;
+        private List<object> bedwerte = new List<object>();
         private bool _isBtrieve = false;
 
         private int bedlinr = 0;
@@ -161,7 +163,7 @@ namespace DorraVo
             }
             finally
             {
-                if (sb.Length > 0) _wherebedingung = sb.ToString().Substring(0, sb.ToString().LastIndexOf(" AND "));
+                if (sb.Length > 0) _wherebedingung = clsHelpFunctions.SqlWhereParameters(sb.ToString().Substring(0, sb.ToString().LastIndexOf(" AND ")), bedwerte);
                 else _wherebedingung=string.Empty;
                 blinr2 = false;
                 blinr = false;
@@ -335,6 +337,7 @@ namespace DorraVo
         {
             if (blinr) cmd.Parameters.Add(":lisqlnr", PsqlDbType.Integer).Value = bedlinr;
             if (blinr2) cmd.Parameters.Add(":lisqlnr", PsqlDbType.Integer).Value = bedlinr2;
+            clsHelpFunctions.AddSqlWhereParameters(cmd, bedwerte);
         }
         #endregion
         private void OpenBtrieveDatabase()

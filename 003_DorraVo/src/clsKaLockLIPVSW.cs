@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.Text;
@@ -25,6 +26,7 @@ namespace DorraVo
         
         private string _errorStatusMeldung = string.Empty;
         private string _wherebedingung;
+        private List<object> bedwerte = new List<object>();
         
 
         private string bedkey = String.Empty;
@@ -131,7 +133,7 @@ namespace DorraVo
             finally
             {
                 if (newbed.Length > 0)
-                    _wherebedingung = newbed.ToString().Substring(0, newbed.ToString().LastIndexOf(" AND "));
+                    _wherebedingung = clsHelpFunctions.SqlWhereParameters(newbed.ToString().Substring(0, newbed.ToString().LastIndexOf(" AND ")), bedwerte);
                 else
                     _wherebedingung = String.Empty;
 
@@ -280,7 +282,7 @@ namespace DorraVo
                 
             if (bkey2)
                 cmd.Parameters.Add(":locksqlkey", PsqlDbType.Text, 20).Value = bedkey2;
-             
+            clsHelpFunctions.AddSqlWhereParameters(cmd, bedwerte);
         }
 
         private void OpenBtrieveDatabase()

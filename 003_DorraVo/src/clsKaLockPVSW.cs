@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Text;
 using Pervasive.Data;
 using Pervasive.Data.SqlClient;
@@ -24,6 +25,7 @@ namespace DorraVo
         private string bedkey2 = string.Empty;
 
         private string _wherebedingung;
+        private List<object> bedwerte = new List<object>();
         private System.Data.DataTable dtKaLock;
         private PsqlDataAdapter daLock;
 
@@ -116,7 +118,7 @@ namespace DorraVo
             finally
             {
                 if (sb.Length > 0)
-                    _wherebedingung = sb.ToString().Substring(0, sb.ToString().LastIndexOf(" AND "));
+                    _wherebedingung = clsHelpFunctions.SqlWhereParameters(sb.ToString().Substring(0, sb.ToString().LastIndexOf(" AND ")), bedwerte);
                 else
                     _wherebedingung = string.Empty;
                 bkey = false;
@@ -265,6 +267,7 @@ namespace DorraVo
                 cmd.Parameters.Add(":locksqlkey", PsqlDbType.Char, 20).Value = bedkey;
             if (bkey2)
                 cmd.Parameters.Add(":locksqlkey", PsqlDbType.Char, 20).Value = bedkey2;
+            clsHelpFunctions.AddSqlWhereParameters(cmd, bedwerte);
         }
 
         #region Btrieve Database

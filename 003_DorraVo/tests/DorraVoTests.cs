@@ -149,6 +149,26 @@ public class DorraVoTests
         ifsql.CloseDatabase(0);
     }
 
+    // A quote in a condition's value belongs to the value (a name like O'Brien): the range read and the delete find its row.
+    [Theory]
+    [InlineData("LOCK", "locksqlkey")]
+    [InlineData("LOCKLI", "locksqlkey")]
+    [InlineData("GA", "gasqlkurz")]
+    [InlineData("KETI", "ketisqlname")]
+    [InlineData("LI", "lisqlname")]
+    public void A_quote_in_a_condition_value(string type, string column)
+    {
+        string name = "O'B" + random.Next(10000, 99999), condition = column + " = '" + name + "'";
+        string record = type == "GA" ? Ga(name, "M2") : type == "KETI" ? Keti(random.Next(10000000, 99999999), "000000100", name)
+            : type == "LI" ? Li(random.Next(100, 999), name, "000000000") : Lock(name, 12, "kasse1");
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, type, record, "");
+        Assert.Equal(record, Call(9, type, "", condition));
+        Call(4, type, "", condition);
+        Assert.Equal("", Call(9, type, "", condition, 9));
+        ifsql.CloseDatabase(0);
+    }
+
     [Fact]
     public void Opening_a_missing_SQL_Server_database_gives_error_1()
     {
