@@ -391,11 +391,12 @@ namespace DorraVo
             {
                 _errorCode = -1;
                 _errorStatusMeldung = "SplittBedingung: " + ex.Message;
+                throw;
             }
             finally
             {
                 // This runs even after a parse error, so _wherebedingung can hold only the
-                // conditions built before the failure. _errorCode is then -1.
+                // conditions built before the failure; the error is thrown on, and they do not run.
                 _wherebedingung = strWhere.ToString();
             }
         }
@@ -878,10 +879,12 @@ namespace DorraVo
             catch (System.Data.SqlClient.SqlException ex)
             {
                 _errorStatusMeldung = "PSql Insert Opernad Fehler " + ex.Message + " ErrorCode: " + ex.ErrorCode + " ErrorNumber" + ex.Errors[0].Number.ToString();
+                _errorCode = -1;
             }
             catch (System.Exception ex)
             {
                 _errorStatusMeldung = "Allgemeiner Fehler Insert Opernad Fehler " + ex.Message + " Quelle: " + ex.Source;
+                _errorCode = -1;
             }
             return string.Empty;
         }
@@ -914,9 +917,11 @@ namespace DorraVo
             }
             catch (System.Data.SqlClient.SqlException)
             {
+                _errorCode = -1;
             }
             catch (System.Exception)
             {
+                _errorCode = -1;
             }
             return string.Empty;
         }

@@ -169,6 +169,18 @@ public class DorraVoTests
         ifsql.CloseDatabase(0);
     }
 
+    // A KE range read (9, and the unsorted 40) whose condition can't be read (a table number that is no number) or
+    // run (no such field) gives -1, not the day's bookings or an empty success.
+    [Fact]
+    public void KE_range_read_with_a_bad_condition_gives_error_minus_1()
+    {
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Assert.Equal("", Call(9, "KEPVSW", "", "kesqldat=240105|kesqlzinr=zwölf", -1));
+        Assert.Equal("", Call(9, "KEPVSW", "", "kesqlzinnr=12", -1));
+        Assert.Equal("", Call(40, "KEPVSW", "", "kesqlzinnr=12", -1));
+        ifsql.CloseDatabase(0);
+    }
+
     [Fact]
     public void Opening_a_missing_SQL_Server_database_gives_error_1()
     {
