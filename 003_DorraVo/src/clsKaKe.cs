@@ -675,10 +675,12 @@ namespace DorraVo
             catch (SqlException e)
             {
                 MessageBox.Show("SQL-Fehler GETGRGL Opernad Fehler " + e.Message);
+                _errorCode = -1;
             }
             catch (Exception e)
             {
                 MessageBox.Show("Allegemeiner Fehler GETGRGL Opernad Fehler " + e.Message);
+                _errorCode = -1;
             }
             return string.Empty;
         }

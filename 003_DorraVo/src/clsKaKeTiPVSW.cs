@@ -701,10 +701,12 @@ namespace DorraVo
             catch (System.Data.SqlClient.SqlException sqlex)
             {
                 _errorStatusMeldung = "PSql Insert Opernad Fehler " + sqlex.Message + " ErrorCode: " + sqlex.ErrorCode + " ErrorNumber" + sqlex.Errors[0].Number.ToString();
+                _errorCode = -1;
             }
             catch (Exception ex)
             {
                 MessageBox.Show("Allegemeiner Fehler GETGRGL Opernad Fehler " + ex.Message);
+                _errorCode = -1;
             }
             return string.Empty;
         }
