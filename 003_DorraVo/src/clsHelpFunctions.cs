@@ -128,15 +128,11 @@ namespace DorraVo
             return sb.ToString();
         }
 
-        /// <summary>Adds the literals of SqlWhereParameters to the command and empties werte: a number as it is,
-        /// a string as char, which compares with a char column as the literal did (blanks at the end not counting).</summary>
+        /// <summary>Adds the literals of SqlWhereParameters to the command, untyped as the literals were, and empties werte.</summary>
         public static void AddSqlWhereParameters(PsqlCommand cmd, List<object> werte)
         {
             foreach (object w in werte)
-            {
-                if (w is string) cmd.Parameters.Add(":bedingung", PsqlDbType.Char).Value = w;
-                else cmd.Parameters.Add(new PsqlParameter(":bedingung", w));
-            }
+                cmd.Parameters.Add(new PsqlParameter(":bedingung", w));
             werte.Clear();
         }
 

@@ -169,6 +169,17 @@ public class DorraVoTests
         ifsql.CloseDatabase(0);
     }
 
+    // A quoted number compares with a number column as the number (the till and table of a guest).
+    [Fact]
+    public void A_quoted_number_in_a_guest_condition()
+    {
+        string a = "Q" + random.Next(1000000, 9999999);
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, "GA", Ga(a, "M2"), "");
+        Assert.Equal(Ga(a, "M2"), Call(9, "GA", "", "gasqlkurz = '" + a + "'|gasqltinrka = '1205'"));
+        ifsql.CloseDatabase(0);
+    }
+
     // A KE range read (9, and the unsorted 40) whose condition can't be read (a table number that is no number) or
     // run (no such field) gives -1, not the day's bookings or an empty success.
     [Fact]

@@ -52,6 +52,7 @@ namespace Pervasive.Data.SqlClient
             {
                 var np = new NpgsqlParameter { Value = p.Value ?? DBNull.Value, Size = p.Size };
                 if (p.PsqlDbType.HasValue) np.NpgsqlDbType = (NpgsqlDbType)p.PsqlDbType.Value;
+                else if (p.Value is string) np.NpgsqlDbType = NpgsqlDbType.Unknown;   // typed by its place, as a literal
                 cmd.Parameters.Add(np);
             }
             return cmd;
