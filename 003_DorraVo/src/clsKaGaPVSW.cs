@@ -1489,6 +1489,7 @@ namespace DorraVo
                         if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case 9:     // TkOpGetGrGt
+                        ASCDESC = " ASC";
                         SplittBedingungNeu(bedingung);
                         retval = GetGrGl(con);
                         clsWriteLog.WriteLogFile("GetGrGl " + retval);

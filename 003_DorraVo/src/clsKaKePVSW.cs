@@ -93,8 +93,8 @@ namespace DorraVo
         /// <summary>
         /// Parses one pipe-separated record into the ke fields. The fields by index are: 0 date, 1
         /// branch, 2 code, 3 type, 4 payment, 5 article, 6 tax level, 7 quantity sign, 8 quantity,
-        /// 9 turnover sign, 10 turnover, and 11 an optional bukz. Any parse error only sets
-        /// _errorCode to -1.
+        /// 9 turnover sign, 10 turnover, and 11 an optional bukz. Any parse error sets
+        /// _errorCode to -1, and ExecuteSqlKe then skips an insert or update.
         /// </summary>
         private void SplittDaten(string data)
         {
@@ -671,8 +671,15 @@ namespace DorraVo
                     (m_kakesql)["kesqlumsatz"] = tempUmsatz;
                     
                     (m_kakesql)["kesqlbukz"] = kebukz;
+                    // The id goes on from the highest in the file, which other instances write too.
+                    if (con.State == ConnectionState.Closed)
+                        con.Open();
+                    PsqlDataReader maxid = new PsqlCommand("SELECT COALESCE(MAX(kesqlid), 0) FROM kakesql", con).ExecuteReader();
+                    maxid.Read();
+                    keid = maxid.GetInt64(0);
+                    maxid.Close();
                     (m_kakesql)["kesqlid"] = keid = keid + 1;
-                    m_kakesql.Write(BtLib.Operation.Insert);
+                    retcount = m_kakesql.Write(BtLib.Operation.Insert);
                     
                     // Clears the record buffer, so the next insert or read starts without leftover
                     // field values.
@@ -1053,11 +1060,12 @@ namespace DorraVo
             {
                 // The data is parsed for every operand, including those that only use bedingung or
                 // the cached table.
+                _errorCode = 0;
                 SplittDaten(daten);
                 switch (operand)
                 {
                     case (int)ePervasiveMethods.PsqlInsert:
-                        InsertDaten(con);
+                        if (_errorCode == 0) InsertDaten(con);
                         break;
                     case (int)ePervasiveMethods.PsqlDelete:
                         break;
@@ -1071,7 +1079,7 @@ namespace DorraVo
                         DeleteDaten(con);
                         break;
                     case (int)PervasiveMethods.ModifyGlobal:
-                        UpdateDaten(con);
+                        if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case (int)PervasiveMethods.GetGreater:
                         SplittBedingung(bedingung);

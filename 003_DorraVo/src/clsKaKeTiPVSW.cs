@@ -829,6 +829,7 @@ namespace DorraVo
                         if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case 9:
+                        ASCDESC = " ASC";
                         SplittBedingungNeu(bedingung);
                         retval_result = GetGrGl(con);
                         break;

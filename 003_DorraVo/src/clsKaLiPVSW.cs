@@ -687,6 +687,7 @@ namespace DorraVo
                         if (_errorCode == 0) UpdateDaten(con);
                         break;
                     case (int)operator1.LikeFirst:
+                        ASCDESC = " ASC";
                         SplittBedingungNeu(bedingung);
                         retval = GetGrGl(con);
                         clsWriteLog.WriteLogFile("GetGrGl "+retval);

@@ -693,6 +693,7 @@ namespace DorraVo
                         }
                     case 9:
                         {
+                            ASCDESC = " ASC";
                             SplittBedingungNeu(bedingung);
                             retmess = GetGrGl(con);
                             clsWriteLog.WriteLogFile("GetGrGl " + retmess);

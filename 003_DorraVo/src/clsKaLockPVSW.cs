@@ -624,7 +624,7 @@ namespace DorraVo
                     case (int)RECORD_OPERAND.OP_INSERT: if (_errorCode == 0) InsertDaten(con); break;
                     case (int)RECORD_OPERAND.OP_DELETE: SplittBedingungNeu(bedingung); DeleteDaten(con); break;
                     case (int)RECORD_OPERAND.OP_UPDATE: if (_errorCode == 0) UpdateDaten(con); break;
-                    case (int)RECORD_OPERAND.OP_GETGRGL: SplittBedingungNeu(bedingung); retVal = GetGrGl(con);
+                    case (int)RECORD_OPERAND.OP_GETGRGL: ASCDESC = " ASC"; SplittBedingungNeu(bedingung); retVal = GetGrGl(con);
                         clsWriteLog.WriteLogFile("GetGrGl " + retVal);
                         break;
                     case (int)RECORD_OPERAND.OP_GETGL: retVal = GetGl(con); break;

@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using DorraVo;
+using Npgsql;
 using Xunit;
 
 // Runs in the output folder, which holds the example's PARAM.INI and Btrieve data paths (the Pervasive
@@ -53,6 +54,41 @@ public class DorraVoTests
         int a = random.Next(10000, 99990);
         Jobs(type, Ke(a, "000002505", "X"), Ke(a + 1, "000000001", "X"), Ke(a, "000003125", "Y"), r => r,
             "kesqlarnr=" + a + "-" + (a + 1), "kesqldat=240105|kesqlarnr=" + a);
+    }
+
+    static object Sql(string sql)
+    {
+        using (var con = new NpgsqlConnection(new NpgsqlConnectionStringBuilder
+        {
+            Host = Environment.GetEnvironmentVariable("PGHOST") ?? "127.0.0.1",
+            Port = int.Parse(Environment.GetEnvironmentVariable("PGPORT") ?? "5432"),
+            Username = "postgres",
+            Database = "kassepvsw"
+        }.ConnectionString))
+        {
+            con.Open();
+            return new NpgsqlCommand(sql, con).ExecuteScalar();
+        }
+    }
+
+    // A tax level that is no number refuses the insert (-1) and stores nothing; a new opening numbers on from the
+    // file's highest id; where the file's key takes no duplicates, the second insert answers 5.
+    [Fact]
+    public void KE_Pervasive_inserts()
+    {
+        int a = random.Next(10000, 99990);
+        Sql("CREATE UNIQUE INDEX kakesql_once" + a + " ON kakesql (kesqlarnr) WHERE kesqlarnr = " + (a + 2));
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, "KEPVSW", Ke(a, "000002505", "X").Replace("|1|+|", "|x|+|"), "", -1);
+        Assert.Equal(0L, Sql("SELECT count(*) FROM kakesql WHERE kesqlarnr = " + a));
+        Call(2, "KEPVSW", Ke(a, "000002505", "X"), "");
+        ifsql.CloseDatabase(0);
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, "KEPVSW", Ke(a + 1, "000002505", "X"), "");
+        Assert.Equal(2L, Sql("SELECT count(DISTINCT kesqlid) FROM kakesql WHERE kesqlarnr IN (" + a + ", " + (a + 1) + ")"));
+        Call(2, "KEPVSW", Ke(a + 2, "000002505", "X"), "");
+        Call(2, "KEPVSW", Ke(a + 2, "000002505", "X"), "", 5);
+        ifsql.CloseDatabase(0);
     }
 
     static string Ga(string kurz, string motiv, long tinrka = 1205)
@@ -146,6 +182,30 @@ public class DorraVoTests
         Assert.Equal(a, Call(7, "KETI", "", ""));
         Assert.Equal(b, Call(6, "KETI", "", ""));
         Assert.Equal("", Call(6, "KETI", "", "", 9));
+        ifsql.CloseDatabase(0);
+    }
+
+    // Op 9 reads its range from the first row, also after op 10 read it from the last.
+    [Theory]
+    [InlineData("LI")]
+    [InlineData("GA")]
+    [InlineData("KETI")]
+    [InlineData("LOCK")]
+    [InlineData("LOCKLI")]
+    public void A_range_read_after_one_from_the_last_starts_at_the_first(string type)
+    {
+        int n = random.Next(100, 998);
+        Func<int, string> record = type == "LI" ? i => Li(i, "Obsthof", "000001250") : type == "GA" ? i => Ga("F" + i, "M2")
+            : type == "KETI" ? i => Keti(i, "000000100", "KELLNER1") : (Func<int, string>)(i => Lock("F" + i, 12, "kasse1"));
+        string column = type == "LI" ? "lisqlnr" : type == "GA" ? "gasqlkurz" : type == "KETI" ? "ketisqltinr" : "locksqlkey";
+        string from = type == "LI" || type == "KETI" ? n.ToString() : "'F" + n + "'", to = from.Replace(n.ToString(), (n + 1).ToString());
+        string range = column + " >= " + from + "|" + column + " <= " + to;
+        Assert.Equal(0, ifsql.OpenDatabase(1, "kasse", server, "", ""));
+        Call(2, type, record(n), "");
+        Call(2, type, record(n + 1), "");
+        Assert.Equal(record(n + 1), Call(10, type, "", range));
+        Assert.Equal(record(n), Call(9, type, "", range));
+        Call(4, type, "", range);
         ifsql.CloseDatabase(0);
     }
 
