@@ -42,6 +42,7 @@ namespace DorraVo {
         private SqlDataAdapter daKake;
 
         private int counter = 0;
+        private Exception datenFehler;
         
         public clsKaKe() {
             dtKake = new DataTable();
@@ -51,9 +52,11 @@ namespace DorraVo {
         /// Parses a record in the same layout that SetRetvalDatensatz writes. item[7] and item[9]
         /// are the signs, item[8] is the quantity in thousandths and item[10] the amount in
         /// hundredths. If any field fails to parse, the fields assigned before it take the new
-        /// values and the rest keep the values from the previous call.
+        /// values and the rest keep the values from the previous call. The error is kept, and an
+        /// insert or update passes it on instead of writing.
         /// </summary>
         private void SplittDaten(string data) {
+            datenFehler = null;
             try {
                 string[] item = clsHelpFunctions.SplittData(data);
                 kedat            = clsHelpFunctions.GetDateFromString(item[0]);
@@ -70,7 +73,7 @@ namespace DorraVo {
                 if (item[9] == "-")
                     keumsatz *= -1;
                 kebukz           = item[11].Trim();
-            } catch { }
+            } catch (Exception e) { datenFehler = e; }
         }
 
         private void SplittBedingung(string bedingung, string grklgleich) {
@@ -177,7 +180,8 @@ namespace DorraVo {
         private void InsertDaten(SqlConnection con) {
             if (con.State == ConnectionState.Closed) {
                 con.Open();
-            } else {
+            }
+            {
                 SqlCommand szSqlCommand = new SqlCommand();
                 string szCommandString = "INSERT INTO [kakesql] " +
                 "([kesqldat], [kesqlbetrieb], [kesqlkurz], [kesqllvart], [kesqlzinr], [kesqlarnr], [kesqlmwebene], " +
@@ -209,7 +213,8 @@ namespace DorraVo {
 
             if (con.State == ConnectionState.Closed) {
                 con.Open();
-            } else {
+            }
+            {
                 SqlCommand szSqlCommand = new SqlCommand();
                 string szCommandString = "DELETE [kakesql] WHERE " + _wherebedingung;
                 SetCommandParametersBedinung(szSqlCommand);
@@ -223,7 +228,8 @@ namespace DorraVo {
         private void UpdateDaten(SqlConnection con) {
             if (con.State == ConnectionState.Closed) {
                 con.Open();
-            } else {
+            }
+            {
                 SqlCommand szSqlCommand = new SqlCommand();
                 string szCommandString = "UPDATE [kakesql] SET [kesqlmenge] = @kesqlmenge," +
                 "[kesqlumsatz] = @kesqlumsatz," +
@@ -261,13 +267,13 @@ namespace DorraVo {
             string v_kemwebene =    string.Format("{0:D1}", short.Parse(r[6].ToString()));
             string v_kevorzmenge =  clsHelpFunctions.GetVorzFromDouble(r[7].ToString());
             double d_kemenge = double.Parse(r[7].ToString());
-            // The quantity is stored as thousandths without a sign, cut toward zero. Example: -2.5
-            // becomes sign "-" and 000002500, and 1.2345 becomes 000001234.
-            string v_kemenge =      string.Format("{0:D9}", Math.Abs((int)(d_kemenge * 1000)));
+            // The quantity is stored as thousandths without a sign, rounded. Example: -2.5
+            // becomes sign "-" and 000002500, and 1.2346 becomes 000001235.
+            string v_kemenge =      string.Format("{0:D9}", Math.Abs((int)Math.Round(d_kemenge * 1000)));
             double d_keumsatz = double.Parse(r[8].ToString());
             // The amount is stored as hundredths without a sign. Example: 12.34 becomes sign "+"
             // and 000001234.
-            string v_keumsatz =     string.Format("{0:D9}", Math.Abs((int)(d_keumsatz * 100)));
+            string v_keumsatz =     string.Format("{0:D9}", Math.Abs((int)Math.Round(d_keumsatz * 100)));
             string v_kevorzumsatz = clsHelpFunctions.GetVorzFromDouble(r[8].ToString());
             string v_kebukz =       r[9].ToString();
 
@@ -292,7 +298,8 @@ namespace DorraVo {
 
             if (con.State == ConnectionState.Closed) {
                 con.Open();
-            } else {
+            }
+            {
                 SqlCommand szSqlCommand = new SqlCommand();
                 string szCommandString = "SELECT * FROM [kakesql] "
                 + "WHERE " + _wherebedingung;
@@ -319,7 +326,8 @@ namespace DorraVo {
         private string GetGl(SqlConnection con) {
             if (con.State == ConnectionState.Closed) {
                 con.Open();
-            } else {
+            }
+            {
                 SqlCommand szSqlCommand = new SqlCommand();
                 string szCommandString = "SELECT TOP 1 * FROM [kakesql] "
                 + "WHERE " + _wherebedingung;
@@ -367,8 +375,8 @@ namespace DorraVo {
 
         /// <summary>
         /// SplittDaten runs for every operation, including reads. ret_val starts as the input
-        /// record, so inserts, updates, deletes, unlisted operations and exceptions all return
-        /// daten unchanged.
+        /// record, so inserts, updates, deletes and unlisted operations return daten unchanged. An
+        /// exception is passed on to the caller.
         /// </summary>
         public string ExecuteSqlKe(SqlConnection con, int operand, int key, string daten, string bedingung) {
             string ret_val = daten;
@@ -376,6 +384,7 @@ namespace DorraVo {
                 SplittDaten(daten);
                 switch (operand) {
                     case clsOpernand.SqlInsert:// 0x02:
+                        if (datenFehler != null) throw datenFehler;
                         InsertDaten(con);
                         break;
                     case clsOpernand.SqlDelete:// 0x04:
@@ -383,6 +392,7 @@ namespace DorraVo {
                         DeleteDaten(con);
                         break;
                     case clsOpernand.SqlUpdate:// 0x03:
+                        if (datenFehler != null) throw datenFehler;
                         SplittBedingung(bedingung, "=");
                         UpdateDaten(con);
                         break;
@@ -402,6 +412,7 @@ namespace DorraVo {
                         break;
                 }
             } catch (Exception) {
+                throw;
             }
             return ret_val;
         }
