@@ -145,8 +145,8 @@ namespace KasseCopyFilFiles
             }
 
             // Transfers run only while the drive reports ready and the chkfile.chk marker is
-            // present on it. Otherwise the drive is mapped again each tick and the marker is
-            // rewritten.
+            // present on it. Otherwise the drive is mapped again if it is not ready, and the
+            // marker is rewritten.
             if (this.CheckMapDrive() == true && this.CheckFileExist() == true)
             {
                 if (this.iFil > 0)
@@ -175,7 +175,8 @@ namespace KasseCopyFilFiles
             }
             else
             {
-                this.MapDrive();
+                if (this.CheckMapDrive() == false)
+                    this.MapDrive();
                 if (this.CheckMapDrive() == true)
                     this.WriteCheckFile();
             }
@@ -1184,7 +1185,8 @@ namespace KasseCopyFilFiles
         }
         /// <summary>
         /// Drops any existing mapping of the letter, then maps the share, with credentials only
-        /// when both user and password are set. It always returns true, even after a failure.
+        /// when both user and password are set. Explorer opens on the drive when it is then ready.
+        /// It always returns true, even after a failure.
         /// </summary>
         private bool MapDrive()
         {
@@ -1208,7 +1210,8 @@ namespace KasseCopyFilFiles
 
                 proc = Process.Start("net.exe", sCom);
                 proc.WaitForExit();
-                Process.Start("explorer.exe", drivetomap + "\\");
+                if (this.CheckMapDrive() == true)
+                    Process.Start("explorer.exe", drivetomap + "\\");
             }
             catch (Exception e)
             {

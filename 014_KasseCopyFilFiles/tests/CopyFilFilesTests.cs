@@ -77,6 +77,23 @@ public class CopyFilFilesTests
         finally { Stop(p); }
     }
 
+    // The drive is there but its marker is gone: the branch writes it again and goes on sending.
+    [Fact]
+    public void A_branch_writes_the_drives_marker_again_and_goes_on_sending()
+    {
+        string[] set = { "kapr0110.#01", "karz0110.#01", "karp0110.#01", "kawe0110.#01", "kast0110.#01", "chkx01.chk" };
+        Process p = Start(fil, "1");
+        try
+        {
+            Assert.True(Until(() => File.Exists(Path.Combine(zen, "chkfile.chk"))));
+            File.Delete(Path.Combine(zen, "chkfile.chk"));
+            Put(fil, set);
+            Assert.True(Until(() => !File.Exists(Path.Combine(fil, "chkx01.chk"))));
+            AssertMoved(fil, zen, set);
+        }
+        finally { Stop(p); }
+    }
+
     [Fact]
     public void Head_office_sends_article_supplier_and_guest_files_back_to_the_branch()
     {
